@@ -1,0 +1,77 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class WebWikipedia
+    Inherits WindowsApplication1.Winlucy.GUI.WinlucyForm
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Protected Overrides Sub InitializeComponent()
+        MyBase.InitializeComponent()
+
+        MyBase.ZoomBox1.Hide()
+        Me.WebText = New WindowsApplication1.Winlucy.GUI.WinlucyRichedit()
+        Me.WebBrowser1 = New System.Windows.Forms.WebBrowser()
+        Me.SuspendLayout()
+        '
+        'WebText
+        '
+        Me.WebText.BackColor = System.Drawing.Color.Black
+        Me.WebText.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.WebText.Font = New System.Drawing.Font("Lucida Console", 24.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.WebText.ForeColor = System.Drawing.Color.White
+        Me.WebText.Location = New System.Drawing.Point(0, 0)
+        Me.WebText.Name = "WebText"
+        Me.WebText.ReadOnly = True
+        Me.WebText.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.ForcedVertical
+        Me.WebText.Size = New System.Drawing.Size(792, 573)
+        Me.WebText.TabIndex = 0
+        Me.WebText.Text = ""
+        '
+        'WebBrowser1
+        '
+        Me.WebBrowser1.Location = New System.Drawing.Point(481, 41)
+        Me.WebBrowser1.MinimumSize = New System.Drawing.Size(20, 20)
+        Me.WebBrowser1.Name = "WebBrowser1"
+        Me.WebBrowser1.ScriptErrorsSuppressed = True
+        Me.WebBrowser1.Size = New System.Drawing.Size(250, 250)
+        Me.WebBrowser1.TabIndex = 1
+        Me.WebBrowser1.TabStop = False
+        Me.WebBrowser1.Visible = False
+        '
+        'WebWikipedia
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.Color.Black
+        Me.ClientSize = New System.Drawing.Size(792, 573)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.WebBrowser1)
+        Me.Controls.Add(Me.WebText)
+        Me.ForeColor = System.Drawing.Color.White
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.Name = "WebWikipedia"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Text = "WinLucy - Wikipedia"
+        Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents WebText As WindowsApplication1.Winlucy.GUI.WinlucyRichedit
+    Friend WithEvents WebBrowser1 As System.Windows.Forms.WebBrowser
+End Class

@@ -1,0 +1,165 @@
+Imports System.Runtime.InteropServices
+Imports System.IO
+Imports System.Security.Permissions
+Imports System.IO.Compression
+
+Module update
+    Dim Par As String
+
+
+    <DllImport("user32.dll", EntryPoint:="FindWindow", SetLastError:=True)> _
+    Private Function FindWindow(ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    End Function
+
+
+    Private Sub executeInstaller()
+        Try
+            ' chiamo installer silente
+            Dim proc1 As New Process()
+            proc1.StartInfo.FileName = Par
+            proc1.StartInfo.Arguments = "/verysilent"
+
+            proc1.Start()
+
+        Catch ex As Exception
+            Console.WriteLine(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub UnZipWinlucy()
+        Dim folderExe As String = System.AppDomain.CurrentDomain.BaseDirectory
+        Dim InstallDir As New System.IO.DirectoryInfo(folderExe)
+        Dim ParentDir As String = InstallDir.Parent.FullName
+
+        Try
+
+        Catch ex As Exception
+
+            Console.WriteLine(ex.Message)
+        End Try
+        Try
+            Dim proc2 As New Process()
+            proc2.StartInfo.FileName = ParentDir + "\Winlucy.exe"
+
+            proc2.Start()
+        Catch ex As Exception
+            Console.WriteLine("Errore: " + ex.Message)
+        End Try
+
+
+    End Sub
+
+    Private Sub cloneDirectory(ByVal root As String, ByVal dest As String)
+
+        'copio anche sottocartelle
+
+        For Each folder As String In Directory.GetDirectories(root)
+
+            Dim folderName As String = Path.GetFileName(folder)
+            If Not Directory.Exists(Path.Combine(dest, folderName)) Then
+                Directory.CreateDirectory(Path.Combine(dest, folderName))
+            End If
+            cloneDirectory(folder, Path.Combine(dest, folderName))
+        Next
+
+        For Each filePath As String In Directory.GetFiles(root)
+
+            File.Copy(filePath, Path.Combine(dest, Path.GetFileName(filePath)), True)
+
+        Next
+    End Sub
+
+    Private Sub UnZip()
+
+        Dim folderExe As String = System.AppDomain.CurrentDomain.BaseDirectory
+        Dim destWinLucy As String = folderExe + "WinlucyTemp"
+
+
+        Dim InstallDir As New System.IO.DirectoryInfo(folderExe)
+        Dim ParentDir As String = InstallDir.Parent.Parent.FullName
+
+        Try
+
+            If (Directory.Exists(destWinLucy)) Then
+
+                ' ZipFile.ExtractToDirectory throws if a file it would write already exists, so
+                ' leftovers from an earlier run are removed first.
+                Directory.Delete(destWinLucy, True)
+
+            End If
+            ZipFile.ExtractToDirectory(Par, destWinLucy)
+            ' Files in the destination that are not in the archive are left in place; matching
+            ' names are overwritten.
+            cloneDirectory(destWinLucy, ParentDir)
+
+        Catch ex As Exception
+
+        End Try
+
+        ' In its own Try, so the application is started again even when extraction or copying
+        ' failed.
+        Try
+
+            Dim proc2 As New Process()
+            proc2.StartInfo.FileName = ParentDir + "\WinLucy.exe"
+
+            proc2.Start()
+
+        Catch ex As Exception
+
+        End Try
+
+
+    End Sub
+    Private Sub CheckExtension()
+
+        Dim fi As New FileInfo(Par)
+
+        Dim Ext As String = fi.Extension
+
+        ' Lowercased so ".ZIP" and ".Exe" match; any other extension installs nothing.
+        Select Case Ext.ToLower
+
+            Case ".exe"
+                executeInstaller()
+            Case ".zip"
+                UnZip()
+
+            Case Else
+
+        End Select
+    End Sub
+
+
+    Public Sub Main(ByVal args() As String)
+
+        ' Any argument count other than one leaves Par empty, so the updater does nothing.
+        If args.Count = 1 Then
+            Par = args(0)
+        Else : Par = ""
+        End If
+
+        If Not String.IsNullOrEmpty(Par) Then
+
+            Dim Mins As Integer = 1
+
+            ' Polls once a second, at most 20 times; if a window titled exactly "WinLucy" is still
+            ' open after the last poll, nothing is installed.
+            For Mins = 1 To 20 Step 1
+
+                System.Threading.Thread.Sleep(1000)
+
+                Dim handleWinLucy = FindWindow(Nothing, "WinLucy")
+
+                If handleWinLucy = IntPtr.Zero Then
+                    CheckExtension()
+                    Exit For
+                End If
+
+            Next
+
+        End If
+
+    End Sub
+
+End Module

@@ -50,8 +50,7 @@ namespace TalteVan.Newspapers.GEDIClient
                     parsedPages.Add(p);
                 }
             }
-            // List.Sort needs Page to be comparable; without that it throws when two or more pages
-            // are present.
+            // Pages are put in page-number order.
             parsedPages.Sort();
             foreach (var page in parsedPages)
             {

@@ -168,7 +168,7 @@ Partial Module Common
         End Try
     End Function
 
-    Public Sub RiportaFocusSuSelvaVioConClick()
+    Public Sub RiportaFocusSuWinLucyConClick()
         Try
             'Clicco sulla barra titolo di Selvavio
             SimulateClick(New Point(CInt(Screen.PrimaryScreen.Bounds.Width / 2), 1)) 'Equivalente al click su barra titolo selvavio
@@ -282,7 +282,7 @@ Partial Module Common
     ''' </summary>
     ''' <param name="nomefileXML">Path del file XML su cui vanno salvate le impostazioni.</param>
     ''' <returns>Se ci sono stati errori led Function returna false, altrimenti ritorna true.</returns>
-    Public Function SaveSelvavioSettings(ByVal nomefileXML As String) As Boolean
+    Public Function SaveWinlucySettings(ByVal nomefileXML As String) As Boolean
         Dim xDoc As XmlWriter = Nothing
         Try
             Dim xSetting As XmlWriterSettings = New XmlWriterSettings()
@@ -293,13 +293,13 @@ Partial Module Common
             xDoc.WriteStartDocument()
             xDoc.WriteStartElement("Impostazioni")
             ' Element names here must stay identical to the ones read back in
-            ' LoadSelvavioSettings, including the "gs" prefix on the first two. Each Boolean is
+            ' LoadWinlucySettings, including the "gs" prefix on the first two. Each Boolean is
             ' written through its string form, "True" or "False", which CBool turns back into the
             ' same value.
             xDoc.WriteElementString("gsAutoReadMode", gbAutoReadMode)
             xDoc.WriteElementString("gsAutoReadModeKaraoke", gbAutoReadModeKaraoke)
             xDoc.WriteElementString("gbwrite8DotsMusicBraille", gbwrite8DotsMusicBraille)
-            xDoc.WriteElementString("gbAutoStartSelvavioAtWindowsStartup", gbAutoStartSelvavioAtWindowsStartup)
+            xDoc.WriteElementString("gbAutoStartSelvavioAtWindowsStartup", gbAutoStartWinlucyAtWindowsStartup)
             xDoc.WriteEndElement()
             xDoc.WriteEndDocument()
             xDoc.Close()
@@ -315,7 +315,7 @@ Partial Module Common
     ''' </summary>
     ''' <param name="nomefileXML">Path del file XML da cui caricare le impostazioni.</param>
     ''' <returns>Se non si riesce a caricare il file XML con le impostazioni la Function ritorna false, altrimenti ritorna true.</returns>
-    Public Function LoadSelvavioSettings(ByVal nomefileXML As String) As Boolean
+    Public Function LoadWinlucySettings(ByVal nomefileXML As String) As Boolean
         Try
             Dim ds As New DataSet
             ds.DataSetName = "Datiutente"
@@ -343,9 +343,9 @@ Partial Module Common
                         gbwrite8DotsMusicBraille = False
                     End If
                     If (Not ds.Tables("Impostazioni").Rows.Item(i).Item("gbAutoStartSelvavioAtWindowsStartup") Is DBNull.Value) Then
-                        gbAutoStartSelvavioAtWindowsStartup = CBool(ds.Tables("Impostazioni").Rows.Item(i).Item("gbAutoStartSelvavioAtWindowsStartup"))
+                        gbAutoStartWinlucyAtWindowsStartup = CBool(ds.Tables("Impostazioni").Rows.Item(i).Item("gbAutoStartSelvavioAtWindowsStartup"))
                     Else
-                        gbAutoStartSelvavioAtWindowsStartup = False
+                        gbAutoStartWinlucyAtWindowsStartup = False
                     End If
                 Next i
                 Return True
@@ -367,7 +367,7 @@ Partial Module Common
     ''' <summary>
     ''' Inizializza le variabili di percorso dei files e cartelle usate da Selvavio
     ''' </summary>
-    Public Sub selvavioInitialization()
+    Public Sub winlucyInitialization()
         Dim SelvaVioFolder As String = Application.StartupPath & "\Selvavio"
         ' A Selvavio folder next to the executable takes precedence. Otherwise the folder under My
         ' Documents is used and created. Only this root folder is created here, not the subfolders
@@ -480,7 +480,7 @@ Partial Module Common
         NOMEFILE_ALMANAC_SETTINGS = CARTELLA_IMPOSTAZIONI & "\almanac.wlc"
 
         NOMEFILE_OTHER_SETTINGS = Path.Combine(CARTELLA_IMPOSTAZIONI, "oSettings.wlc")
-        NOMEFILE_SELVAVIO_SETTINGS_XML = Path.Combine(CARTELLA_IMPOSTAZIONI, "WLSettings.xml")
+        NOMEFILE_WINLUCY_SETTINGS_XML = Path.Combine(CARTELLA_IMPOSTAZIONI, "WLSettings.xml")
         NOMEFILE_NOME_LICENZA = CARTELLA_IMPOSTAZIONI & "\lic.wlc"
 
         NOMEFILE_DATI_PERSONA_RICHIEDENTE_UN_SERVIZIO = CARTELLA_IMPOSTAZIONI & "\datiUtente.wlc"

@@ -1761,5 +1761,18 @@ Partial Module Common
     ''' </summary>
     Public Declare Sub mouse_event Lib "user32" (ByVal dwFlags As Integer, ByVal dx As Integer, ByVal dy As Integer, ByVal cButtons As Integer, ByVal dwExtraInfo As Integer)
 
+    ''' <summary>
+    ''' Locks or unlocks SetForegroundWindow for other processes; LSFW_UNLOCK unlocks it.
+    ''' </summary>
+    Public Declare Function LockSetForegroundWindow Lib "user32" (ByVal uLockCode As Integer) As Boolean
+    Public Const LSFW_UNLOCK As Integer = 2
+
+    ''' <summary>
+    ''' Kinds of spoken strings; the value is SayString's typeSpeech (1 = asynchronous).
+    ''' </summary>
+    Public Enum TipoStringa
+        StringaStatoAttivita = 1
+    End Enum
+
 #End Region
 End Module

@@ -44,14 +44,14 @@ Public Class CountDown
   Private Sub CountDown_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
     If e.KeyChar = ControlChars.Cr Then
       Me.Close()
-    ElseIf e.KeyChar = ControlChars.Esc Then
+    ElseIf e.KeyChar = ChrW(Keys.Escape) Then
       Me.Close()
     End If
   End Sub
   Private Sub RichTextBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles RichTextBox1.KeyPress
     If e.KeyChar = ControlChars.Cr Then
       Me.Close()
-    ElseIf e.KeyChar = ControlChars.Esc Then
+    ElseIf e.KeyChar = ChrW(Keys.Escape) Then
       Me.Close()
     End If
   End Sub

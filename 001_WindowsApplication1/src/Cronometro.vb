@@ -79,7 +79,7 @@ Public Class Cronometro
     Else
       If e.KeyChar = ControlChars.Cr Then
         Me.Close()
-      ElseIf e.KeyChar = ControlChars.Esc Then
+      ElseIf e.KeyChar = ChrW(Keys.Escape) Then
         Me.Close()
       End If
     End If
@@ -117,7 +117,7 @@ Public Class Cronometro
     Else
       If e.KeyChar = ControlChars.Cr Then
         Me.Close()
-      ElseIf e.KeyChar = ControlChars.Esc Then
+      ElseIf e.KeyChar = ChrW(Keys.Escape) Then
         Me.Close()
       End If
     End If

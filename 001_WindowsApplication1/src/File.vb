@@ -1341,5 +1341,34 @@ saltaControlloPDF:
 
 
 
+    ' The module's name hides System.IO.File: these members hand the calls on to it.
+    Public Function Exists(path As String) As Boolean
+        Return IO.File.Exists(path)
+    End Function
+
+    Public Sub Delete(path As String)
+        IO.File.Delete(path)
+    End Sub
+
+    Public Sub Copy(source As String, dest As String, Optional overwrite As Boolean = False)
+        IO.File.Copy(source, dest, overwrite)
+    End Sub
+
+    Public Function Create(path As String) As FileStream
+        Return IO.File.Create(path)
+    End Function
+
+    Public Function ReadAllText(path As String, Optional encoding As Text.Encoding = Nothing) As String
+        Return If(encoding Is Nothing, IO.File.ReadAllText(path), IO.File.ReadAllText(path, encoding))
+    End Function
+
+    Public Function ReadAllBytes(path As String) As Byte()
+        Return IO.File.ReadAllBytes(path)
+    End Function
+
+    Public Sub WriteAllBytes(path As String, bytes As Byte())
+        IO.File.WriteAllBytes(path, bytes)
+    End Sub
+
 End Module
 #End Region

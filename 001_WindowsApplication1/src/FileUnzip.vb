@@ -57,7 +57,7 @@ Public Class FileUnzip
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
 
         Dim cambiaTestoSafe As New ChangeTextsSafe(AddressOf ChangeTexts)
-        Dim unZipComplete As New UnZipCompleteSafe(AddressOf UnZipComplete)
+        Dim unZipComplete As New UnZipCompleteSafe(AddressOf Me.UnZipComplete)
         Dim nFile As Integer
         Dim nFileTotali As Integer
         Dim zip As ZipStorer = Nothing
@@ -130,7 +130,7 @@ Public Class FileUnzip
         Catch ex As Exception
             errore = 1
             Dim msg1 As New Messaggio
-            msg1.sLabel = Common.gsMsg_ErroreDecomprPrireLia
+            msg1.sLabel = Common.gsMsg_ErroreDecomprPinoP
             msg1.ShowDialog()
             Me.Invoke(unZipComplete, New Object() {True, nFile, nFileTotali})
             If zip IsNot Nothing Then zip.Close()
@@ -159,7 +159,7 @@ Public Class FileUnzip
 
         If cancelled Then
             msg = New Messaggio
-            msg.sLabel = Common.gsMsg_DecomprPrireLiaAnnullata
+            msg.sLabel = Common.gsMsg_DecomprPinoPAnnullata
             msg.ShowDialog()
             errore = 1
             cancelUnZipping = True
@@ -172,7 +172,7 @@ Public Class FileUnzip
         If nFile >= nFileTotali Then
             errore = 0
             msg = New Messaggio
-            msg.sLabel = Common.gsMsg_FineDecomprPrireLia
+            msg.sLabel = Common.gsMsg_FineDecomprPinoP
             msg.ShowDialog()
             'termine del lavoro ed uscita
             Me.Close()

@@ -1,10 +1,7 @@
 Imports TalteVan
-Imports Interop
 Imports Microsoft.Win32
 Imports System.IO
 Imports System.Drawing.Printing
-Imports System.Deployment
-Imports System.Deployment.Application
 Imports System.Security.Cryptography
 Imports System.Management
 Imports WindowsApplication1.Winlucy.GUI

@@ -422,7 +422,7 @@ again1:
 		Dim i As Integer = 0
 		' Items are copied in list order, so the chosen index is also the combination number
 		' passed to GetColorsFromCombination.
-		For Each str In ElencoModalitaColore
+		For Each str As String In ElencoModalitaColore
 			ReDim Preserve menuCombinazioneColori.stringhe(i)
 			menuCombinazioneColori.stringhe(i) = ElencoModalitaColore(i)
 			i += 1
@@ -457,7 +457,7 @@ again1:
 		Dim menuSeleziona As SelezionaStringaInLista
 		menuSeleziona = New SelezionaStringaInLista
 		Dim i As Integer = 0
-		For Each str In Lingue
+		For Each str As String In Lingue
 			ReDim Preserve menuSeleziona.stringhe(i)
 			menuSeleziona.stringhe(i) = Lingue(i)
 			i += 1
@@ -611,7 +611,7 @@ again1:
 
 		' Menu items keep the list order, so the selected index is also the index removed by
 		' DeleteRecipientsFromList.
-		For Each str In ListaEmailDestinatari
+		For Each str As String In ListaEmailDestinatari
 			ReDim Preserve menuSeleziona.stringhe(iCount)
 			menuSeleziona.stringhe(iCount) = str
 			iCount += 1

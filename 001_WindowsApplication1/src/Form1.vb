@@ -95,7 +95,7 @@ Partial Public Class Form1
         New WinlucyMenuItem("Indietro", AddressOf DoExit2, Nothing)
     }
     Dim menuInternet() As WinlucyMenuItem = {
-        New WinlucyMenuItem("Fondazione Lucia Zalbera", AddressOf OpenFondazioneZalbera, Nothing),
+        New WinlucyMenuItem("Fondazione Lucia Zalbera", AddressOf OpenFondazioneGuderzo, Nothing),
         New WinlucyMenuItem("Marsilio Editori", AddressOf OpenMarsilioEditori, Nothing),
         New WinlucyMenuItem("Lega del Filo d'Oro", AddressOf OpenLegaFilo, Nothing),
         New WinlucyMenuItem("La Stampa", AddressOf OpenLaStampa, Nothing),

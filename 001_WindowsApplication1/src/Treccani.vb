@@ -700,8 +700,8 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
             sel.ShowDialog()
 
             If sel.escape = False Then
-                iIndiceTorrente = sel.iResult()
-                sComando = sel.sResult()
+                iIndiceTorrente = sel.iResult
+                sComando = sel.sResult
 
                 ' Every command other than the legend and the two information texts falls through
                 ' to word search, so search is the default.
@@ -785,8 +785,8 @@ listenSelString:
                             SelezionaStringa.ShowDialog()
 
                             If SelezionaStringa.escape = False Then
-                                iIndexParola = SelezionaStringa.iResult()
-                                sWord = SelezionaStringa.sResult()
+                                iIndexParola = SelezionaStringa.iResult
+                                sWord = SelezionaStringa.sResult
 
                                 Dim sSignificato As String
                                 ' Relies on SelezionaStringa.stringhe matching

@@ -207,7 +207,7 @@ Public Class WebBibliotecaDonSoltenix
                     Dim sh As New SelezionaStringaInLista()
                     sh.sLabel = Common.gsMsg_SelezionaSpazio
                     iCounter = 0
-                    For Each Str In Common.Elenco_Menu_VisualizzaTesto
+                    For Each Str As String In Common.Elenco_Menu_VisualizzaTesto
                         If Str <> Common.gsMenu_StampaInNero Then
                             ReDim Preserve sh.stringhe(iCounter)
                             sh.stringhe(iCounter) = Common.Elenco_Menu_VisualizzaTesto(iCounter)
@@ -228,7 +228,7 @@ Public Class WebBibliotecaDonSoltenix
                         Case Common.gsMenu_Vai
                             shVisualizzaTesto.sLabel = Common.gsMsg_SelezionaSpazio
                             iCounter = 0
-                            For Each Str In Common.Elenco_Menu_VisualizzaTesto_Vai
+                            For Each Str As String In Common.Elenco_Menu_VisualizzaTesto_Vai
                                 ReDim Preserve shVisualizzaTesto.stringhe(iCounter)
                                 shVisualizzaTesto.stringhe(iCounter) = Common.Elenco_Menu_VisualizzaTesto_Vai(iCounter)
                                 iCounter = iCounter + 1
@@ -269,7 +269,7 @@ Public Class WebBibliotecaDonSoltenix
                         Case Common.gsMenu_Leggi
                             shVisualizzaTesto.sLabel = Common.gsMsg_SelezionaSpazio
                             iCounter = 0
-                            For Each Str In Common.Elenco_Menu_VisualizzaTesto_Leggi
+                            For Each Str As String In Common.Elenco_Menu_VisualizzaTesto_Leggi
                                 ReDim Preserve shVisualizzaTesto.stringhe(iCounter)
                                 shVisualizzaTesto.stringhe(iCounter) = Common.Elenco_Menu_VisualizzaTesto_Leggi(iCounter)
                                 iCounter = iCounter + 1

@@ -298,7 +298,7 @@ AvviaRadio:
                 Dim dsRadio As New DataSet
                 dsRadio.DataSetName = "stationlist"
                 Dim fs As New IO.FileStream(sNomeFileXML, IO.FileMode.Open)
-                Dim xr As New Xml.XmlTextReader(fs)
+                Dim xr As New System.Xml.XmlTextReader(fs)
                 ' With no resolver, DTDs and external entities referenced by the downloaded file
                 ' are not fetched.
                 xr.XmlResolver = Nothing
@@ -396,7 +396,7 @@ AvviaRadio:
                 Dim dsRadio As New DataSet
                 dsRadio.DataSetName = "genrelist"
                 Dim fs As New IO.FileStream(sNomeFileXML, IO.FileMode.Open)
-                Dim xr As New Xml.XmlTextReader(fs)
+                Dim xr As New System.Xml.XmlTextReader(fs)
                 xr.XmlResolver = Nothing
                 dsRadio.ReadXml(xr)
                 xr.Close()

@@ -17,10 +17,20 @@ namespace TalteVan
         private string ENDPOINT_URL;
         private string SYM_SECRET;
  
+        /// <summary>
+        /// The provider chooses the endpoint and secret below. ISSUU is the TORVEVO endpoint, whose
+        /// titles are merged with its books and whose issues arrive as RTF; WEBSITE is the RENRORO
+        /// endpoint, whose issues arrive as Word documents. The callers' names for the two
+        /// publishers are the same values: FONDAZIONE_GUDERZO is ISSUU and LEGA_FILO is WEBSITE.
+        /// </summary>
         public enum PAPER_PROVIDERS 
         {
             PROVIDER_TORVEVO,
-            PROVIDER_RENRORO
+            PROVIDER_RENRORO,
+            ISSUU = PROVIDER_TORVEVO,
+            WEBSITE = PROVIDER_RENRORO,
+            FONDAZIONE_GUDERZO = ISSUU,
+            LEGA_FILO = WEBSITE
         };
 
         public TORVEVOPapersClient( PAPER_PROVIDERS provider)

@@ -205,8 +205,8 @@ Public Class WinlucyTextbox : Inherits TextBox
     End Sub
 
     Private Sub wTextBox_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.GotFocus
-        GUI.Common.CurrentMe = Me
-        GUI.Common.CurrentControlTB = Me
+        Global.WindowsApplication1.Common.CurrentMe = Me
+        Global.WindowsApplication1.Common.CurrentControlTB = Me
         ' On focus, the label, the text and the control type are announced together.
         yesSpeechNext = GetTextString(True)
         AddTimer()

@@ -1,5 +1,6 @@
+Namespace Winlucy.Dialogs
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class WebIlMeteo
+Partial Class Meteo
     Inherits Winlucy.GUI.WinlucyForm
 
     'Form overrides dispose to clean up the component list.
@@ -60,3 +61,4 @@ Partial Class WebIlMeteo
     End Sub
     Friend WithEvents WebText As System.Windows.Forms.RichTextBox
 End Class
+End Namespace

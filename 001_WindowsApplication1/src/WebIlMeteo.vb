@@ -1,8 +1,9 @@
+Namespace Winlucy.Dialogs
 ''' <summary>
 ''' Forecast window. It prompts for the forecast type and a town, shows the text, and reads it by
 ''' speech and braille.
 ''' </summary>
-Public Class WebIlMeteo
+Public Class Meteo
     Inherits Winlucy.GUI.WinlucyForm
 
 #Region " Dichiarazioni "
@@ -1676,3 +1677,4 @@ tornaDaCapo:
     End Function
 
 End Class
+End Namespace

@@ -25,14 +25,7 @@ namespace TalteVan.Newspapers
         {
             List<Model.Article> articles = new List<Model.Article>();
 
-            foreach (var file in Directory.GetFiles(editionPath, "*.xml", SearchOption.AllDirectories).OrderBy(f => f, StringComparer.OrdinalIgnoreCase))
-            {
-                Model.Article article = processArticle(file, editionPath);
-                if (article != null)
-                {
-                    articles.Add(article);
-                }
-            }
+            readFolder(editionPath, SEZIONE_PREDEFINITA, articles);
 
             // OrderBy is stable, so articles of one page keep their file-name order.
             articles = articles.OrderBy(a => a.Page).ToList();
@@ -54,7 +47,27 @@ namespace TalteVan.Newspapers
             return result;
         }
 
-        private static Model.Article processArticle(string filePath, string editionPath)
+        /// <summary>
+        /// The files of a folder first, then those of its subfolders, each subfolder's name being
+        /// the section of the files in it that name none.
+        /// </summary>
+        private static void readFolder(string folder, string folderSection, List<Model.Article> articles)
+        {
+            foreach (var file in Directory.GetFiles(folder, "*.xml").OrderBy(f => f, StringComparer.OrdinalIgnoreCase))
+            {
+                Model.Article article = processArticle(file, folderSection);
+                if (article != null)
+                {
+                    articles.Add(article);
+                }
+            }
+            foreach (var subfolder in Directory.GetDirectories(folder).OrderBy(f => f, StringComparer.OrdinalIgnoreCase))
+            {
+                readFolder(subfolder, Path.GetFileName(subfolder), articles);
+            }
+        }
+
+        private static Model.Article processArticle(string filePath, string folderSection)
         {
             XDocument doc;
             try
@@ -84,10 +97,7 @@ namespace TalteVan.Newspapers
             string section = pubdata?.Attribute("position.section")?.Value?.Trim();
             if (string.IsNullOrEmpty(section))
             {
-                string folder = Path.GetDirectoryName(Path.GetFullPath(filePath));
-                section = string.Equals(folder.TrimEnd(Path.DirectorySeparatorChar), Path.GetFullPath(editionPath).TrimEnd(Path.DirectorySeparatorChar), StringComparison.OrdinalIgnoreCase)
-                    ? SEZIONE_PREDEFINITA
-                    : Path.GetFileName(folder);
+                section = folderSection;
             }
             article.Section = section;
 

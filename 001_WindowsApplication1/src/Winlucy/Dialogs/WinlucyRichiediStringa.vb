@@ -55,7 +55,7 @@ Public Class WinlucyRichiediStringa
     ''' <summary>
     ''' Il testo confermato con Invio. Prima della conferma, e dopo Esc, vale il testo iniziale.
     ''' </summary>
-    Public Value As String = ""
+    Public Property Value As String = ""
     ''' <summary>
     ''' Lunghezza minima del testo; 0 vuol dire nessun minimo.
     ''' </summary>

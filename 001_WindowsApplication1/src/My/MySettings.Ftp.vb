@@ -1,0 +1,23 @@
+Namespace My
+
+    Partial Friend NotInheritable Class MySettings
+
+        ''' <summary>
+        ''' Indirizzo del server FTP dei giornali (Gazzettino, Messaggero, Mattino, Corriere
+        ''' Adriatico): un host, con ":porta" facoltativo (es. "127.0.0.1:2121"). Il modulo Ftp lo
+        ''' usa al posto dell'indirizzo fisso che le schermate dei giornali scrivono nei loro URL,
+        ''' che è anche il valore predefinito. Si imposta in WinLucy.exe.config, sezione
+        ''' applicationSettings/WindowsApplication1.My.MySettings.
+        ''' </summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("203.0.113.10")>
+        Public ReadOnly Property ServerFtpGiornali() As String
+            Get
+                Return CType(Me("ServerFtpGiornali"), String)
+            End Get
+        End Property
+
+    End Class
+
+End Namespace

@@ -20,7 +20,7 @@ Module DocManager
       ' thread.
       doc.ActiveWindow.Selection.Copy()
       text_object = Clipboard.GetDataObject()
-      sText = text_object.GetData(DataFormats.Text).ToString()
+      sText = text_object.GetData(DataFormats.UnicodeText).ToString()
       doc.Close()
       app.Application.Quit(SaveChanges:=missing, OriginalFormat:=missing, RouteDocument:=missing)
       Return True

@@ -16,13 +16,14 @@ Public Module Ftp
     Private Const ATTESA_RISPOSTA_FTP As Integer = 20000
 
     ''' <summary>
-    ''' True se il file dell'URL esiste sul server (SIZE risponde). Un 550 vuol dire file assente;
-    ''' se il server non conosce SIZE, si cerca il nome nell'elenco della cartella.
+    ''' True se il file dell'URL esiste sul server (MDTM ne dà la data: SIZE no, perché Mono lo
+    ''' manda senza passare al modo binario). Un 550 vuol dire file assente; se il server non conosce
+    ''' MDTM, si cerca il nome nell'elenco della cartella.
     ''' </summary>
     Public Function CheckIfFtpFileExists(ByVal sUrl As String, ByVal sUtente As String, ByVal sPassword As String) As Boolean
         Dim risposta As FtpWebResponse = Nothing
         Try
-            Dim richiesta As FtpWebRequest = CreaRichiestaFtp(sUrl, sUtente, sPassword, WebRequestMethods.Ftp.GetFileSize)
+            Dim richiesta As FtpWebRequest = CreaRichiestaFtp(sUrl, sUtente, sPassword, WebRequestMethods.Ftp.GetDateTimestamp)
             risposta = CType(richiesta.GetResponse(), FtpWebResponse)
             Return True
         Catch ex As WebException
@@ -30,7 +31,7 @@ Public Module Ftp
             If rispostaErrore IsNot Nothing Then
                 Dim stato As FtpStatusCode = rispostaErrore.StatusCode
                 rispostaErrore.Close()
-                If stato = FtpStatusCode.CommandNotImplemented Or stato = FtpStatusCode.CommandSyntaxError Then
+                If stato = FtpStatusCode.CommandNotImplemented Or stato = FtpStatusCode.CommandSyntaxError Or stato = FtpStatusCode.ArgumentSyntaxError Then
                     Dim uriFile As New Uri(sUrl)
                     Dim sCartella As String = uriFile.GetLeftPart(UriPartial.Authority) & uriFile.AbsolutePath.Substring(0, uriFile.AbsolutePath.LastIndexOf("/") + 1)
                     Return CheckIfFtpFileExists_List(sCartella, Path.GetFileName(uriFile.AbsolutePath), sUtente, sPassword)
@@ -79,7 +80,8 @@ Public Module Ftp
     ''' <summary>
     ''' Scarica sUrlRemoto (o, se non è un URL completo, sServer + sUrlRemoto) nel file
     ''' sFileLocale, creandone la cartella. False se lo scaricamento non riesce: il file parziale
-    ''' resta, e lo cancella il chiamante.
+    ''' resta, e lo cancella il chiamante. Le "\" del percorso locale valgono come separatori anche
+    ''' fuori da Windows.
     ''' </summary>
     Public Function DownloadFileFtpByIpAndCredentials(ByVal sFileLocale As String, ByVal sUrlRemoto As String, ByVal sServer As String, ByVal sUtente As String, ByVal sPassword As String) As Boolean
         Dim risposta As FtpWebResponse = Nothing
@@ -90,10 +92,11 @@ Public Module Ftp
             Dim richiesta As FtpWebRequest = CreaRichiestaFtp(sUrlRemoto, sUtente, sPassword, WebRequestMethods.Ftp.DownloadFile)
             risposta = CType(richiesta.GetResponse(), FtpWebResponse)
 
-            Dim sCartella As String = Path.GetDirectoryName(sFileLocale)
+            Dim sPercorso As String = sFileLocale.Replace("\"c, Path.DirectorySeparatorChar)
+            Dim sCartella As String = Path.GetDirectoryName(sPercorso)
             If sCartella <> "" AndAlso Not Directory.Exists(sCartella) Then Directory.CreateDirectory(sCartella)
             Using flussoRemoto As Stream = risposta.GetResponseStream()
-                Using flussoLocale As New FileStream(sFileLocale, FileMode.Create, FileAccess.Write)
+                Using flussoLocale As New FileStream(sPercorso, FileMode.Create, FileAccess.Write)
                     flussoRemoto.CopyTo(flussoLocale)
                 End Using
             End Using

@@ -52,7 +52,11 @@ Namespace SpeechLib
                 letti += n
             Loop
             SyncLock Me
-                If _file Is Nothing Then Return
+                If _file Is Nothing Then
+                    ' Not open: the output is read and dropped, so that espeak-ng can end.
+                    sorgente.CopyTo(Stream.Null)
+                    Return
+                End If
                 _file.Seek(0, SeekOrigin.End)
                 If _file.Length = 0 Then _file.Write(intestazione, 0, LUNGHEZZA_INTESTAZIONE)
                 sorgente.CopyTo(_file)

@@ -234,10 +234,13 @@ Namespace SpeechLib
                     Next
                     r.Flusso.Accoda(p.StandardOutput.BaseStream)
                 Else
+                    ' Word k is due k * 60000 / wpm ms after the start. Once espeak-ng has ended
+                    ' (ALSA's null device ends it at once) the rest follow at once; a purge ends them.
                     Dim msPerParola As Double = 60000.0 / r.ParoleAlMinuto
                     For k As Integer = 0 To parole.Count - 1
                         Dim attesa As Integer = CInt(Math.Max(0, k * msPerParola - orologio.ElapsedMilliseconds))
-                        If p.WaitForExit(attesa) OrElse generazione <> _generazione Then
+                        p.WaitForExit(attesa)
+                        If generazione <> _generazione Then
                             Exit For
                         End If
                         SollevaParola(r, CLng(orologio.ElapsedMilliseconds * BYTE_PER_MS), parole(k))
@@ -245,6 +248,10 @@ Namespace SpeechLib
                 End If
                 p.WaitForExit()
             Finally
+                Try
+                    If Not p.HasExited Then p.Kill()
+                Catch ex As Exception
+                End Try
                 SyncLock _lock
                     If _processo Is p Then _processo = Nothing
                 End SyncLock

@@ -611,7 +611,7 @@ again1:
 
 		' Menu items keep the list order, so the selected index is also the index removed by
 		' DeleteRecipientsFromList.
-		For Each str As String In ListaEmailDestinatari
+		For Each str In ListaEmailDestinatari
 			ReDim Preserve menuSeleziona.stringhe(iCount)
 			menuSeleziona.stringhe(iCount) = str
 			iCount += 1

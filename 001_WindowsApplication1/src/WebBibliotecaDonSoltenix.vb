@@ -649,7 +649,7 @@ Public Class WebBibliotecaDonSoltenix
             sh1.sLabel = "Bentornato in Biblioteca, cosa vuoi fare? "
             Dim iCounter As Integer = 1
             ReDim Preserve sh1.stringhe(0)
-            For Each Str In sLibri
+            For Each Str As String In sLibri
                 ReDim Preserve sh1.stringhe(iCounter)
                 sh1.stringhe(iCounter) = Str
                 iCounter = iCounter + 1
@@ -816,7 +816,7 @@ Public Class WebBibliotecaDonSoltenix
         Dim iCounter As Integer = 1
         ReDim Preserve shc.stringhe(0)
         shc.stringhe(0) = "Cerca in tutte le categorie"
-        For Each Str In lc
+        For Each Str As KeyValuePair(Of String, String) In lc
             ReDim Preserve shc.stringhe(iCounter)
             shc.stringhe(iCounter) = Str.Value
             iCounter = iCounter + 1
@@ -863,7 +863,7 @@ Public Class WebBibliotecaDonSoltenix
                 Dim sh2 As New SelezionaStringaInLista()
                 sh2.sLabel = "Risultati trovati: " & books.Count
                 Dim iCounter2 As Integer = 0
-                For Each Str In books
+                For Each Str As Book In books
                     ReDim Preserve sh2.stringhe(iCounter2)
                     sh2.stringhe(iCounter2) = Str.title + " di: " + Str.author
                     iCounter2 = iCounter2 + 1

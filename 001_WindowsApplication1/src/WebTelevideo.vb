@@ -450,7 +450,7 @@ GestisciMenuPrincipale:
 
                                 ' SalvaDoc gets the file name and the modified flag by reference.
                                 ' On success, the title shows the saved file name.
-                                If Common.SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato) = True Then
+                                If Common.SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
                                     Me.Text = Common.gsMenu_Televideo + " - " + gsNomeFileCompleto.ToString
                                 Else
                                     Me.Text = Common.gsMenu_Televideo
@@ -475,7 +475,7 @@ GestisciMenuPrincipale:
                                 WebText.DeselectAll()
                                 WebText.SelectionStart = 0
 
-                                If Common.SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato) = True Then
+                                If Common.SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
                                     Me.Text = Common.gsMenu_Televideo + " - " + gsNomeFileCompleto.ToString
                                 Else
                                     Me.Text = Common.gsMenu_Televideo

@@ -94,6 +94,7 @@ namespace TalteVan.MeteoWeb
                 if (DateTime.TryParseExact(data, "yyyy-MM-dd", CultureInfo.InvariantCulture, DateTimeStyles.None, out d))
                 {
                     data = d.ToString("dddd d MMMM yyyy", ITALIANO);
+                    data = char.ToUpper(data[0]) + data.Substring(1);
                 }
 
                 testo.Append(data).Append(": ");

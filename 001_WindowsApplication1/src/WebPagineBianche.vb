@@ -116,7 +116,7 @@ Public Class WebPagineBianche
 
     ''' <summary>
     ''' Le schede hCard della pagina, separate da una riga vuota; senza schede, il testo del corpo
-    ''' della pagina senza script e stili, una riga per blocco.
+    ''' della pagina senza script e stili, una riga per blocco (p, div, li, tr, titoli, br).
     ''' </summary>
     Private Function EstraiRisultati(ByVal doc As HtmlDocument) As String
         Dim schede As HtmlNodeCollection = doc.DocumentNode.SelectNodes(XPathClasse("//", "vcard"))
@@ -150,8 +150,16 @@ Public Class WebPagineBianche
                 nodo.Remove()
             Next
         End If
+        ' Ogni blocco comincia su una riga nuova.
+        Dim blocchi As HtmlNodeCollection = corpo.SelectNodes(".//p|.//div|.//br|.//li|.//tr|.//h1|.//h2|.//h3|.//h4|.//h5|.//h6")
+        If blocchi IsNot Nothing Then
+            For Each nodo As HtmlNode In blocchi
+                nodo.PrependChild(doc.CreateTextNode(vbLf))
+            Next
+        End If
         For Each riga As String In HtmlEntity.DeEntitize(corpo.InnerText).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
-            If riga.Trim <> "" Then testo.AppendLine(riga.Trim)
+            riga = String.Join(" ", riga.Split({" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries))
+            If riga <> "" Then testo.AppendLine(riga)
         Next
         Return testo.ToString.Trim
     End Function

@@ -432,6 +432,10 @@ Public Class WinlucyRichiediStringa
     Private Sub TextBox1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox1.KeyUp
         If justLoaded Then Exit Sub
         Select Case e.KeyCode
+            Case Keys.Enter, Keys.Escape
+                ' The error message from Enter stays on the braille line and in the zoom until
+                ' the next key.
+                Exit Sub
             Case Keys.Left, Keys.Right, Keys.Delete
                 DiCarattereAlCursore()
             Case Keys.Home, Keys.End

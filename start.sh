@@ -1,0 +1,12 @@
+#!/bin/bash
+# Starts WinLucy under Mono, with the stand-ins of stubs/: the web server (as the HTTP proxy),
+# sound to ALSA's null device, the shutdown stand-in first on PATH, and Xvfb when there is no display.
+cd "$(dirname "$0")"
+export MONO_IOMAP=all WINLUCY_AUDIO_NULL=1 ALSA_CONFIG_PATH="/usr/share/alsa/alsa.conf:$PWD/stubs/alsa-null.conf"
+export PATH="$PWD/stubs/bin:$PATH"
+CA=$(python3 stubs/webserver/webserver.py --init) && cert-sync --quiet --user "$CA"
+python3 stubs/webserver/webserver.py --port 8899 2>>"${TMPDIR:-/tmp}/winlucy-webserver.log" &
+server=$!; trap 'kill $server' EXIT
+export http_proxy=http://127.0.0.1:8899 https_proxy=http://127.0.0.1:8899 no_proxy=localhost,127.0.0.1
+for i in $(seq 50); do (echo > /dev/tcp/127.0.0.1/8899) 2>/dev/null && break; sleep 0.1; done
+if [ -z "${DISPLAY:-}" ]; then xvfb-run -a -s "-screen 0 1280x1024x24" mono bin/WinLucy.exe "$@"; else mono bin/WinLucy.exe "$@"; fi

@@ -365,9 +365,136 @@ Partial Module Common
     End Function
 
     ''' <summary>
-    ''' Inizializza le variabili di percorso dei files e cartelle usate da Selvavio
+    ''' Inizializza i valori predefiniti e le variabili di percorso dei files e cartelle usate da
+    ''' WinLucy. Form1.InitFolder la chiama per prima, prima di LoadSettings: i LoadDefault*
+    ''' leggono i valori *_DEFAULT assegnati qui.
     ''' </summary>
     Public Sub winlucyInitialization()
+        '***************************************************************
+        '*                      Valori predefiniti                     *
+        '***************************************************************
+
+        ' Tipo di dispositivo: nessuna delle versioni con hardware dedicato (pulsanti su porta
+        ' seriale, riconoscimento vocale, suoni di accensione).
+        MAESTRO_PLUS = False
+        MAESTRO3 = False
+        PC_PRESENTAZIONE = False
+        PC_PRESENTAZIONE_MUSEO = False
+        gbPresentazioneInCorso = False
+
+        ' Nome del computer, scritto nel log all'avvio.
+        Try
+            sComputerName = Environment.MachineName
+        Catch ex As Exception
+            sComputerName = ""
+        End Try
+
+        ' Cartella dei file temporanei (allegati della posta, immagini dello scanner).
+        tempFolder = Path.GetTempPath()
+        tempFileWave = Path.Combine(tempFolder, "winlucy_tmp.wav")
+
+        ' Lingue: il nome e l'ID (LCID decimale) formano il nome della tabella dei testi in
+        ' WinLucyStrings, ad esempio "IT-1040"; l'ID in esadecimale e' la lingua delle voci SAPI.
+        IT_LANGUAGE_NAME = "IT" : IT_LANGUAGE_ID = 1040 : IT_LANGUAGE_CULTURE = "it-IT"
+        EN_LANGUAGE_NAME = "EN" : EN_LANGUAGE_ID = 1033 : EN_LANGUAGE_CULTURE = "en-US"
+        HR_LANGUAGE_NAME = "HR" : HR_LANGUAGE_ID = 1050 : HR_LANGUAGE_CULTURE = "hr-HR"
+        ES_LANGUAGE_NAME = "ES" : ES_LANGUAGE_ID = 1034 : ES_LANGUAGE_CULTURE = "es-ES"
+        FR_LANGUAGE_NAME = "FR" : FR_LANGUAGE_ID = 1036 : FR_LANGUAGE_CULTURE = "fr-FR"
+        AL_LANGUAGE_NAME = "AL" : AL_LANGUAGE_ID = 1052 : AL_LANGUAGE_CULTURE = "sq-AL"
+        DE_LANGUAGE_NAME = "DE" : DE_LANGUAGE_ID = 1031 : DE_LANGUAGE_CULTURE = "de-DE"
+        LANGUAGE_NAME_DEFAULT = IT_LANGUAGE_NAME
+        LANGUAGE_ID_DEFAULT = IT_LANGUAGE_ID
+        LANGUAGE_CULTURE_DEFAULT = IT_LANGUAGE_CULTURE
+
+        ' Attributo "Language" (LCID esadecimale, maiuscolo) delle voci SAPI di ciascuna lingua.
+        gsLanguagesIT = {"410"}
+        gsLanguagesEN = {"409", "809"}
+        gsLanguagesHR = {"41A"}
+        gsLanguagesES = {"C0A", "40A"}
+        gsLanguagesFR = {"40C"}
+        gsLanguagesAL = {"41C"}
+        gsLanguagesDE = {"407"}
+
+        ' Sintesi vocale: attiva; nessuna voce indicata, quindi initFirstAvailableSpeech sceglie
+        ' la prima della lingua. Volume SAPI 0..100, velocita' SAPI -10..10 (0 = media).
+        USE_SPEECH_DEFAULT = True
+        TIPO_SINTESI_DEFAULT = ""
+        ECHO_CARATTERE_DEFAULT = True
+        ECHO_PAROLA_DEFAULT = False
+        VOLUME_SINTESI_DEFAULT = 100
+        VELOCITA_SINTESI_DEFAULT = 0
+        USEDOTNETSPEECH = False
+        SHOW_ALL_LNG_SPEECH_VOICES = False
+        ' Riconoscimento vocale: attesa del comando in tick da un secondo del timer dell'Editor.
+        TEMPO_DI_ATTESA_COMANDO_VOCALE = 5
+
+        ' Riga braille: nessuna in uso su un computer nuovo; la ricerca all'avvio resta attiva.
+        ' Il tipo predefinito e' TouchMe, cosi' LoadDefaultBrailleSettings da' a brailleType un
+        ' valore valido (6 o 8 punti) anche per la riga trovata poi dalla ricerca.
+        PORT_TYPE_DEFAULT_COM = 0
+        PORT_TYPE_DEFAULT_USB = 1
+        USE_BRAILLE_DEFAULT = False
+        TIPORIGABRAILLE_DEFAULT = NOME_TOUCHME
+        LENRIGA_DEFAULT = 40
+        PORT_TYPE_DEFAULT = PORT_TYPE_DEFAULT_COM
+        COMMPORT_DEFAULT = 1
+        CURSORBRAILLEBLINKING_DEFAULT = True
+        BRAILLE_TYPE_DEFAULT_HIMS_LUCE = 8
+        BRAILLE_TYPE_DEFAULT_TOUCHME = 8
+        DISABLE_BRAILLE_SEARCH_AT_STARTUP_DEFAULT = False
+        WRITE_MUSIC_BRAILLE_DEFAULT = GB_WRITE_8DOTS_MUSIC_BRAILLE_DEFAULT
+        RigheBrailleCompatibili = {NOME_TOUCHME, NOME_HIMS, NOME_LUCE}
+
+        ' Colori: combinazione 0 di GetColorsFromCombination, bianco su nero.
+        COMBINAZIONE_DEFAULT = 0
+        COLORE_TESTO_DEFAULT = Color.White
+        COLORE_SFONDO_DEFAULT = Color.Black
+
+        ' Carattere: 42 e' la dimensione di LoadDefaultCharSettings. L'elenco e' in ordine
+        ' crescente (OpenCarattere ne conta la posizione) e arriva oltre 143, il massimo di
+        ' GetRightFontSize.
+        DEFAULT_CHAR_SIZE = 42
+        ElencoDimensioniCarattere = {"12", "14", "16", "18", "20", "22", "24", "26", "28", "32", "36", "40", "42", "44", "48", "54", "60", "66", "72", "80", "90", "100", "110", "120", "130", "144"}
+        gdZoomFactor = DEFAULTZOOMFACTOR
+
+        ' Altre impostazioni.
+        FULL_SCREEN_DEFAULT = True
+        BLOCK_WINDOWS_DEFAULT = False
+        BLOCKWINDOWSKEYS_DEFAULT = False
+        MODALITAPOSTAELETTRONICASEMPLIFICATA_DEFAULT = False
+        DEFAULT_LISTEN_TIME = -1                    ' -1 = ascolto senza limite di tempo
+        DEFAULT_START_AUTO_READ_AFTER_SCAN = GBAUTOREADMODE_DEFAULT
+
+        ' Stampa in braille: i tipi confrontati da StampaTestoInBraille e dall'Editor.
+        TipiStampantiBrailleGestite = {"ViewPlus", "Enabling technologies", "Nippon Lanvono Gemini Super", "Harpo Mountbatten", "Braillo", "Index", "Generic"}
+        bGeminiSuperInkDoubleSize = False
+
+        ' Editor: formati di "Salva con nome" (SalvaFileConNomeDaRTBox) e numero di segnalibri.
+        FormatiFileSalvataggioEditor = {".txt", ".rtf", ".bra"}
+        NUMERO_SEGNALIBRI = 10
+
+        ' Meteo: le due ricerche di WebIlMeteo.RichiestaPaeseELocalita.
+        PaesiPerMeteo = {"Dettaglio prossime ore", "Meteo della settimana"}
+
+        ' ObveZa: i file della cartella CARTELLA_OBVEZA (vedi NOME_FILE_DB_OBVEZA e NOME_FILE_DAT_*
+        ' sotto) e i rispettivi .gz da scaricare, che ObveZaUnzip decomprime.
+        ElencoObveZaFile = {"Obveza.mdb", "Salu.dat", "Rice.dat", "Dizio1.dat", "Eco.dat"}
+        ElencoObveZaFileTarGz = {"Obveza.mdb.gz", "Salu.dat.gz", "Rice.dat.gz", "Dizio1.dat.gz", "Eco.dat.gz"}
+
+        ' Agenda: gli appuntamenti li carica InitOrganizer da NOMEFILE_APPUNTAMENTI.
+        AgendaAppuntamenti = New Agenda
+
+        ' Utente: vuoti finche' non vengono letti, dopo i percorsi, in fondo a questa routine.
+        gsNomeUtente = ""
+        gsCognomeUtente = ""
+
+        ' FineReader: FRE_DLL_FOLDER, FRE_RUNTIME_LICENSE_FOLDER/NUMBER, OPEN_LICENSE_FILE_NAME,
+        ' SDK(_11)_LICENSE_FILE_NAME, FRE(_11)_DEVELOP_LICENSE_NUMBER e COMMON_APP_DATA_FOLDER
+        ' restano Nothing: senza cartelle e licenze l'OCR non viene caricato.
+
+        '***************************************************************
+        '*                      Percorsi                               *
+        '***************************************************************
         Dim SelvaVioFolder As String = Application.StartupPath & "\Selvavio"
         ' A Selvavio folder next to the executable takes precedence. Otherwise the folder under My
         ' Documents is used and created. Only this root folder is created here, not the subfolders
@@ -510,6 +637,21 @@ Partial Module Common
 
         NOMEFILE_NVDA_SETTINGS = CARTELLA_IMPOSTAZIONI & "\nvda.wlc"
         NOMEFILE_LANGUAGE_SETTINGS = CARTELLA_IMPOSTAZIONI & "\language.wlc"
+
+        ' Nome e cognome dell'utente (e l'email salvata): dal file scritto da SaveNomeCognome,
+        ' altrimenti dai dati della registrazione. Senza nessuno dei due restano vuoti.
+        Try
+            If Not LoadNomeCognomeEmail(gsNomeUtente, gsCognomeUtente, gsEmail, NOMEFILE_NOME_UTENTE) OrElse gsNomeUtente = "" Then
+                Dim datiRegistrazione As New WinlucyRegistrazione.UserData
+                If datiRegistrazione.LoadFromFile(NOMEFILE_DATI_PERSONA_RICHIEDENTE_UN_SERVIZIO_XML) Then
+                    gsNomeUtente = datiRegistrazione.sNome
+                    gsCognomeUtente = datiRegistrazione.sCognome
+                End If
+            End If
+        Catch ex As Exception
+        End Try
+        If gsNomeUtente Is Nothing Then gsNomeUtente = ""
+        If gsCognomeUtente Is Nothing Then gsCognomeUtente = ""
     End Sub
 
     ''' <summary>

@@ -1,0 +1,87 @@
+' Test helper: starts WinLucy as its users do (Form1.Main), on a thread of its own and with a
+' fresh data folder, and answers its windows as a user would: on a WinForms timer it waits for
+' a window to become active and types the next answer into it (SendKeys). An answer is a SendKeys
+' string, or "@text" to pick the list entry that starts with text and press Enter.
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class Utente
+    ''' <summary>The program's data folder, under the scratch HOME that tests/run sets.</summary>
+    Public ReadOnly Dati As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Selvavio")
+    Public ReadOnly Finestre As New List(Of String)
+    Public Errore As Exception
+    Private ReadOnly risposte As New Queue(Of String)
+    Private WithEvents orologio As System.Windows.Forms.Timer
+    Private ultimo As Form
+    Private attesa As Integer
+
+    Public Sub New(registrato As Boolean)
+        If Directory.Exists(Dati) Then Directory.Delete(Dati, True)
+        Directory.CreateDirectory(Path.Combine(Dati, "Impostazioni"))
+        Environment.SetEnvironmentVariable("WINLUCY_SPEECH_LOG", Path.Combine(Dati, "parlato.txt"))
+        If registrato Then
+            File.WriteAllText(Path.Combine(Dati, "Impostazioni", "datiUtente.xml"),
+                "<Datiutente><Nome>Anna</Nome><Cognome>Rossi</Cognome><IndirizzoResidenza>Via Roma 1</IndirizzoResidenza>" &
+                "<CapResidenza>00100</CapResidenza><ComuneResidenza>Roma</ComuneResidenza><ProvinciaResidenza>RM</ProvinciaResidenza>" &
+                "<Codicefiscale>RSSNNA80A41H501X</Codicefiscale><Telefono>0612345678</Telefono><EmailServiziWL>anna@example.org</EmailServiziWL>" &
+                "<Tipodisabilita>Cecità</Tipodisabilita><Sent>1</Sent></Datiutente>")
+        End If
+    End Sub
+
+    ''' <summary>What WinLucy has spoken so far, one string a line.</summary>
+    Public Function Parlato() As String
+        Dim f = Path.Combine(Dati, "parlato.txt")
+        Return If(File.Exists(f), File.ReadAllText(f), "")
+    End Function
+
+    ''' <summary>Runs WinLucy until it ends, answering each newly active window with the next answer.</summary>
+    Public Sub Usa(ParamArray answers As String())
+        For Each a In answers : risposte.Enqueue(a) : Next
+        Dim t As New Thread(Sub()
+                                Try
+                                    orologio = New System.Windows.Forms.Timer With {.Interval = 250}
+                                    orologio.Start()
+                                    WindowsApplication1.Form1.Main()
+                                Catch ex As Exception
+                                    Errore = ex
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        If Not t.Join(TimeSpan.FromSeconds(90)) Then
+            t.Abort()
+            Throw New TimeoutException("WinLucy still running; answered: " & String.Join(" | ", Finestre))
+        End If
+        If Errore IsNot Nothing Then Throw Errore
+        Assert.True(risposte.Count = 0, "WinLucy ended before these answers: " & String.Join(" | ", risposte))
+    End Sub
+
+    Private Sub Tick(sender As Object, e As EventArgs) Handles orologio.Tick
+        Dim f As Form = Form.ActiveForm
+        If f Is Nothing OrElse Not f.Visible OrElse risposte.Count = 0 Then Return
+        If f IsNot ultimo Then
+            ultimo = f
+            attesa = 0
+            Return
+        End If
+        attesa += 1
+        If attesa < 3 Then Return
+        Dim risposta = risposte.Dequeue()
+        Finestre.Add(f.GetType().Name & ": " & risposta)
+        ultimo = Nothing
+        If risposta.StartsWith("@") Then
+            Dim lista = TryCast(f.ActiveControl, ListBox)
+            Dim i = If(lista Is Nothing, -1, lista.Items.Cast(Of Object).ToList().FindIndex(Function(x) x.ToString().StartsWith(risposta.Substring(1))))
+            If i < 0 Then
+                Errore = New InvalidOperationException(risposta & " is no entry of " & f.GetType().Name)
+                risposte.Clear()
+                Application.Exit()
+                Return
+            End If
+            lista.SelectedIndex = i
+            risposta = "{ENTER}"
+        End If
+        SendKeys.SendWait(risposta)
+    End Sub
+End Class

@@ -1,7 +1,7 @@
 ' Test helper: starts WinLucy as its users do (Form1.Main), on a thread of its own and with a
 ' fresh data folder, and answers its windows as a user would: on a WinForms timer it waits for
-' a window to become active and types the next answer into it (SendKeys). An answer is a SendKeys
-' string, or "@text" to pick the list entry that starts with text and press Enter.
+' a window to become active and types the next answer into it (xdotool). An answer is text with
+' {KEY} for named keys, or "@text" to pick the list entry that starts with text and press Enter.
 Imports System.Threading
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -82,6 +82,18 @@ Public Class Utente
             lista.SelectedIndex = i
             risposta = "{ENTER}"
         End If
-        SendKeys.SendWait(risposta)
+        Digita(risposta)
+    End Sub
+
+    ''' <summary>Types on the keyboard (X events through xdotool): text, and {KEY} for a named key.</summary>
+    Public Shared Sub Digita(testo As String)
+        Dim tasti As New Dictionary(Of String, String) From {{"ENTER", "Return"}, {"ESC", "Escape"}, {"DOWN", "Down"}, {"UP", "Up"}, {"TAB", "Tab"}, {"BS", "BackSpace"}}
+        For Each parte In Text.RegularExpressions.Regex.Split(testo, "(\{[A-Z]+\})").Where(Function(p) p <> "")
+            Dim info As New ProcessStartInfo("xdotool") With {.UseShellExecute = False}
+            info.Arguments = If(parte.StartsWith("{"), "key " & tasti(parte.Trim("{"c, "}"c)), "type --delay 30 -- """ & parte & """")
+            Using p = Process.Start(info)
+                p.WaitForExit()
+            End Using
+        Next
     End Sub
 End Class

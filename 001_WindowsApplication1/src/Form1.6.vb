@@ -589,11 +589,12 @@ Partial Public Class Form1
             ' Any exception from the selected entry's Open delegate is dropped here, so a failing
             ' setting closes with no message to the user.
             Try
-                ' EnterSettings always indexes menuImpostazioni, even when OpenSettings filled the
-                ' list from menuImpostazioni1 in Braille mode. A row's position in
-                ' menuImpostazioni1 therefore runs the menuImpostazioni entry at the same
-                ' position, so both arrays must keep matching order.
-                menuImpostazioni(Me.ListBox2.SelectedIndex).Open.Invoke()
+                ' The row runs the entry of the menu OpenSettings filled the list from.
+                If Common.useBraille Then
+                    menuImpostazioni1(Me.ListBox2.SelectedIndex).Open.Invoke()
+                Else
+                    menuImpostazioni(Me.ListBox2.SelectedIndex).Open.Invoke()
+                End If
             Catch ex As Exception
             End Try
         End If

@@ -9,4 +9,9 @@ python3 stubs/webserver/webserver.py --port 8899 2>>"${TMPDIR:-/tmp}/winlucy-web
 server=$!; trap 'kill $server' EXIT
 export http_proxy=http://127.0.0.1:8899 https_proxy=http://127.0.0.1:8899 no_proxy=localhost,127.0.0.1
 for i in $(seq 50); do (echo > /dev/tcp/127.0.0.1/8899) 2>/dev/null && break; sleep 0.1; done
-if [ -z "${DISPLAY:-}" ]; then xvfb-run -a -s "-screen 0 1280x1024x24" mono bin/WinLucy.exe "$@"; else mono bin/WinLucy.exe "$@"; fi
+# with no display: Xvfb and a window manager (openbox), which gives the windows focus and full screen
+if [ -z "${DISPLAY:-}" ]; then
+  xvfb-run -a -s "-screen 0 1280x1024x24" sh -c 'openbox & exec mono bin/WinLucy.exe "$@"' sh "$@"
+else
+  mono bin/WinLucy.exe "$@"
+fi

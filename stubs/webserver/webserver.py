@@ -324,6 +324,15 @@ def static_file(req):
         return Response(f.read(), 200, ctype)
 
 
+# Handlers of further hosts live in sites/<name>.py, one file a site or area; they use route,
+# text, Response and the helpers above.
+SITES_DIR = os.path.join(HERE, "sites")
+for _name in sorted(os.listdir(SITES_DIR)) if os.path.isdir(SITES_DIR) else []:
+    if _name.endswith(".py"):
+        with open(os.path.join(SITES_DIR, _name), encoding="utf-8") as _f:
+            exec(compile(_f.read(), os.path.join(SITES_DIR, _name), "exec"), globals())
+
+
 def main():
     global STATE_DIR, DATA_DIR
     default_state = os.environ.get("WINLUCY_WEBSERVER_STATE") or os.path.join(

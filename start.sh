@@ -2,7 +2,7 @@
 # Starts WinLucy under Mono, with the stand-ins of stubs/: the web server (as the HTTP proxy),
 # sound to ALSA's null device, the shutdown stand-in first on PATH, and Xvfb when there is no display.
 cd "$(dirname "$0")"
-export MONO_IOMAP=all WINLUCY_AUDIO_NULL=1 ALSA_CONFIG_PATH="/usr/share/alsa/alsa.conf:$PWD/stubs/alsa-null.conf"
+export MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit WINLUCY_AUDIO_NULL=1 ALSA_CONFIG_PATH="/usr/share/alsa/alsa.conf:$PWD/stubs/alsa-null.conf"
 export PATH="$PWD/stubs/bin:$PATH"
 CA=$(python3 stubs/webserver/webserver.py --init) && cert-sync --quiet --user "$CA"
 python3 stubs/webserver/webserver.py --port 8899 2>>"${TMPDIR:-/tmp}/winlucy-webserver.log" &

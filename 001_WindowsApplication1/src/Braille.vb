@@ -815,7 +815,8 @@ Module Braille
                 End If
                 Common.Log("Check TouchMe on port " & porta)
                 If porta.Length > 3 Then
-                    Dim numPorta As Integer = CInt(porta.Substring(3))
+                    ' The port's trailing number: "COM3" gives 3, "/dev/ttyS0" gives 0.
+                    Dim numPorta As Integer = CInt(System.Text.RegularExpressions.Regex.Match(porta, "\d+$").Value)
                     If BrailleOpen(Common.portType, numPorta) Then
                         GetBrailleDisplayInfo(numCelle, numTasti)
                         Common.useBraille = True

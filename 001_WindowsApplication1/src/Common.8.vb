@@ -467,6 +467,9 @@ Partial Module Common
 
         ' Stampa in braille: i tipi confrontati da StampaTestoInBraille e dall'Editor.
         TipiStampantiBrailleGestite = {"ViewPlus", "Enabling technologies", "Nippon Lanvono Gemini Super", "Harpo Mountbatten", "Braillo", "Index", "Generic"}
+        ' Nessuna stampante scelta: SaveBraillePrintSettings scrive "" (non Nothing).
+        gsTipoStampanteBraille = ""
+        gsNomeStampanteBraille = ""
         bGeminiSuperInkDoubleSize = False
 
         ' Editor: formati di "Salva con nome" (SalvaFileConNomeDaRTBox) e numero di segnalibri.

@@ -417,8 +417,9 @@ Public Class EMail
                     End If
                 End If
                 ' The path is recorded as unread for every message that reaches this point,
-                ' whether or not it was saved in this pass.
-                AggiungiMessaggioNonLettoAElenco(sFilePath)
+                ' whether or not it was saved in this pass, in the full form the folder listing
+                ' gives back (GetFullPath turns the "\" of the built path into the system's own).
+                AggiungiMessaggioNonLettoAElenco(IO.Path.GetFullPath(sFilePath))
                 ' Pauses 100 ms per message, so 50 messages add about 5 seconds to the download.
                 Threading.Thread.Sleep(100)
 

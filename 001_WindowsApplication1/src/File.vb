@@ -782,13 +782,15 @@ saltaControlloPDF:
 
 
     ''' <summary>
-    ''' Takes the part after the last backslash and cuts it at its first dot. For example,
-    ''' "C:\Doc\nota.txt" gives "nota" and "C:\Doc\a.b.txt" gives "a".
+    ''' Takes the part after the last backslash (or slash, the separator of the paths the system
+    ''' gives back on Linux) and cuts it at its first dot. For example, "C:\Doc\nota.txt" gives
+    ''' "nota" and "C:\Doc\a.b.txt" gives "a".
     ''' </summary>
     Public Function GetFileName(s As String) As String 'ritorna il nome del file senza estensione e senza cartella
         If s = "" Then
             Return ""
         End If
+        s = s.Replace("/", "\")
         Dim pos As Integer = 1
         Dim pos2 As Integer = InStr(pos, s, "\", CompareMethod.Text)
         Do While (pos2 <> 0)

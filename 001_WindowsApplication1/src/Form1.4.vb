@@ -445,8 +445,8 @@ Partial Public Class Form1
     Private Function EditDatiAccountWinlucy(ByRef acc As EMAIL_ACCOUNT) As Boolean
         Dim RetValue As Boolean
         Dim mail As String, pwd As String, nome As String
-        Dim SMTP_HOSTNAME As String = "smtp.mailservice.example", SMTP_PORT As Integer = 25, abilitaSSLSMTP As Boolean = False
-        Dim POP3_HOSTNAME As String = "pop3.mailservice.example", POP3_PORT As Integer = 110, AbilitaSSLPOP3 As Boolean = False
+        Dim SMTP_HOSTNAME As String = My.Settings.ServerSmtpWinLucy, SMTP_PORT As Integer = My.Settings.PortaSmtpWinLucy, abilitaSSLSMTP As Boolean = False
+        Dim POP3_HOSTNAME As String = My.Settings.ServerPop3WinLucy, POP3_PORT As Integer = My.Settings.PortaPop3WinLucy, AbilitaSSLPOP3 As Boolean = False
         Dim msg As Messaggio = New Messaggio
 
         Dim dlg As New Winlucy.Dialogs.WinlucyRichiediStringa("Email: ", "", Winlucy.Dialogs.WinlucyRichiediStringa.InputType.Email)
@@ -531,9 +531,9 @@ Partial Public Class Form1
             myaccount.UserName = "requests@mailservice.example"
             myaccount.Password = "<SMTP_PASSWORD>"
             myaccount.NomeCompleto = "Garrovel"
-            myaccount.sServerSmtp = "smtp.mailservice.example"
+            myaccount.sServerSmtp = My.Settings.ServerSmtpWinLucy
             myaccount.bEnableSSLSmtp = False
-            myaccount.iPortaSmtp = 25
+            myaccount.iPortaSmtp = My.Settings.PortaSmtpWinLucy
             Dim mailMsg As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage
             mailMsg.IsBodyHtml = False
             mailMsg.From = New System.Net.Mail.MailAddress(myaccount.UserName)

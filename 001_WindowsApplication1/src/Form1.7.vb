@@ -227,6 +227,8 @@ again1:
 		Dim sourceFile As String
 		Dim targetFile As String
 		targetFile = startupFolder & "\WinLucy.lnk"
+		' Linux has no Startup folder: the desktop's autostart entry (~/.config/autostart) stands for the shortcut.
+		If startupFolder = "" Then targetFile = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "autostart", "winlucy.desktop")
 
 		Dim menuSiNo As SiNo
 		Dim msg As Messaggio
@@ -249,7 +251,12 @@ again1:
 				' The shortcut must already exist on the common desktop. It is copied into the
 				' current user's Startup folder, overwriting any earlier copy.
 				sourceFile = commonDesktop & "\WinLucy.lnk"
-				My.Computer.FileSystem.CopyFile(sourceFile, targetFile, True)
+				If startupFolder = "" Then
+					IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(targetFile))
+					IO.File.WriteAllText(targetFile, "[Desktop Entry]" & vbLf & "Type=Application" & vbLf & "Name=WinLucy" & vbLf & "Exec=env MONO_IOMAP=all mono """ & Reflection.Assembly.GetExecutingAssembly().Location & """" & vbLf)
+				Else
+					My.Computer.FileSystem.CopyFile(sourceFile, targetFile, True)
+				End If
 				msg.sLabel = "Avvio automatico attivato"
 				msg.ShowDialog()
 			Case Else

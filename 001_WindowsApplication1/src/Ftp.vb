@@ -4,8 +4,9 @@ Imports System.Net
 ''' <summary>
 ''' Accesso FTP dei giornali (Gazzettino, Messaggero, Mattino, Corriere Adriatico, L'Adige) con
 ''' FtpWebRequest, in modo passivo e binario. Gli URL con l'host del server FTP dei giornali, come
-''' le schermate lo scrivono (il valore predefinito di My.Settings.ServerFtpGiornali), vanno
-''' all'indirizzo che quella impostazione contiene. Ogni errore è scritto nel log e dà False.
+''' le schermate lo scrivono (il valore predefinito di My.Settings.ServerFtpGiornali, e per
+''' L'Adige di ServerFtpLAdige), vanno all'indirizzo che quell'impostazione contiene. Ogni errore
+''' è scritto nel log e dà False.
 ''' </summary>
 Public Module Ftp
 
@@ -121,15 +122,19 @@ Public Module Ftp
     End Function
 
     ''' <summary>
-    ''' L'URL con l'host fisso del server dei giornali (il valore predefinito
-    ''' dell'impostazione) portato all'host e porta di My.Settings.ServerFtpGiornali; ogni altro
-    ''' URL resta com'è.
+    ''' L'URL con l'host fisso di un server dei giornali (il valore predefinito di
+    ''' My.Settings.ServerFtpGiornali o di ServerFtpLAdige) portato all'host e porta che
+    ''' quell'impostazione contiene; ogni altro URL resta com'è.
     ''' </summary>
     Private Function IndirizzoFtpGiornali(ByVal sUrl As String) As Uri
         Dim uriOriginale As New Uri(sUrl)
-        Dim sHostFisso As String = CStr(My.Settings.Properties("ServerFtpGiornali").DefaultValue)
-        Dim sServerImpostato As String = My.Settings.ServerFtpGiornali
-        If String.Compare(uriOriginale.Host, sHostFisso, True) <> 0 OrElse String.IsNullOrEmpty(sServerImpostato) Then
+        Dim sServerImpostato As String = ""
+        For Each sImpostazione As String In New String() {"ServerFtpGiornali", "ServerFtpLAdige"}
+            If String.Compare(uriOriginale.Host, CStr(My.Settings.Properties(sImpostazione).DefaultValue), True) = 0 Then
+                sServerImpostato = CStr(My.Settings(sImpostazione))
+            End If
+        Next
+        If String.IsNullOrEmpty(sServerImpostato) Then
             Return uriOriginale
         End If
 

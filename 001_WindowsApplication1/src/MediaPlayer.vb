@@ -29,8 +29,8 @@ Public Class MediaPlayer
     ''' </summary>
     Private WithEvents Player As WindowsMediaPlayer = New WindowsMediaPlayerClass
     ''' <summary>
-    ''' Full paths, filled only by the folder scan in Load. Their order matches ListaMusica, so a
-    ''' list index picks the same track here.
+    ''' Full paths, filled in Load by the folder scan or with the one given file. Their order
+    ''' matches ListaMusica, so a list index picks the same track here.
     ''' </summary>
     Dim files As System.Collections.ObjectModel.ReadOnlyCollection(Of System.String)
     Dim titles As List(Of String) = New List(Of String)()
@@ -100,6 +100,7 @@ Public Class MediaPlayer
         ' holds just its name.
         If sFileToOpen <> "" Then
             Me.ListaMusica.Items.Add(IO.Path.GetFileName(sFileToOpen))
+            files = New System.Collections.ObjectModel.ReadOnlyCollection(Of System.String)({sFileToOpen})
             nBrani += 1
         Else
             ' A missing music folder falls back to the default, which is created and saved to the

@@ -87,7 +87,7 @@ Public Class RadioPlayer
         If v > 0 Then v -= MINVOL
         Player.settings.volume = v
     End Sub
-    Private Sub Player_MediaError(ByVal pMediaObject As Object)
+    Private Sub Player_MediaError(ByVal pMediaObject As Object) Handles Player.MediaError
         Dim msgErrore As New Messaggio : With msgErrore
             .sLabel = "Errore nel Media Player. Premi Invio."
         End With

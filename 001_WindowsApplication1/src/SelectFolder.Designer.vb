@@ -61,6 +61,7 @@ Partial Class SelectFolder
         Me.Name = "SelectFolder"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "WinLucy - Seleziona cartella"
+        MyBase.InitializeComponent()
         Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -155,7 +155,7 @@ Module Tar
                     mf(cpos) = byteArray(cpos)
                 Next
                 Dim sFN As String
-                sFN = System.Text.Encoding.ASCII.GetString(mf)
+                sFN = System.Text.Encoding.UTF8.GetString(mf)
 
                 'se è il file cercato
                 If sFN.ToLower.Contains(sFileName.ToLower) Then
@@ -470,7 +470,7 @@ Module Tar
                 For cpos = 0 To 99
                     mf(cpos) = byteArray(cpos)
                 Next
-                sFN = System.Text.Encoding.ASCII.GetString(mf)
+                sFN = System.Text.Encoding.UTF8.GetString(mf)
 
                 'se ho raggiunto la cartella e ho un XML
                 If sFN.ToLower.Contains("/" + sCartella.ToLower + "/") And sFN.ToLower.Contains(".xml") Then

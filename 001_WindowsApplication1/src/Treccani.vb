@@ -1107,8 +1107,8 @@ listenSelString:
     ''' Maps the first letter of a word to a fixed index range in VocabolarioTreccani. The bounds
     ''' are positions in the list as filled from the TreccaniCRY resource in ascending order. They
     ''' stay valid only while that resource keeps the same entries in the same order. Any change to
-    ''' its content means recomputing every pair. Nothing or an empty word leaves the caller's
-    ''' bounds as they were.
+    ''' its content means recomputing every pair; bounds past the end of the list give the whole
+    ''' list. Nothing or an empty word leaves the caller's bounds as they were.
     ''' </summary>
     Private Sub GetRangeWord(ByVal sParola As String, ByRef startIndex As Integer, ByRef endIndex As Integer)
         Try
@@ -1236,6 +1236,10 @@ listenSelString:
                 End Select
 
             End If
+
+            ' A list shorter than the fixed bounds (a dictionary other than the full one) is
+            ' scanned whole.
+            If startIndex >= VocabolarioTreccani.Count Or endIndex >= VocabolarioTreccani.Count Then startIndex = 0 : endIndex = VocabolarioTreccani.Count - 1
 
             ' Moves the start back ten entries as a margin around the letter boundary, so entries
             ' just before the fixed bound are still scanned. For "b" the scan starts at 7754

@@ -178,7 +178,7 @@ Public Class WebLAdige
 
         Dim sTempSiteUrl As String = SITO_FTP_L_ADIGE + "/" & data_giornale & ".zip"
         Dim datayesterday As DateTime = DateTime.Today.AddDays(-1)
-        Dim sFileName As String = datayesterday.ToString("yyyyMMdd") & ".zip"
+        Dim sFileName As String = data_giornale & ".zip"
         If Ftp.CheckIfFtpFileExists_List("ftp://ftp.ladige.it/", sFileName, SITO_FTP_L_ADIGE_USR_ID, SITO_FTP_L_ADIGE_PWD) Then
           AddStringToArrayIfNotPresent(data_giornale, listaGiornali)
           AddStringToArrayIfNotPresent(data_giornale_visibile, listaGiornaliVisibile)

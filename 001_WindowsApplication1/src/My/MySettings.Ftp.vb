@@ -18,6 +18,20 @@ Namespace My
             End Get
         End Property
 
+        ''' <summary>
+        ''' Indirizzo del server FTP di L'Adige (host, con ":porta" facoltativo), che WebLAdige
+        ''' scrive come ftp://ftp.ladige.it, il valore predefinito: il modulo Ftp porta a questo
+        ''' indirizzo gli URL con quell'host. Si imposta in WinLucy.exe.config come l'altro.
+        ''' </summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("ftp.ladige.it")>
+        Public ReadOnly Property ServerFtpLAdige() As String
+            Get
+                Return CType(Me("ServerFtpLAdige"), String)
+            End Get
+        End Property
+
     End Class
 
 End Namespace

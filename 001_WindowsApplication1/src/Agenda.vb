@@ -319,9 +319,10 @@ SelMese:
                 quantomesi.sLabel = gsMsg_SelMese
                 n = 0
                 Dim mm As Integer
-                ' The list always starts at the current month, so index 0 is Today.Month. In
-                ' April, index 2 gives June.
-                For mm = Today.Month To 12
+                ' This year's list starts at the current month, later years at January, so in
+                ' April of this year index 2 gives June.
+                Dim meseIniziale As Integer = If(aa = Today.Year, Today.Month, 1)
+                For mm = meseIniziale To 12
                     ReDim Preserve quantomesi.stringhe(n)
                     quantomesi.stringhe(n) = GetNomeMese(mm)
                     n += 1
@@ -339,7 +340,7 @@ SelMese:
                 End If
                 Dim iii As Integer = quantomesi.iResult
                 precMese = quantomesi.iResult
-                Dim mese As Integer = iii + Today.Month
+                Dim mese As Integer = iii + meseIniziale
 
 SelGiorno:
 

@@ -175,6 +175,8 @@ Partial Module Common
         i = rtb.Find(sLocateInto, rtb.SelectionStart, RichTextBoxFinds.None)
         Do While i <> -1
             NumRep = (NumRep + 1)
+            ' Mono's Find gives the position without selecting the match, as .NET's does.
+            rtb.Select(i, sLocateInto.Length)
             rtb.SelectedText = sReplaceWith
             ' Find selects each match, so SelectedText overwrites it. The next search starts at
             ' SelectionStart, which is then past the inserted text, so a replacement containing
@@ -209,6 +211,8 @@ Partial Module Common
         ' Without a start index, Find searches the whole text and selects the first match.
         vbDb = rtb.Find(sLocateInto)
         If vbDb <> -1 Then
+            ' Mono's Find gives the position without selecting the match, as .NET's does.
+            rtb.Select(vbDb, sLocateInto.Length)
             Dim indRiga As Integer
             Dim indPrimoCar   As Integer
             Dim indUltimCar   As Integer
@@ -233,6 +237,7 @@ Partial Module Common
                 rtb.SelectionStart = 0
                 vbDb = rtb.Find(sLocateInto)
                 If vbDb <> -1 Then
+                    rtb.Select(vbDb, sLocateInto.Length)
                     Dim indRiga As Integer
                     Dim indPrimoCar   As Integer
                     Dim indUltimCar   As Integer
@@ -268,6 +273,7 @@ Partial Module Common
                 vbDb = rtb.Find(s, rtb.SelectionStart + 1, RichTextBoxFinds.None)
 
                 If vbDb <> -1 Then
+                    rtb.Select(vbDb, s.Length)
                     Dim indRiga As Integer
                     Dim indPrimoCar   As Integer
                     Dim indUltimCar   As Integer

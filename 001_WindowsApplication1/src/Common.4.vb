@@ -57,8 +57,8 @@ Partial Module Common
             End If
             Dim sta1 As New SelezionaStringaInLista()
             sta1.sLabel = gsMsg_SelMinutiSpazio
-            ReDim Preserve sta1.stringhe(60)
-            For i = mm_att To 60
+            ReDim Preserve sta1.stringhe(59)
+            For i = mm_att To 59
                 sta1.stringhe(i) = i
             Next
             sta1.ShowDialog()
@@ -384,6 +384,8 @@ Partial Module Common
             ff_binary = New BinaryReader(ff)
             gsCartellaDocumenti = ff_binary.ReadString
             gsCartellaMusica = ff_binary.ReadString
+            ' Files saved before the pictures folder was written hold only the first two.
+            If ff.Position < ff.Length Then gsCartellaImmagini = ff_binary.ReadString
 
             ff_binary.Close()
             Return True

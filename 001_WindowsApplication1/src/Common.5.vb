@@ -260,10 +260,11 @@ Partial Module Common
             Dim fs As New FileStream(nomefile, FileMode.CreateNew, FileAccess.ReadWrite)
             f = New BinaryWriter(fs)
 
-            ' Both folder paths must be set, because a Nothing string makes Write throw and the
-            ' save return False.
+            ' The three folder paths must be set, because a Nothing string makes Write throw and
+            ' the save return False.
             f.Write(gsCartellaDocumenti)
             f.Write(gsCartellaMusica)
+            f.Write(gsCartellaImmagini)
 
             f.Close()
         Catch ex As Exception

@@ -737,9 +737,9 @@ Verifica2:
 
                 msg2.Text = "Stampa da pagina:"
 
-                msg2.MinLength = 1
+                msg2.MinValue = 1
 
-                msg2.MaxLength = ginPagineTotaliStampaBraille
+                msg2.MaxValue = ginPagineTotaliStampaBraille
 
                 msg2.ShowDialog()
 
@@ -773,9 +773,9 @@ Verifica3:
 
                 ' The end page is bounded below by the chosen start page and above by the total
                 ' page count.
-                msg3.MinLength = nStampaDaPagina
+                msg3.MinValue = nStampaDaPagina
 
-                msg3.MaxLength = ginPagineTotaliStampaBraille
+                msg3.MaxValue = ginPagineTotaliStampaBraille
 
                 msg3.ShowDialog()
 

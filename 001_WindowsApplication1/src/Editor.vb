@@ -466,10 +466,13 @@ Partial Public Class Editor
             regex.Matches(sTempPreInsert)
         Dim numeroPagina As Integer = i
         ' Markers after the caret are numbered in order from i, whatever numbers they had before.
+        ' A new number with more or fewer digits moves the markers after it.
+        Dim scarto As Integer = 0
         For Each myMatch As System.Text.RegularExpressions.Match In matches
             Dim originalString As String = "-- Pagina " + numeroPagina.ToString + " --"
-            sTempPreInsert = sTempPreInsert.Remove(myMatch.Index, myMatch.Value.Length)
-            sTempPreInsert = sTempPreInsert.Insert(myMatch.Index, originalString)
+            sTempPreInsert = sTempPreInsert.Remove(myMatch.Index + scarto, myMatch.Value.Length)
+            sTempPreInsert = sTempPreInsert.Insert(myMatch.Index + scarto, originalString)
+            scarto += originalString.Length - myMatch.Value.Length
             numeroPagina += 1
         Next
 
@@ -509,10 +512,13 @@ Partial Public Class Editor
             regex.Matches(sTempPreInsert)
         ' Renumbering starts one above the highest marker before the caret.
         Dim iPageNumber As Integer = CheckPageNumber() + 1
+        ' A new number with more or fewer digits moves the markers after it.
+        Dim scarto As Integer = 0
         For Each myMatch As System.Text.RegularExpressions.Match In matches
             Dim originalString As String = "-- Pagina " + iPageNumber.ToString + " --"
-            sTempPreInsert = sTempPreInsert.Remove(myMatch.Index, myMatch.Value.Length)
-            sTempPreInsert = sTempPreInsert.Insert(myMatch.Index, originalString)
+            sTempPreInsert = sTempPreInsert.Remove(myMatch.Index + scarto, myMatch.Value.Length)
+            sTempPreInsert = sTempPreInsert.Insert(myMatch.Index + scarto, originalString)
+            scarto += originalString.Length - myMatch.Value.Length
             iPageNumber += 1
         Next
 

@@ -643,7 +643,10 @@ saltaControlloPDF:
             End Try
         ElseIf Estensione.ToLower = ".txt" Or Estensione.ToLower = ".bra" Then
             Try
+                ' Mono's SaveFile writes each line as the screen wraps it, so the text is saved unwrapped.
+                RtfTesto.WordWrap = False
                 RtfTesto.SaveFile(nomefilecompleto, RichTextBoxStreamType.PlainText)
+                RtfTesto.WordWrap = True
                 SalvaSegnalibri(nomefilecompleto, segnalibri, NOMEFILE_SEGNALIBRI)
             Catch ex As Exception
                 messaggio.sLabel = gsMsg_ErroreSpazio & ex.Message & gsMsg_PuntoSpazioPremiInvio
@@ -702,7 +705,9 @@ saltaControlloPDF:
                     Try
                         If sEstensione.ToLower = ".txt" Or sEstensione.ToLower = ".bra" Then
 
+                            RtfTesto.WordWrap = False
                             RtfTesto.SaveFile(nomefilecompleto, RichTextBoxStreamType.PlainText)
+                            RtfTesto.WordWrap = True
 
                         ElseIf sEstensione.ToLower = ".rtf" Then
 
@@ -734,7 +739,9 @@ saltaControlloPDF:
             Try
                 If sEstensione.ToLower = ".txt" Or sEstensione.ToLower = ".bra" Then
 
+                    RtfTesto.WordWrap = False
                     RtfTesto.SaveFile(nomefilecompleto, RichTextBoxStreamType.PlainText)
+                    RtfTesto.WordWrap = True
 
                 ElseIf sEstensione.ToLower = ".rtf" Then
 

@@ -227,6 +227,9 @@ Public Class FileManager
         ' The label becomes the accessible name on every change. Speech gets only the item text,
         ' while Braille and the zoom box get the label followed by the item.
         ListBox1.AccessibleName = sLabel
+        ' Mono clears a multi-selection list before selecting the next item and raises this
+        ' event in between, with nothing selected.
+        If ListBox1.SelectedItem Is Nothing Then Exit Sub
         Dim s0 As String = ListBox1.SelectedItem.ToString
 
         Dim s As String = Label1.Text & " " & s0

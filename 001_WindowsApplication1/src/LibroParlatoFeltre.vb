@@ -2999,12 +2999,12 @@ ChiediAutore:
     End Sub
 
     Public Function UploadFileUtenteAudiolibroGratuitoScaricato(ByVal nomeFile As String) As Boolean
-        FTPSettings.IP = "ftp://ftp.libroparlato.org/" : FTPSettings.UserID = "YOUR_FTP_USER" : FTPSettings.Password = "YOUR_FTP_PASSWORD"
+        FTPSettings.IP = "ftp://" & My.Settings.ServerFtpLibroParlato & "/" : FTPSettings.UserID = "YOUR_FTP_USER" : FTPSettings.Password = "YOUR_FTP_PASSWORD"
         Dim sReadStream As IO.Stream = Nothing
         Dim fs As System.IO.FileStream = Nothing
         Try
             Dim sTmpNomeFile As String = Path.GetFileName(nomeFile)
-            Dim serverUri As New System.Uri("ftp://ftp.libroparlato.org/" & sTmpNomeFile)
+            Dim serverUri As New System.Uri(FTPSettings.IP & sTmpNomeFile)
             Dim request As System.Net.FtpWebRequest = DirectCast(System.Net.FtpWebRequest.Create(serverUri), System.Net.FtpWebRequest)
             request.Method = System.Net.WebRequestMethods.Ftp.UploadFile
             request.UseBinary = True

@@ -603,6 +603,8 @@ Public Class MediaPlayer
                         mpy = Me.Location.Y
                         MediaPlayerNascosto = True
                         Me.Visible = False
+                        ' Mono leaves the owner disabled when a modal dialog is hidden.
+                        If Me.Owner IsNot Nothing Then Me.Owner.Enabled = True
 
                     Case gsMenu_Esci
                         Call StopMusic()

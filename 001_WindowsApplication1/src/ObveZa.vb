@@ -68,6 +68,10 @@ Module ObveZa
             Dim Query As String = "Provider=Microsoft.JET.OLEDB.4.0;Data Source="
             Query = Query + Common.NOME_FILE_DB_OBVEZA
 
+            ' Mono has no OleDb: its OleDbConnection throws from the constructor and again from the
+            ' finalizer of the half-made object, which ends the program. On Mono the database is
+            ' therefore not opened, and the error below is shown.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotSupportedException("OleDb is not implemented.")
             DbCon = New OleDbConnection(Query)
             DbCon.Open()
 

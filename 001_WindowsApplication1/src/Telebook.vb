@@ -463,7 +463,8 @@ Public Class Telebook
             ' Open a BZip2 archive for reading a compressed blob.
             Dim bzin As IntPtr = New IntPtr(0)
             Try
-                bzin = TelebookHeaders.BZ2_bzopen(sNomeFileInput, "rb")
+                ' The native library opens the name as given, so "\" separators become this system's.
+                bzin = TelebookHeaders.BZ2_bzopen(sNomeFileInput.Replace("\"c, IO.Path.DirectorySeparatorChar), "rb")
             Catch ex As Exception
                 Common.Log("Errore: " & vbCr & vbLf & ex.Message & vbCr & vbLf & "StackTrace: " & ex.StackTrace)
                 Return False

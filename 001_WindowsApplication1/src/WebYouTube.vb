@@ -109,6 +109,8 @@ Public Class WebYouTube
                             YoutubeNascosto = True
                             wmPlayer.Ctlcontrols.play()
                             Me.Visible = False
+                            ' Mono leaves the owner disabled when a modal dialog is hidden.
+                            If Me.Owner IsNot Nothing Then Me.Owner.Enabled = True
                         Case gsMenu_MPAbbassaVol
                             VolumeDown()
                         Case gsMenu_MPAlzaVol
@@ -233,6 +235,14 @@ Public Class WebYouTube
         End If
     End Sub
 
+
+    ''' <summary>
+    ''' Mono raises Shown inside ShowDialog before its message loop runs, where the Dispose of the
+    ''' handler below ends WinLucy; as in .NET, it is raised from the loop.
+    ''' </summary>
+    Protected Overrides Sub OnShown(e As EventArgs)
+        BeginInvoke(New MethodInvoker(Sub() MyBase.OnShown(e)))
+    End Sub
 
     Private Sub WebYouTube_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         Dim dMsg As New Messaggio

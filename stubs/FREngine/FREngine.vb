@@ -2,7 +2,8 @@
 ' Only the types and members that FineReaderOcr.vb, Editor.5.vb and Common.vb use.
 ' Recognition is handed to Debian's tesseract (tesseract-ocr, tesseract-ocr-ita), PDF pages are
 ' turned into images by poppler's pdftoppm, and image PDFs are written by tesseract's "pdf" config.
-' The scanner is a device: one "stand-in scanner" is listed, and scanning with it fails (no device).
+' The scanner is a device: one "stand-in scanner" is listed; the sheets on its glass are the image
+' files of the folder named by WINLUCY_SCANNER_IN (without it no device is connected).
 ' The engine itself is obtained through FREngine.dll's GetEngineObject, behind the licence check of
 ' Form1.InitFineReader; nothing here touches that check.
 Imports System.Diagnostics
@@ -102,9 +103,20 @@ Namespace FREngine
             End Set
         End Property
 
-        ' No scanning device is attached to the stand-in scanner.
+        ' Each scan takes the first sheet (by name) of the folder WINLUCY_SCANNER_IN off the glass and
+        ' writes its image into folder. Without that folder no device is connected; an empty folder
+        ' has no sheet to scan.
         Public Function Scan(ByVal sourceName As String, ByVal folder As String, ByVal showUI As Boolean) As StringsCollection
-            Throw New IOException("Scanner """ & sourceName & """: no device connected")
+            Dim sVetro As String = Environment.GetEnvironmentVariable("WINLUCY_SCANNER_IN")
+            If sourceName <> NOME_SCANNER OrElse String.IsNullOrEmpty(sVetro) OrElse Not Directory.Exists(sVetro) Then
+                Throw New IOException("Scanner """ & sourceName & """: no device connected")
+            End If
+            Dim fogli As String() = Directory.GetFiles(sVetro)
+            If fogli.Length = 0 Then Throw New IOException("Scanner """ & sourceName & """: no sheet to scan")
+            Array.Sort(fogli, StringComparer.Ordinal)
+            Dim sImmagine As String = Path.Combine(folder, "scan_" & Guid.NewGuid().ToString("N") & Path.GetExtension(fogli(0)))
+            IO.File.Move(fogli(0), sImmagine)
+            Return New StringsCollection({sImmagine})
         End Function
     End Class
 

@@ -13,7 +13,7 @@ The data folder (default data/ beside this program) holds:
 At start the archives are built for today's date into the served folder (--root, default a
 new temporary folder), and each account sees its home there (read only: list, MDTM, RETR).
 
-    /usr/bin/python3 stubs/ftp/ftpserver.py [--port 2121] [--bind 127.0.0.1] [--root DIR]
+    /usr/bin/python3 stubs/ftp/ftpserver.py [--port 2121] [--bind 127.0.0.1] [--root DIR] [--log FILE]
 
 Prints "ready <port>" on stdout once it listens. Python 3 standard library + pyftpdlib.
 """
@@ -22,6 +22,7 @@ import argparse
 import datetime
 import gzip
 import io
+import logging
 import os
 import re
 import shutil
@@ -98,6 +99,7 @@ def main():
     ap.add_argument("--bind", default="127.0.0.1")
     ap.add_argument("--data", default=os.path.join(HERE, "data"))
     ap.add_argument("--root", default=None, help="folder to serve from (default: a new temporary folder)")
+    ap.add_argument("--log", default=None, help="file for the log of the sessions (default: stderr)")
     args = ap.parse_args()
 
     root = args.root or tempfile.mkdtemp(prefix="winlucy-ftp-")
@@ -113,6 +115,8 @@ def main():
                 user, password, home = line.rstrip("\n").split("\t")
                 authorizer.add_user(user, password, homes[home], perm="elr")
 
+    if args.log:
+        logging.basicConfig(filename=args.log, level=logging.INFO, format="[%(asctime)s] %(message)s")
     handler = FTPHandler
     handler.authorizer = authorizer
     handler.passive_ports = None

@@ -141,61 +141,6 @@ def speedtest(req):
     return Response((line * (size // len(line) + 1))[:size])
 
 
-# www.televideo.rai.it: Televideo pages, asked as /televideo/pub/catturaSottopagine.jsp?pagina=N.
-
-GIORNI = ("lunedì", "martedì", "mercoledì", "giovedì", "venerdì", "sabato", "domenica")
-MESI = ("gennaio", "febbraio", "marzo", "aprile", "maggio", "giugno", "luglio", "agosto",
-        "settembre", "ottobre", "novembre", "dicembre")
-
-
-def _tab_rows(path):
-    """Rows of a TAB-separated data file, keyed by their first column (# lines are comments)."""
-    rows = {}
-    with open(path, encoding="utf-8") as f:
-        for line in f:
-            line = line.rstrip("\r\n")
-            if line and not line.startswith("#"):
-                cols = line.split("\t")
-                rows[cols[0]] = cols[1:]
-    return rows
-
-
-def almanac_fields(req, day):
-    """The {{fields}} of the almanac pages for day: the date, and from pub/almanacco.txt the
-    row of day's month-day (MM-DD) whose empty columns come from the row of the day of the
-    month (DD); the sun times from pub/sole.txt by month."""
-    rows = _tab_rows(req.data_path("televideo", "pub", "almanacco.txt"))
-    general = rows.get("%02d" % day.day, [])
-    special = rows.get(day.strftime("%m-%d"), [])
-    columns = ("santo", "ricorda", "accadde", "citazione")
-    fields = {}
-    for i, name in enumerate(columns):
-        own = special[i] if i < len(special) else ""
-        fields[name] = own or (general[i] if i < len(general) else "")
-    alba, tramonto = (_tab_rows(req.data_path("televideo", "pub", "sole.txt")).get("%02d" % day.month) or ["", ""])[:2]
-    yday = day.timetuple().tm_yday
-    year_days = 366 if day.year % 4 == 0 and (day.year % 100 != 0 or day.year % 400 == 0) else 365
-    fields.update(data="%s %d %s %d" % (GIORNI[day.weekday()], day.day, MESI[day.month - 1], day.year),
-                  giorno=str(yday), restano=str(year_days - yday), settimana=str(day.isocalendar()[1]),
-                  alba=alba, tramonto=tramonto)
-    return fields
-
-
-@route("www.televideo.rai.it", "/televideo/pub/catturaSottopagine.jsp")
-def televideo_page(req):
-    """Page N from data/www.televideo.rai.it/televideo/pub/pagine/N.html, its {{fields}} filled
-    in for today (the almanac pages 402, 403, 410, 412); a page with no file is 404."""
-    number = req.arg("pagina").strip()
-    path = req.data_path("televideo", "pub", "pagine", number + ".html") if number.isdigit() else ""
-    if not os.path.isfile(path):
-        return text("<html><body><p>Pagina %s non disponibile</p></body></html>" % number[:8].replace("<", ""),
-                    404, "text/html; charset=utf-8")
-    with open(path, encoding="utf-8") as f:
-        page = f.read()
-    fields = almanac_fields(req, datetime.date.today())
-    return text(re.sub(r"\{\{(\w+)\}\}", lambda m: fields.get(m.group(1), ""), page), 200, "text/html; charset=utf-8")
-
-
 # --------------------------------------------------------------------------- certificates
 
 _cert_lock = threading.Lock()

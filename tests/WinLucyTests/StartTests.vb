@@ -33,7 +33,8 @@ Public Class StartTests
     Public Sub S3_EnterOpensASubmenuAndEscGoesBack()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Strumenti", "{ESC}", "@Esci", "@Esci senza spegnere")
-        Assert.Contains("Versione di WinLucy", u.Parlato())
+        ' the submenu's first entry, then the main menu again on its entry
+        Assert.Matches("Aggiorna WinLucy\s+Strumenti 10di13", u.Parlato())
     End Sub
 
     <Fact>
@@ -52,6 +53,9 @@ Public Class StartTests
 
     <Fact>
     Public Sub Z15_SpegniAndRiavviaReachOnlyTheShutdownCommand()
+        ' never the real command: the first shutdown on PATH must be the stand-in of stubs/bin
+        Dim comando = Environment.GetEnvironmentVariable("PATH").Split(":"c).Select(Function(d) Path.Combine(d, "shutdown")).First(AddressOf File.Exists)
+        Assert.Contains("Stand-in", File.ReadAllText(comando))
         Dim u As New Utente(registrato:=True)
         Dim registro = Path.Combine(u.Dati, "shutdown.log")
         Environment.SetEnvironmentVariable("WINLUCY_SHUTDOWN_LOG", registro)

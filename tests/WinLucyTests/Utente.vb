@@ -1,7 +1,9 @@
 ' Test helper: starts WinLucy as its users do (Form1.Main), on a thread of its own and with a
 ' fresh data folder, and answers its windows as a user would: on a WinForms timer it waits for
 ' a window to become active and types the next answer into it (xdotool). An answer is text with
-' {KEY} for named keys, or "@text" to pick the list entry that starts with text and press Enter.
+' {KEY} for named keys, or "@text" to pick the list entry that starts with text and press Enter;
+' "Type>answer" gives the answer to the next window of that type.
+' The almanac greeting shown at each start is passed by itself.
 Imports System.Threading
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -12,6 +14,9 @@ Public Class Utente
     Public ReadOnly Finestre As New List(Of String)
     Public Errore As Exception
     Private ReadOnly risposte As New Queue(Of String)
+    ' Every run uses one UI thread, as the program's modules keep controls made on it.
+    Private Shared ReadOnly lavori As New System.Collections.Concurrent.BlockingCollection(Of Action)
+    Private Shared filo As Thread
     Private WithEvents orologio As System.Windows.Forms.Timer
     Private ultimo As Form
     Private attesa As Integer
@@ -37,20 +42,39 @@ Public Class Utente
 
     ''' <summary>Runs WinLucy until it ends, answering each newly active window with the next answer.</summary>
     Public Sub Usa(ParamArray answers As String())
+        UsaSchermo(AddressOf WindowsApplication1.Form1.Main, answers)
+    End Sub
+
+    ''' <summary>The same for a screen of WinLucy that no menu opens by itself: apri shows it.</summary>
+    Public Sub UsaSchermo(apri As Action, ParamArray answers As String())
         For Each a In answers : risposte.Enqueue(a) : Next
-        Dim t As New Thread(Sub()
-                                Try
-                                    orologio = New System.Windows.Forms.Timer With {.Interval = 250}
-                                    orologio.Start()
-                                    WindowsApplication1.Form1.Main()
-                                Catch ex As Exception
-                                    Errore = ex
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.Start()
-        If Not t.Join(TimeSpan.FromSeconds(90)) Then
-            t.Abort()
+        If filo Is Nothing Then
+            filo = New Thread(Sub()
+                                  For Each lavoro In lavori.GetConsumingEnumerable()
+                                      lavoro()
+                                  Next
+                              End Sub) With {.IsBackground = True}
+            filo.SetApartmentState(ApartmentState.STA)
+            filo.Start()
+        End If
+        Dim fatto As New ManualResetEventSlim()
+        lavori.Add(Sub()
+                       Try
+                           orologio = New System.Windows.Forms.Timer With {.Interval = 250}
+                           orologio.Start()
+                           apri()
+                       Catch ex As Exception
+                           Errore = ex
+                       Finally
+                           orologio.Stop()
+                           fatto.Set()
+                       End Try
+                   End Sub)
+        If Not fatto.Wait(TimeSpan.FromSeconds(90)) Then
+            ' ends this run, so that the next test gets the UI thread
+            Dim aperta = Application.OpenForms.Cast(Of Form).FirstOrDefault()
+            If aperta IsNot Nothing Then aperta.BeginInvoke(New Action(AddressOf Application.Exit))
+            fatto.Wait(TimeSpan.FromSeconds(10))
             Throw New TimeoutException("WinLucy still running; answered: " & String.Join(" | ", Finestre))
         End If
         If Errore IsNot Nothing Then Throw Errore
@@ -58,7 +82,9 @@ Public Class Utente
     End Sub
 
     Private Sub Tick(sender As Object, e As EventArgs) Handles orologio.Tick
-        Dim f As Form = Form.ActiveForm
+        ' Mono leaves ActiveForm unset (or on the dialog before) when a dialog instance is shown
+        ' again: the visible form that holds the keyboard focus is the one to answer.
+        Dim f As Form = If(Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.ContainsFocus), Form.ActiveForm)
         If f Is Nothing OrElse Not f.Visible OrElse risposte.Count = 0 Then Return
         If f IsNot ultimo Then
             ultimo = f
@@ -67,7 +93,20 @@ Public Class Utente
         End If
         attesa += 1
         If attesa < 3 Then Return
+        ' The almanac greeting at every start is passed with Enter, as its text asks.
+        Dim testo = f.Controls.Find("Testo", True).FirstOrDefault()
+        If testo IsNot Nothing AndAlso testo.Text.Contains("per andare al menu principale") AndAlso Not Finestre.Contains("almanacco") Then
+            Finestre.Add("almanacco")
+            ultimo = Nothing
+            Digita("{ENTER}")
+            Return
+        End If
+        ' "Type>answer" waits for a window of that type: while the program works on, the busy
+        ' window it leaves active gets nothing.
+        Dim perTipo = Text.RegularExpressions.Regex.Match(risposte.Peek(), "^(\w+)>(.*)$")
+        If perTipo.Success AndAlso f.GetType().Name <> perTipo.Groups(1).Value Then Return
         Dim risposta = risposte.Dequeue()
+        If perTipo.Success Then risposta = perTipo.Groups(2).Value
         Finestre.Add(f.GetType().Name & ": " & risposta)
         ultimo = Nothing
         If risposta.StartsWith("@") Then
@@ -87,7 +126,7 @@ Public Class Utente
 
     ''' <summary>Types on the keyboard (X events through xdotool): text, and {KEY} for a named key.</summary>
     Public Shared Sub Digita(testo As String)
-        Dim tasti As New Dictionary(Of String, String) From {{"ENTER", "Return"}, {"ESC", "Escape"}, {"DOWN", "Down"}, {"UP", "Up"}, {"TAB", "Tab"}, {"BS", "BackSpace"}}
+        Dim tasti As New Dictionary(Of String, String) From {{"ENTER", "Return"}, {"ESC", "Escape"}, {"DOWN", "Down"}, {"UP", "Up"}, {"TAB", "Tab"}, {"BS", "BackSpace"}, {"ALT", "Alt_L"}}
         For Each parte In Text.RegularExpressions.Regex.Split(testo, "(\{[A-Z]+\})").Where(Function(p) p <> "")
             Dim info As New ProcessStartInfo("xdotool") With {.UseShellExecute = False}
             info.Arguments = If(parte.StartsWith("{"), "key " & tasti(parte.Trim("{"c, "}"c)), "type --delay 30 -- """ & parte & """")

@@ -32,6 +32,20 @@ Namespace My
             End Get
         End Property
 
+        ''' <summary>
+        ''' Indirizzo del server FTP del Libro Parlato di Feltre (host, con ":porta" facoltativo), a
+        ''' cui LibroParlatoFeltre carica l'elenco degli audiolibri gratuiti scaricati; il valore
+        ''' predefinito è il server che il codice nomina. Si imposta in WinLucy.exe.config.
+        ''' </summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("ftp.libroparlato.org")>
+        Public ReadOnly Property ServerFtpLibroParlato() As String
+            Get
+                Return CType(Me("ServerFtpLibroParlato"), String)
+            End Get
+        End Property
+
     End Class
 
 End Namespace

@@ -261,6 +261,9 @@ Public Class WinlucyRichiediStringa
             sErrore = gsMsg_DatiInseritiNonValidi & " Massimo " & CStr(MaxLength) & " caratteri."
             Return False
         End If
+        ' Without a minimum the field is optional: the callers take an empty text as "not given"
+        ' (Rubrica's CAP, phones and e-mails, Feltre's phones); only WinLucy's mail password has rules.
+        If sTesto.Length = 0 AndAlso tipoInput <> InputType.PasswordAruba Then Return True
 
         Select Case tipoInput
             Case InputType.Numeri

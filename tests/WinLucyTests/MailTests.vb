@@ -1,0 +1,157 @@
+Imports System.Configuration
+Imports System.Net.Sockets
+
+' Posta elettronica (M1–M5) from the main menu, against the SMTP and POP3 stand-in of
+' stubs/mailserver, which each test starts on free ports of 127.0.0.1 with its own folder.
+Public Class MailTests
+    Implements IDisposable
+
+    ' The stand-in's folder: accounts.txt and one mailbox folder per address.
+    Private ReadOnly posta As String = Path.Combine(Path.GetTempPath(), "posta-" & Path.GetRandomFileName())
+    Private ReadOnly smtp As Integer = PortaLibera()
+    Private ReadOnly pop3 As Integer = PortaLibera()
+    Private ReadOnly server As Process
+    ' The answer at start: the news window (Utente passes the almanac greeting).
+    Private Shared ReadOnly Avvio As String() = {"{ESC}"}
+
+    Public Sub New()
+        Dim script = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "stubs", "mailserver", "mailserver.py"))
+        server = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" --dir ""{1}"" --smtp {2} --pop3 {3} --account anna@example.org:Segreta1! --account ""requests@mailservice.example:<SMTP_PASSWORD>""", script, posta, smtp, pop3)) With {.UseShellExecute = False})
+        For i = 1 To 100
+            Try
+                Using c As New TcpClient("127.0.0.1", pop3) : End Using
+                Exit For
+            Catch ex As SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        ' WinLucy.exe.config's settings for the WinLucy mail service, pointed at the stand-in
+        Dim impostazioni = CType(Type.GetType("WindowsApplication1.My.MySettings, WinLucy").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        impostazioni("ServerSmtpWinLucy") = "127.0.0.1"
+        impostazioni("PortaSmtpWinLucy") = smtp
+        impostazioni("ServerPop3WinLucy") = "127.0.0.1"
+        impostazioni("PortaPop3WinLucy") = pop3
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        server.Kill()
+        server.WaitForExit()
+    End Sub
+
+    Private Shared Function PortaLibera() As Integer
+        Dim l As New TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim porta = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Return porta
+    End Function
+
+    ' The messages the stand-in received for an address (raw text).
+    Private Function Ricevuti(indirizzo As String) As String()
+        Dim cartella = Path.Combine(posta, indirizzo)
+        Return If(Directory.Exists(cartella), Directory.GetFiles(cartella, "*.eml").OrderBy(Function(f) f).Select(Function(f) File.ReadAllText(f)).ToArray(), {})
+    End Function
+
+    Private Shared Function Cartella(u As Utente, nome As String) As String()
+        Dim c = Path.Combine(u.Dati, "Posta", nome)
+        Return If(Directory.Exists(c), Directory.GetFiles(c, "*.eml"), {})
+    End Function
+
+    ' A message waiting on the stand-in for an address, as it keeps received mail.
+    Private Sub InArrivo(indirizzo As String, nome As String, testo As String)
+        Directory.CreateDirectory(Path.Combine(posta, indirizzo))
+        File.WriteAllText(Path.Combine(posta, indirizzo, nome & ".eml"), testo.Replace(vbLf, vbCrLf))
+    End Sub
+
+    ' Account 1 of the user, on the stand-in, written by the program's own SaveAccountSettings.
+    Private Sub Account1(u As Utente)
+        Dim acc As New WindowsApplication1.EMAIL_ACCOUNT With {.UserName = "anna@example.org", .Password = "Segreta1!", .NomeCompleto = "Anna Rossi",
+            .sServerSmtp = "127.0.0.1", .iPortaSmtp = smtp, .sServerPop3 = "127.0.0.1", .iPortaPop3 = pop3}
+        Type.GetType("WindowsApplication1.Common, WinLucy").GetMethod("SaveAccountSettings").Invoke(Nothing, New Object() {acc, Path.Combine(u.Dati, "Impostazioni", "em1.wlc")})
+    End Sub
+
+    <Fact>
+    Public Sub M1_Account1RefusesAShortPasswordAndIsReadBackEncryptedAfterARestart()
+        Dim u As New Utente(registrato:=True)
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Configurazione accounts", "@Inserisci Account 1", "@Sì",
+              "anna@example.org{ENTER}", "corta{ENTER}", "{BS}{BS}{BS}{BS}{BS}Segreta1!{ENTER}", "127.0.0.1{ENTER}", smtp & "{ENTER}", "@No",
+              "127.0.0.1{ENTER}", pop3 & "{ENTER}", "@No", "Anna Rossi{ENTER}", "{ENTER}", "{ESC}",
+              "@Impostazioni", "@Almanacco", "@No", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Assert.Contains("Minimo 8 caratteri", u.Parlato())
+        Dim file = IO.File.ReadAllBytes(Path.Combine(u.Dati, "Impostazioni", "em1.wlc"))
+        Assert.DoesNotContain("Segreta1!", Text.Encoding.UTF8.GetString(file))
+        Assert.DoesNotContain("anna@example.org", Text.Encoding.UTF8.GetString(file))
+
+        ' after a restart (without the almanac greeting) the account's prompts show what the file
+        ' holds: Enter keeps each value
+        u.Usa("{ESC}", "@Posta elettronica", "@Configurazione accounts", "@Inserisci Account 1",
+              "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("Inserisci l'indirizzo email anna@example.org", u.Parlato())
+        Assert.Contains("Inserisci la password *********", u.Parlato())
+        Assert.Equal(file, IO.File.ReadAllBytes(Path.Combine(u.Dati, "Impostazioni", "em1.wlc")))
+    End Sub
+
+    <Fact>
+    Public Sub M1_WinLucyAccountIsRequestedByMailThenInsertedReceivesAndIsDeleted()
+        InArrivo("anna@example.org", "1", "From: Servizio WinLucy <support@mailservice.example>" & vbLf & "To: anna@example.org" & vbLf &
+                 "Subject: Benvenuta" & vbLf & "Date: Mon, 14 Dec 2026 10:00:00 +0100" & vbLf & vbLf & "Il tuo account e' attivo." & vbLf)
+        Dim u As New Utente(registrato:=True)
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Configurazione accounts", "@Richiedi account email Winlucy",
+              "Anna{ENTER}", "Rossi{ENTER}", "anna.rossi{ENTER}", "{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}anna.rossi@example.org{ENTER}", "{ENTER}", "password1{ENTER}",
+              "{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}Segreta1!{ENTER}", "{ENTER}",
+              "@Configurazione accounts", "@Inserisci Account WinLucy", "@Sì", "anna@example.org{ENTER}", "{ENTER}", "Segreta1!{ENTER}", "Anna Rossi{ENTER}", "{ENTER}",
+              "@Posta in arrivo", "{ENTER}", "{ESC}",
+              "@Configurazione accounts", "@Elimina Account WinLucy", "@Sì", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        ' the request went to the WinLucy mail service (the stand-in, by WinLucy.exe.config's setting)
+        Dim richiesta = Assert.Single(Ricevuti("support@mailservice.example"))
+        Assert.Contains("Subject: Richiesta attivazione email Winlucy", richiesta)
+        Assert.Contains("anna.rossi@example.org", richiesta)
+        Assert.Contains("Indirizzo email non valido", u.Parlato())
+        Assert.Contains("Password non valida", u.Parlato())
+        ' the WinLucy account received by POP3 from the service's fixed host, then was deleted
+        Assert.Contains("1 nuovo messaggio nell'account WinLucy", u.Parlato())
+        Assert.Contains("benvenuta.eml", Assert.Single(Cartella(u, "Ricevute")))
+        Assert.False(File.Exists(Path.Combine(u.Dati, "Impostazioni", "emwlc.wlc")))
+    End Sub
+
+    <Fact>
+    Public Sub M2_NewMessageToAContactATypedAndARecentRecipientIsSentWithItsAttachment()
+        Dim u As New Utente(registrato:=True)
+        Account1(u)
+        Directory.CreateDirectory(Path.Combine(u.Dati, "Posta"))
+        File.WriteAllLines(Path.Combine(u.Dati, "Posta", "Recipients.txt"), {"carla@example.org"})
+        Directory.CreateDirectory(Path.Combine(u.Dati, "Documenti"))
+        File.WriteAllText(Path.Combine(u.Dati, "Documenti", "lettera.txt"), "Cara Carla, ecco la lettera.")
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Nuovo messaggio",
+              "@Seleziona dalla rubrica", "@S.r.l. Unipersonale Garrovel", "@Sì",
+              "@Aggiungi manualmente", "luca{ENTER}", "{BS}{BS}{BS}{BS}luca@example.org{ENTER}", "@No",
+              "@Sì", "@carla@example.org", "@No", "@No",
+              "Prova con allegato{ENTER}", "@Sì", "@lettera.txt", "@No",
+              "Ciao a tutti.{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Assert.Contains("Indirizzo email non valido", u.Parlato())
+        ' Outbox, then Sent
+        Assert.Empty(Cartella(u, "InUscita"))
+        Assert.Contains("Subject: Prova con allegato", File.ReadAllText(Assert.Single(Cartella(u, "Inviate"))))
+        For Each destinatario In {"sviluppo@azienda.example", "luca@example.org", "carla@example.org"}
+            Dim arrivato = Assert.Single(Ricevuti(destinatario))
+            Assert.Contains("Subject: Prova con allegato", arrivato)
+            Assert.Contains("Ciao a tutti.", arrivato)
+            Assert.Contains("lettera.txt", arrivato)
+            Assert.Contains(Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Cara Carla, ecco la lettera.")), arrivato.Replace(vbCrLf, ""))
+        Next
+        Assert.Equal({"carla@example.org", "luca@example.org", "sviluppo@azienda.example"}, File.ReadAllLines(Path.Combine(u.Dati, "Posta", "Recipients.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub M2_AMessageSavedAsDraftStaysInBozzeUnsent()
+        Dim u As New Utente(registrato:=True)
+        Account1(u)
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Nuovo messaggio", "@Aggiungi manualmente", "luca@example.org{ENTER}", "@No", "@No", "@No",
+              "Da finire{ENTER}", "@No", "Prima riga{ALT}", "@Salva nelle bozze", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Dim bozza = File.ReadAllText(Assert.Single(Cartella(u, "Bozze")))
+        Assert.Contains("luca@example.org", bozza)
+        Assert.Contains("Subject: Da finire", bozza)
+        Assert.Empty(Ricevuti("luca@example.org"))
+    End Sub
+
+End Class

@@ -101,7 +101,7 @@ Module update
         Try
 
             Dim proc2 As New Process()
-            proc2.StartInfo.FileName = ParentDir + "\WinLucy.exe"
+            proc2.StartInfo.FileName = Path.Combine(ParentDir, "WinLucy.exe")
 
             proc2.Start()
 

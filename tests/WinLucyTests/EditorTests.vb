@@ -62,7 +62,7 @@ Public Class EditorTests
     Public Sub E5_ImpostaUnSegnalibroCheResta_NelFileDeiSegnalibri_ERiportaLiAllaRiapertura()
         Dim u As New Utente(registrato:=True)
         Dim diario = Path.Combine(Cartella(u, "Documenti"), "diario.txt")
-        File.WriteAllText(diario, "Primo giorno.\nSecondo giorno al mare.\nTerzo giorno.\n".Replace("\n", vbLf))
+        File.WriteAllText(diario, "Primo giorno." & vbLf & "Secondo giorno al mare." & vbLf & "Terzo giorno." & vbLf)
         u.Usa("{ESC}", "@Editor", "{ALT}", "@Documento", "@Apri documento", "@diario.txt", "{DOWN}",
               "{ALT}", "@Segnalibri", "@Imposta segnalibro", "{ENTER}",
               "{ALT}", "@Esci dall'editor", "@Esci", "@Esci senza spegnere")
@@ -106,14 +106,9 @@ Public Class EditorTests
               "{ALT}", "@Stampa in braille", "@No", "2{ENTER}", "9{ENTER}", "{BS}2{ENTER}", "@Sì", "@Embosser", "{ENTER}",
               "{ALT}", "@Esci dall'editor", "@No", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Devi inserire un numero da 2 a 2", u.Parlato())
-        ' page 2 only: 4 rows of 20 cells, lower case, capitals and numbers marked, no form feed
+        ' page 1 ends "dorme sempre sul di-"; page 2 alone went to the embosser: 4 rows of 20 cells
         Dim lavoro = AttendiStampati("Embosser", 1).Last()
-        Dim righe = Encoding.ASCII.GetString(File.ReadAllBytes(lavoro)).Split({vbCrLf}, StringSplitOptions.None)
-        Assert.Equal(5, righe.Length)
-        Assert.True(righe.Take(4).All(Function(r) r.Length = 20), String.Join("|", righe))
-        Assert.Equal("", righe(4))
-        Assert.Contains("divano", String.Concat(righe))
-        Assert.DoesNotContain("anna", String.Concat(righe))
+        Assert.Equal("vano di casa.       " & vbCrLf & String.Concat(Enumerable.Repeat(Space(20) & vbCrLf, 3)), System.IO.File.ReadAllText(lavoro))
     End Sub
 
     <Fact>

@@ -70,6 +70,17 @@ Public Class MailTests
         Type.GetType("WindowsApplication1.Common, WinLucy").GetMethod("SaveAccountSettings").Invoke(Nothing, New Object() {acc, Path.Combine(u.Dati, "Impostazioni", "em1.wlc")})
     End Sub
 
+    ' Two messages for anna@example.org on the stand-in; Carla's has an attachment.
+    Private Sub DueMessaggi()
+        InArrivo("anna@example.org", "1", "From: Mario Verdi <mario@example.org>" & vbLf & "To: anna@example.org, luca@example.org" & vbLf & "Cc: carla@example.org" & vbLf &
+                 "Subject: Cena" & vbLf & "Date: Mon, 14 Dec 2026 19:30:00 +0100" & vbLf & vbLf & "Venite a cena sabato?" & vbLf)
+        InArrivo("anna@example.org", "2", "From: Carla Bianchi <carla@example.org>" & vbLf & "To: anna@example.org" & vbLf & "Subject: Orario" & vbLf &
+                 "Date: Mon, 14 Dec 2026 20:15:00 +0100" & vbLf & "MIME-Version: 1.0" & vbLf & "Content-Type: multipart/mixed; boundary=""b1""" & vbLf & vbLf &
+                 "--b1" & vbLf & "Content-Type: text/plain; charset=utf-8" & vbLf & vbLf & "Ti mando l'orario." & vbLf &
+                 "--b1" & vbLf & "Content-Type: text/plain; name=orario.txt" & vbLf & "Content-Disposition: attachment; filename=orario.txt" & vbLf &
+                 "Content-Transfer-Encoding: base64" & vbLf & vbLf & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Lunedi 9-12")) & vbLf & "--b1--" & vbLf)
+    End Sub
+
     <Fact>
     Public Sub M1_Account1RefusesAShortPasswordAndIsReadBackEncryptedAfterARestart()
         Dim u As New Utente(registrato:=True)
@@ -127,7 +138,7 @@ Public Class MailTests
               "@Aggiungi manualmente", "luca{ENTER}", "{BS}{BS}{BS}{BS}luca@example.org{ENTER}", "@No",
               "@Sì", "@carla@example.org", "@No", "@No",
               "Prova con allegato{ENTER}", "@Sì", "@lettera.txt", "@No",
-              "Ciao a tutti.{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "Ciao a tutti.", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
         Assert.Contains("Indirizzo email non valido", u.Parlato())
         ' Outbox, then Sent
         Assert.Empty(Cartella(u, "InUscita"))
@@ -147,11 +158,32 @@ Public Class MailTests
         Dim u As New Utente(registrato:=True)
         Account1(u)
         u.Usa(Avvio.Concat({"@Posta elettronica", "@Nuovo messaggio", "@Aggiungi manualmente", "luca@example.org{ENTER}", "@No", "@No", "@No",
-              "Da finire{ENTER}", "@No", "Prima riga{ALT}", "@Salva nelle bozze", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "Da finire{ENTER}", "@No", "Prima riga", "{ALT}", "@Salva nelle bozze", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
         Dim bozza = File.ReadAllText(Assert.Single(Cartella(u, "Bozze")))
         Assert.Contains("luca@example.org", bozza)
         Assert.Contains("Subject: Da finire", bozza)
         Assert.Empty(Ricevuti("luca@example.org"))
+    End Sub
+
+    <Fact>
+    Public Sub M3_InboxReceivesTwoMessagesMarksTheUnreadSavesAnAttachmentAndAddsTheSender()
+        DueMessaggi()
+        Dim u As New Utente(registrato:=True)
+        Account1(u)
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "@, non letto""Carla",
+              "{ALT}", "@Salva allegati", "{ENTER}",
+              "{ALT}", "@Aggiungi ai contatti", "Bianchi{ENTER}", "Carla{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}",
+              "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ESC}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Assert.Contains("2 nuovi messaggi nell'account 1", u.Parlato())
+        Assert.Contains(", non letto""Mario Verdi"" <mario@example.org> Cena", u.Parlato())
+        Assert.Contains("Ti mando l'orario.", u.Parlato())
+        ' both left the server for Ricevute; the one read is no more unread
+        Assert.Empty(Ricevuti("anna@example.org"))
+        Dim ricevute = Cartella(u, "Ricevute")
+        Assert.Equal(2, ricevute.Length)
+        Assert.Equal({ricevute.Single(Function(f) f.EndsWith("cena.eml"))}, File.ReadAllLines(Path.Combine(u.Dati, "Posta", "Ricevute", "UnreadList.txt")))
+        Assert.Equal("Lunedi 9-12", File.ReadAllText(Path.Combine(u.Dati, "Documenti", "orario.txt")))
+        Assert.Contains("carla@example.org", File.ReadAllText(Path.Combine(u.Dati, "Rubrica", "Rubrica.xml"), Text.Encoding.Unicode))
     End Sub
 
 End Class

@@ -35,6 +35,13 @@ Public Class NewspaperTests
         Return "SelezionaStringaInLista>" & risposta
     End Function
 
+    ' Anna, registered, who has switched off the almanac greeting at start (Impostazioni, Almanacco).
+    Private Shared Function Lettrice() As Utente
+        Dim u As New Utente(registrato:=True)
+        File.WriteAllBytes(Path.Combine(u.Dati, "Impostazioni", "almanac.wlc"), {0})
+        Return u
+    End Function
+
     ' The date as the FTP papers list it, n days before today.
     Private Shared Function Giorno(n As Integer) As String
         Return Date.Today.AddDays(-n).ToString("d MMMM yyyy", New CultureInfo("it-IT"))
@@ -42,7 +49,7 @@ Public Class NewspaperTests
 
     <Fact>
     Public Sub I8_LaStampaReadsAnArticleOfTodaysEdition()
-        Dim u As New Utente(registrato:=True)
+        Dim u = Lettrice()
         u.Usa("{ESC}", "@Internet", "@La Stampa", Lista("@Oggi"), Lista("@Torino"), Lista("@Primo piano"), Lista("@Il Piemonte"),
               "VisualizzaTesto>{ESC}", Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()
@@ -54,7 +61,7 @@ Public Class NewspaperTests
 
     <Fact>
     Public Sub I9_IlGazzettinoReadsAnArticleOfTodaysEditionWithItsAccents()
-        Dim u As New Utente(registrato:=True)
+        Dim u = Lettrice()
         u.Usa("{ESC}", "@Internet", "@Il Gazzettino", Lista("@Oggi"), Lista("@Nazionale"), Lista("@Città"), Lista("@Treviso più verde"),
               "VisualizzaTesto>{ESC}", Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()
@@ -67,7 +74,7 @@ Public Class NewspaperTests
 
     <Fact>
     Public Sub I10_IlMessaggeroReadsAnArticleOfYesterdaysEdition()
-        Dim u As New Utente(registrato:=True)
+        Dim u = Lettrice()
         u.Usa("{ESC}", "@Internet", "@Il Messaggero", Lista("@" & Giorno(1)), Lista("@Nazionale"), Lista("@Cultura"), Lista("@Riapre"),
               "VisualizzaTesto>{ESC}", Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Riapre il teatro Argentina Il restauro è finito: si comincia con Goldoni.", u.Parlato())
@@ -75,7 +82,7 @@ Public Class NewspaperTests
 
     <Fact>
     Public Sub I11_IlMattinoWithNoEditionTodayOffersTheEarlierDays()
-        Dim u As New Utente(registrato:=True)
+        Dim u = Lettrice()
         u.Usa("{ESC}", "@Internet", "@Il Mattino", Lista("{ENTER}"), Lista("@Nazionale"), Lista("@Primo Piano"), Lista("@Il Vesuvio"),
               "VisualizzaTesto>{ESC}", Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()
@@ -85,7 +92,7 @@ Public Class NewspaperTests
 
     <Fact>
     Public Sub I12_IlCorriereAdriaticoReadsAnArticleOfTheAnconaEdition()
-        Dim u As New Utente(registrato:=True)
+        Dim u = Lettrice()
         u.Usa("{ESC}", "@Internet", "@Il Corriere Adriatico", Lista("@Oggi"), Lista("@Ancona"), Lista("@Cronaca"), Lista("@Conero"),
               "VisualizzaTesto>{ESC}", Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Conero, sentieri riaperti Dopo le frane si torna a camminare", u.Parlato())
@@ -93,7 +100,7 @@ Public Class NewspaperTests
 
     <Fact>
     Public Sub I13_LAdigeReadsAnArticleOfItsZip()
-        Dim u As New Utente(registrato:=True)
+        Dim u = Lettrice()
         ' the editions of today and yesterday are found; each of the eight days before has its error box
         Dim giorniSenza = Enumerable.Repeat("Messaggio>{ENTER}", 8)
         u.Usa({"{ESC}", "@Internet", "@L'Adige"}.Concat(giorniSenza).Concat({Lista("@Oggi"), Lista("@Sport"), Lista("@Aquila"),
@@ -105,7 +112,7 @@ Public Class NewspaperTests
 
     <Fact>
     Public Sub I14_PeriodicalsOpenTheirRtfAndDocxIssues()
-        Dim u As New Utente(registrato:=True)
+        Dim u = Lettrice()
         u.Usa("{ESC}", "@Internet", "@Fondazione Lucia Zalbera", Lista("@Notiziario della Fondazione"), Lista("@Notiziario della Fondazione Lucia Zalbera numero 1"),
               "VisualizzaTesto>{ESC}", Lista("{ESC}"), Lista("{ESC}"),
               "Form1>@Lega del Filo d'Oro", Lista("@Notiziario della Lega del Filo d'Oro numero 4"), "VisualizzaTesto>{ESC}", Lista("{ESC}"),
@@ -117,7 +124,7 @@ Public Class NewspaperTests
 
     <Fact>
     Public Sub I15_MarsilioEditoriOpensAnRtfBook()
-        Dim u As New Utente(registrato:=True)
+        Dim u = Lettrice()
         u.Usa("{ESC}", "@Internet", "@Marsilio Editori", Lista("@Venezia"), "VisualizzaTesto>{ESC}", Lista("{ESC}"),
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()

@@ -12,7 +12,7 @@ Public Class OrganizerTests
 
     <Fact>
     Public Sub O1_NuovoNominativoDopoUnCognomeVuoto_SalvatoInOrdineEPresenteAlRiavvio()
-        Dim u As New Utente(registrato:=True)
+        Dim u = NuovoUtente()
         u.Usa("{ESC}", "@Organizer", "@Rubrica", "@Nuovo nominativo", "{ENTER}", "{ENTER}",
               "Bianchi{ENTER}", "Luca{ENTER}", "Via Po 3{ENTER}", "10100{ENTER}", "Torino{ENTER}", "TO{ENTER}",
               "011223344{ENTER}", "3331234567{ENTER}", "luca@example.org{ENTER}", "{ENTER}", "Collega{ENTER}", "{ENTER}",
@@ -94,7 +94,7 @@ Public Class OrganizerTests
 
     <Fact>
     Public Sub Rubrica_EliminaChiedeConferma_ELAutoreNonSiElimina()
-        Dim u As New Utente(registrato:=True)
+        Dim u = NuovoUtente()
         u.Usa("{ESC}", "@Organizer", "@Rubrica", "@Nuovo nominativo", "Verdi{ENTER}", "Maria{ENTER}",
               "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}",
               "@Elimina nominativo", "@S.r.l.", "{ENTER}",
@@ -212,6 +212,17 @@ Public Class OrganizerTests
 #End Region
 
 #Region "Helpers"
+
+    ''' <summary>
+    ''' A user without contacts. Each start of WinLucy is a process of its own, while the tests start
+    ''' it many times in one: the contacts another start left in memory are dropped, as a new
+    ''' process would have none when it writes the first Rubrica.xml.
+    ''' </summary>
+    Private Shared Function NuovoUtente() As Utente
+        WL.Rubrica.gContacts = Nothing
+        WL.Rubrica.nContacts = 0
+        Return New Utente(registrato:=True)
+    End Function
 
     Private Shared Function Cartella(u As Utente, nome As String) As String
         Dim s = Path.Combine(u.Dati, nome)

@@ -118,6 +118,9 @@ Public Class Utente
                 Application.Exit()
                 Return
             End If
+            ' In a multi-selection list (the file manager's) setting SelectedIndex adds to the
+            ' selection: the entry picked must be the only one, as after the arrow keys.
+            If lista.SelectionMode <> SelectionMode.One Then lista.ClearSelected()
             lista.SelectedIndex = i
             risposta = "{ENTER}"
         End If

@@ -4,7 +4,10 @@
 # 403, 410, 412) and the Televideo screen (any page). Pages are the files
 # data/www.televideo.rai.it/televideo/pub/pagine/N.html in the layout those screens parse
 # ("pagina N/1", the SOLOTESTO comments, "Torna indietro"); their {{fields}} are filled in for
-# today from the date and from pub/almanacco.txt and pub/sole.txt.
+# today from the date and from pub/almanacco.txt and pub/sole.txt. A page made of subpages is
+# the folder pagine/N/ holding one text file a subpage (1.txt, 2.txt, ... lines of text, links
+# as <a href>): the server captures them all into one page, each headed "pagina N/k", as the
+# Televideo screen reads it (its subpages one after the other).
 
 import datetime
 import os
@@ -49,12 +52,28 @@ def televideo_almanac_fields(req, day):
     return fields
 
 
+def televideo_subpages(folder, number):
+    """Page number captured with all its subpages: the files k.txt of folder in the order of k."""
+    numbers = sorted(int(f[:-4]) for f in os.listdir(folder) if f.endswith(".txt") and f[:-4].isdigit())
+    parts = []
+    for k in numbers:
+        with open(os.path.join(folder, "%d.txt" % k), encoding="utf-8") as f:
+            lines = [line.rstrip("\r\n") for line in f]
+        parts.append("<pre>\n pagina %s/%d\n%s\n</pre>" % (number, k, "\n".join(" " + line for line in lines)))
+    return ("<html>\n<head>\n<meta charset=\"utf-8\">\n<title>Televideo - Pagina %s</title>\n</head>\n<body>\n"
+            "<div class=\"televideo\">\n<!-- SOLOTESTO PAGINA E SOTTOPAGINA -->\n%s\n"
+            "<!-- /SOLOTESTO PAGINA E SOTTOPAGINA -->\n<p><a href=\"catturaSottopagine.jsp?pagina=100\">Torna indietro</a></p>\n"
+            "</div>\n</body>\n</html>\n") % (number, "\n".join(parts))
+
+
 @route("www.televideo.rai.it", "/televideo/pub/catturaSottopagine.jsp")
 def televideo_page(req):
     """Page N from data/www.televideo.rai.it/televideo/pub/pagine/N.html, its {{fields}} filled
     in for today (the almanac pages 402, 403, 410, 412); a page with no file is 404."""
     number = req.arg("pagina").strip()
     path = req.data_path("televideo", "pub", "pagine", number + ".html") if number.isdigit() else ""
+    if number.isdigit() and os.path.isdir(path[:-5]):
+        return text(televideo_subpages(path[:-5], number), 200, "text/html; charset=utf-8")
     if not os.path.isfile(path):
         return text("<html><body><p>Pagina %s non disponibile</p></body></html>" % number[:8].replace("<", ""),
                     404, "text/html; charset=utf-8")

@@ -134,7 +134,7 @@ Module GoogleMaps
 
             ' language=it makes the instructions and distance texts come back in Italian.
             Dim uriRequest As New Uri("https://maps.googleapis.com/maps/api/directions/xml?origin=" & _
-                                 sOrigin & "&destination=" & sDestination & "&language=it&travelMode=" & sTravelMode & "&key=" & Google_Api_Key)
+                                 sOrigin & "&destination=" & sDestination & "&language=it&mode=" & sTravelMode & "&key=" & Google_Api_Key)
             Dim wReq As WebRequest = WebRequest.Create(uriRequest)
             Dim wResponse As HttpWebResponse = CType(wReq.GetResponse(), HttpWebResponse)
             Dim pStream As Stream = wResponse.GetResponseStream()

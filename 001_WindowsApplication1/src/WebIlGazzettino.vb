@@ -1346,6 +1346,7 @@ SelSezione:
                                             PORDENONE_Articles = Nothing
                                             ROVIGO_Articles = Nothing
                                             TREVISO_Articles = Nothing
+                                            PG_UD_Articles = Nothing
                                             VENEZIA_Articles = Nothing
 
                                             ' On failure the .tar is removed, so the next run

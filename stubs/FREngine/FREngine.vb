@@ -170,8 +170,9 @@ Namespace FREngine
         Public Sub WriteToFile(ByVal fileName As String, ByVal format As ImageFileFormatEnum, ByVal compression As Object, ByVal params As Object)
             Select Case format
                 Case ImageFileFormatEnum.IFF_JpegColorJfif
-                    Using bmp As New System.Drawing.Bitmap(sFile)
-                        bmp.Save(fileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+                    ' libgdiplus opens and writes the files itself: no MONO_IOMAP for the "\" paths.
+                    Using bmp As New System.Drawing.Bitmap(Tesseract.Locale(sFile))
+                        bmp.Save(Tesseract.Locale(fileName), System.Drawing.Imaging.ImageFormat.Jpeg)
                     End Using
                 Case ImageFileFormatEnum.IFF_PDF
                     ' tesseract writes <base>.pdf: the image with its recognised text beneath.
@@ -314,8 +315,13 @@ Namespace FREngine
         ' One argument for Mono's shell-style command line. The program joins paths with "\"
         ' (which MONO_IOMAP maps for its own file calls, not for other programs): they become "/".
         Friend Function Quota(ByVal s As String) As String
-            If Path.DirectorySeparatorChar = "/"c Then s = s.Replace("\"c, "/"c)
+            s = Locale(s)
             Return """" & s.Replace("\", "\\").Replace("""", "\""") & """"
+        End Function
+
+        Friend Function Locale(ByVal s As String) As String
+            If Path.DirectorySeparatorChar = "/"c Then Return s.Replace("\"c, "/"c)
+            Return s
         End Function
 
         ' tesseract <image> <base> -l <languages> --psm <n> [config]: writes <base>.txt or <base>.pdf.

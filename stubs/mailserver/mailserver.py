@@ -22,10 +22,11 @@ POP3 (RFC 1939, 2449): CAPA, USER/PASS checked against accounts.txt, STAT, LIST,
 TOP, DELE, RSET, NOOP, QUIT (the messages marked with DELE are removed at QUIT). With --pop3s
 the same service is also offered over TLS from the first byte.
 
-TLS (STARTTLS and POP3S) uses a certificate for 127.0.0.1 and localhost signed by the test CA
-of the stand-in web server (made with its --init in the same --state folder, default
-$WINLUCY_WEBSERVER_STATE or ${TMPDIR:-/tmp}/winlucy-webserver), which the start command adds to
-Mono's trust with cert-sync. Python 3 standard library and the `openssl` command only.
+TLS (STARTTLS and POP3S; TLS 1.0 and up, as Mono's SmtpClient asks for 1.0) uses a certificate
+for 127.0.0.1 (as an IP address and as a name, which is how Mono checks it) and localhost, signed
+by the test CA of the stand-in web server (made with its --init in the same --state folder,
+default $WINLUCY_WEBSERVER_STATE or ${TMPDIR:-/tmp}/winlucy-webserver), which the start command
+adds to Mono's trust with cert-sync. Python 3 standard library and the `openssl` command only.
 Sessions are logged to stderr.
 """
 
@@ -117,7 +118,7 @@ def make_tls(state):
                 ext = os.path.join(tmp, "ext.cnf")
                 with open(ext, "w") as f:
                     f.write("basicConstraints=CA:FALSE\nkeyUsage=critical,digitalSignature,keyEncipherment\n"
-                            "extendedKeyUsage=serverAuth\nsubjectAltName=IP:127.0.0.1,DNS:localhost\n")
+                            "extendedKeyUsage=serverAuth\nsubjectAltName=IP:127.0.0.1,DNS:127.0.0.1,DNS:localhost\n")
                 csr = os.path.join(tmp, "mail.csr")
                 for args in (("req", "-new", "-key", key, "-out", csr, "-subj", "/CN=127.0.0.1"),
                              ("x509", "-req", "-in", csr, "-CA", os.path.join(state, "ca.pem"),
@@ -126,6 +127,9 @@ def make_tls(state):
                     subprocess.run(("openssl",) + args, check=True, stdout=subprocess.DEVNULL, stderr=subprocess.PIPE)
                 os.replace(cert + ".tmp", cert)
         ctx = ssl.SSLContext(ssl.PROTOCOL_TLS_SERVER)
+        # Mono's SmtpClient asks for TLS 1.0 (ServicePointManager's default), as old servers took
+        ctx.minimum_version = ssl.TLSVersion.TLSv1
+        ctx.set_ciphers("DEFAULT:@SECLEVEL=0")
         ctx.load_cert_chain(cert, key)
         return ctx
     except Exception as e:

@@ -8,6 +8,28 @@ Public Class InternetTests
     End Function
 
     <Fact>
+    Public Sub I1_NavigazioneWebApreUnIndirizzoSegueUnLinkTornaIndietroESalva()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Navigazione web", "www.uiciechi.it{ENTER}", "WebBrowserFree>{ALT}", "@Link", "@Notizie",
+              "WebBrowserFree>{ALT}", "@Pagina web precedente", "WebBrowserFree>{ALT}", "@Pagina web successiva",
+              "WebBrowserFree>{ALT}", "@Documento", "@Salva documento con nome", "notizie{ENTER}", "@.txt", "{ENTER}",
+              "WebBrowserFree>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("Unione Italiana dei Ciechi e degli Ipovedenti", u.Parlato())
+        Dim testo = Righe(Path.Combine(u.Dati, "Documenti", "notizie.txt"))
+        Assert.Equal("Notizie", testo(0))
+        Assert.Contains("Corsi di braille per adulti", testo)
+    End Sub
+
+    <Fact>
+    Public Sub I1_UnModuloSiCompilaCampoPerCampoESiInvia()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Navigazione web", "www.uiciechi.it{ENTER}", "WebBrowserFree>{ALT}", "@Campi di inserimento",
+              "@INPUT text", "Anna{ENTER}", "@INPUT email", "anna@example.org{ENTER}", "@SELECT", "@Torino", "@INPUT submit",
+              "WebBrowserFree>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("Grazie Anna: la newsletter della sezione di Torino arriverà a anna@example.org.", u.Parlato())
+    End Sub
+
+    <Fact>
     Public Sub I2_TelevideoLeggeUnaPaginaConLeSottopagineSegueUnLinkESalva()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Televideo", "101{ENTER}",
@@ -17,6 +39,69 @@ Public Class InternetTests
         Assert.Contains("pagina 101/1", parlato)
         Dim testo = String.Join(" ", Righe(Path.Combine(u.Dati, "Documenti", "treni.txt")))
         Assert.Contains("Garantiti i treni regionali delle fasce pendolari.", testo)
+    End Sub
+
+    <Fact>
+    Public Sub I3_OrariTreniCercaLaStazioneEElencaLePartenze()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Orari treni", "torino{ENTER}", "OrarioFerroviario>{DOWN}", "{DOWN}", "{ESC}",
+              "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("REG 10203 per MILANO CENTRALE delle ore 07:20 binario previsto 5", parlato)
+    End Sub
+
+    <Fact>
+    Public Sub I4_MeteoDaLePrevisioniDelleProssimeOreDiUnaLocalita()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Meteo", "@Dettaglio prossime ore", "Roma{ENTER}", "Meteo>{ALT}", "@Documento", "@Salva documento con nome", "meteo{ENTER}", "@.txt", "{ENTER}",
+              "Meteo>{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim testo = Righe(Path.Combine(u.Dati, "Documenti", "meteo.txt"))
+        Assert.Equal("Previsioni per Roma", testo(0))
+        Assert.Contains("ore 12:00: sereno, 15 gradi, vento debole da ovest, precipitazioni assenti.", testo)
+        Assert.Equal("Previsioni a cura di ilMeteo.it", testo.Last())
+    End Sub
+
+    <Fact>
+    Public Sub I5_PagineBiancheTrovaGliAbbonatiPerNomeELocalita()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Pagine Bianche", "@Nome", "Rossi{ENTER}", "Torino{ENTER}", "VisualizzaTesto>{ESC}", "{ESC}",
+              "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Rossi Mario", parlato)
+        Assert.DoesNotContain("Rossi Giuseppe", parlato)
+    End Sub
+
+    <Fact>
+    Public Sub I6_BorsaEFinanzaCercaUnTitoloENeLeggeLaQuotazione()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Borsa e Finanza", "en{ENTER}", "{DOWN}", "{ENTER}", "{DOWN}", "{DOWN}", "{DOWN}", "{DOWN}", "{ESC}", "{ESC}",
+              "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Nome: ENEL", parlato)
+        Assert.Contains("Prezzo: 6,873", parlato)
+    End Sub
+
+    <Fact>
+    Public Sub I7_MappeStradaliDaIlPercorsoAPiediConLaDistanzaTotale()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Mappe stradali", "Stazione Porta Nuova, Torino{ENTER}", "Piazza Castello, Torino{ENTER}", "@A piedi",
+              "{DOWN}", "{DOWN}", "{DOWN}", "{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Procedi in direzione nord su Via Roma 650 m", parlato)
+        Assert.Contains("Distanza totale 1,3 km", parlato)
+    End Sub
+
+    <Fact>
+    Public Sub C6_WikipediaCercaUnaVoceSegueUnLinkVaAUnaIntestazioneESalva()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Cultura", "@Wikipedia", "Monte Bianco{ENTER}", "WebWikipedia>{ALT}", "@Link", "@Alpi",
+              "WebWikipedia>{ALT}", "@Intestazioni", "@Clima", "WebWikipedia>{ALT}", "@Documento", "@Salva documento con nome", "alpi{ENTER}", "@.txt", "{ENTER}",
+              "WebWikipedia>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("Il Monte Bianco è la montagna più alta delle Alpi", u.Parlato())
+        Dim testo = Righe(Path.Combine(u.Dati, "Documenti", "alpi.txt"))
+        Assert.StartsWith("Le Alpi sono la principale catena montuosa d", testo(0))
+        Assert.Contains("Clima", testo)
+        Assert.DoesNotContain("Indice", testo)
     End Sub
 
 End Class

@@ -63,22 +63,28 @@ Public Class MailTests
         File.WriteAllText(Path.Combine(posta, indirizzo, nome & ".eml"), testo.Replace(vbLf, vbCrLf))
     End Sub
 
-    ' Account 1 of the user, on the stand-in, written by the program's own SaveAccountSettings.
+    ' Account 1 of the user, on the stand-in (SMTP with STARTTLS), written by the program's own
+    ' SaveAccountSettings.
     Private Sub Account1(u As Utente)
         Dim acc As New WindowsApplication1.EMAIL_ACCOUNT With {.UserName = "anna@example.org", .Password = "Segreta1!", .NomeCompleto = "Anna Rossi",
-            .sServerSmtp = "127.0.0.1", .iPortaSmtp = smtp, .sServerPop3 = "127.0.0.1", .iPortaPop3 = pop3}
+            .sServerSmtp = "127.0.0.1", .iPortaSmtp = smtp, .bEnableSSLSmtp = True, .sServerPop3 = "127.0.0.1", .iPortaPop3 = pop3}
         Type.GetType("WindowsApplication1.Common, WinLucy").GetMethod("SaveAccountSettings").Invoke(Nothing, New Object() {acc, Path.Combine(u.Dati, "Impostazioni", "em1.wlc")})
     End Sub
 
-    ' Two messages for anna@example.org on the stand-in; Carla's has an attachment.
-    Private Sub DueMessaggi()
-        InArrivo("anna@example.org", "1", "From: Mario Verdi <mario@example.org>" & vbLf & "To: anna@example.org, luca@example.org" & vbLf & "Cc: carla@example.org" & vbLf &
-                 "Subject: Cena" & vbLf & "Date: Mon, 14 Dec 2026 19:30:00 +0100" & vbLf & vbLf & "Venite a cena sabato?" & vbLf)
-        InArrivo("anna@example.org", "2", "From: Carla Bianchi <carla@example.org>" & vbLf & "To: anna@example.org" & vbLf & "Subject: Orario" & vbLf &
-                 "Date: Mon, 14 Dec 2026 20:15:00 +0100" & vbLf & "MIME-Version: 1.0" & vbLf & "Content-Type: multipart/mixed; boundary=""b1""" & vbLf & vbLf &
-                 "--b1" & vbLf & "Content-Type: text/plain; charset=utf-8" & vbLf & vbLf & "Ti mando l'orario." & vbLf &
-                 "--b1" & vbLf & "Content-Type: text/plain; name=orario.txt" & vbLf & "Content-Disposition: attachment; filename=orario.txt" & vbLf &
-                 "Content-Transfer-Encoding: base64" & vbLf & vbLf & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Lunedi 9-12")) & vbLf & "--b1--" & vbLf)
+    ' Two messages for anna@example.org: Mario's to her and Luca with Carla in copy, and Carla's
+    ' with an attachment.
+    Private Shared ReadOnly Cena As String = "From: Mario Verdi <mario@example.org>" & vbLf & "To: anna@example.org, luca@example.org" & vbLf &
+        "Cc: carla@example.org" & vbLf & "Subject: Cena" & vbLf & "Date: Mon, 14 Dec 2026 19:30:00 +0100" & vbLf & vbLf & "Venite a cena sabato?" & vbLf
+    Private Shared ReadOnly Orario As String = "From: Carla Bianchi <carla@example.org>" & vbLf & "To: anna@example.org" & vbLf & "Subject: Orario" & vbLf &
+        "Date: Mon, 14 Dec 2026 20:15:00 +0100" & vbLf & "MIME-Version: 1.0" & vbLf & "Content-Type: multipart/mixed; boundary=""b1""" & vbLf & vbLf &
+        "--b1" & vbLf & "Content-Type: text/plain; charset=utf-8" & vbLf & vbLf & "Ti mando l'orario." & vbLf &
+        "--b1" & vbLf & "Content-Type: text/plain; name=orario.txt" & vbLf & "Content-Disposition: attachment; filename=orario.txt" & vbLf &
+        "Content-Transfer-Encoding: base64" & vbLf & vbLf & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Lunedi 9-12")) & vbLf & "--b1--" & vbLf
+
+    ' A message in one of WinLucy's mail folders, named as the program names them.
+    Private Shared Sub Metti(u As Utente, cartella As String, nome As String, testo As String)
+        Directory.CreateDirectory(Path.Combine(u.Dati, "Posta", cartella))
+        File.WriteAllText(Path.Combine(u.Dati, "Posta", cartella, nome), testo.Replace(vbLf, vbCrLf))
     End Sub
 
     <Fact>
@@ -167,7 +173,8 @@ Public Class MailTests
 
     <Fact>
     Public Sub M3_InboxReceivesTwoMessagesMarksTheUnreadSavesAnAttachmentAndAddsTheSender()
-        DueMessaggi()
+        InArrivo("anna@example.org", "1", Cena)
+        InArrivo("anna@example.org", "2", Orario)
         Dim u As New Utente(registrato:=True)
         Account1(u)
         u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "@, non letto""Carla",
@@ -175,7 +182,7 @@ Public Class MailTests
               "{ALT}", "@Aggiungi ai contatti", "Bianchi{ENTER}", "Carla{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}",
               "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ESC}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
         Assert.Contains("2 nuovi messaggi nell'account 1", u.Parlato())
-        Assert.Contains(", non letto""Mario Verdi"" <mario@example.org> Cena", u.Parlato())
+        Assert.Contains(", non letto""Carla Bianchi"" <carla@example.org> Orario 1 allegato", u.Parlato())
         Assert.Contains("Ti mando l'orario.", u.Parlato())
         ' both left the server for Ricevute; the one read is no more unread
         Assert.Empty(Ricevuti("anna@example.org"))
@@ -184,6 +191,103 @@ Public Class MailTests
         Assert.Equal({ricevute.Single(Function(f) f.EndsWith("cena.eml"))}, File.ReadAllLines(Path.Combine(u.Dati, "Posta", "Ricevute", "UnreadList.txt")))
         Assert.Equal("Lunedi 9-12", File.ReadAllText(Path.Combine(u.Dati, "Documenti", "orario.txt")))
         Assert.Contains("carla@example.org", File.ReadAllText(Path.Combine(u.Dati, "Rubrica", "Rubrica.xml"), Text.Encoding.Unicode))
+    End Sub
+
+    <Fact>
+    Public Sub M3_AWrongPasswordIsRefusedByThePop3ServerAndReported()
+        InArrivo("anna@example.org", "1", Cena)
+        Dim u As New Utente(registrato:=True)
+        Dim acc As New WindowsApplication1.EMAIL_ACCOUNT With {.UserName = "anna@example.org", .Password = "Sbagliata1!", .NomeCompleto = "Anna Rossi",
+            .sServerSmtp = "127.0.0.1", .iPortaSmtp = smtp, .sServerPop3 = "127.0.0.1", .iPortaPop3 = pop3}
+        Type.GetType("WindowsApplication1.Common, WinLucy").GetMethod("SaveAccountSettings").Invoke(Nothing, New Object() {acc, Path.Combine(u.Dati, "Impostazioni", "em1.wlc")})
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Assert.Contains("Errore durante la ricezione della posta", u.Parlato())
+        Assert.Single(Ricevuti("anna@example.org"))
+        Assert.Empty(Cartella(u, "Ricevute"))
+    End Sub
+
+    <Fact>
+    Public Sub M3_ReplyToAllGoesToTheSenderAndTheOtherRecipientsWithTheOriginalQuoted()
+        Dim u As New Utente(registrato:=True)
+        Account1(u)
+        Metti(u, "Ricevute", "20261214193000000 cena.eml", Cena)
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Rispondi a tutti", "@No", "@No", "@No",
+              "Ci saremo.", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        For Each destinatario In {"mario@example.org", "luca@example.org", "carla@example.org"}
+            Dim risposta = Assert.Single(Ricevuti(destinatario))
+            Assert.Contains("Subject: R: Cena", risposta)
+            Assert.Contains("Messaggio originale", risposta)
+            Assert.Contains("Venite a cena sabato?", risposta)
+        Next
+        Assert.Contains("Cc: carla@example.org", Ricevuti("mario@example.org")(0))
+        Assert.Empty(Ricevuti("anna@example.org"))
+    End Sub
+
+    <Fact>
+    Public Sub M3_ForwardAsksTheRecipientAndCarriesTheAttachment()
+        Dim u As New Utente(registrato:=True)
+        Account1(u)
+        Metti(u, "Ricevute", "20261214201500000 orario.eml", Orario)
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Inoltra messaggio",
+              "@Aggiungi manualmente", "luca@example.org{ENTER}", "@No", "@No", "@No",
+              "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Dim inoltro = Assert.Single(Ricevuti("luca@example.org"))
+        Assert.Contains("Subject: I: Orario", inoltro)
+        Assert.Contains("Ti mando l'orario.", inoltro)
+        Assert.Contains("orario.txt", inoltro)
+        Assert.Contains(Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("Lunedi 9-12")), inoltro)
+    End Sub
+
+    <Fact>
+    Public Sub M3_DeleteMovesAMessageToTheTrashAndArchiveToTheReceivedArchive()
+        Dim u As New Utente(registrato:=True)
+        Account1(u)
+        Metti(u, "Ricevute", "20261214193000000 cena.eml", Cena)
+        Metti(u, "Ricevute", "20261214201500000 orario.eml", Orario)
+        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "@""Mario", "{ALT}", "@Elimina messaggio",
+              "{ALT}", "@Archivia messaggio", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Assert.Empty(Cartella(u, "Ricevute"))
+        Assert.EndsWith("20261214193000000 cena.eml", Assert.Single(Cartella(u, "Eliminata")))
+        Assert.EndsWith("20261214201500000 orario.eml", Assert.Single(Cartella(u, "Archivio Ricevute")))
+    End Sub
+
+    <Fact>
+    Public Sub M4_SentArchiveTrashDraftsAndOutboxListReadMoveAndDelete()
+        Dim u As New Utente(registrato:=True)
+        Account1(u)
+        Metti(u, "Inviate", "20261214100000000 auguri.eml", "From: anna@example.org" & vbLf & "To: luca@example.org" & vbLf & "Subject: Auguri" & vbLf &
+              "Date: Mon, 14 Dec 2026 10:00:00 +0100" & vbLf & vbLf & "Buon compleanno!" & vbLf)
+        Metti(u, "Bozze", "20261214110000000 spesa.eml", "From: anna@example.org" & vbLf & "To: carla@example.org" & vbLf & "Subject: Spesa" & vbLf &
+              "Date: Mon, 14 Dec 2026 11:00:00 +0100" & vbLf & vbLf & "Pane e latte" & vbLf)
+        u.Usa(Avvio.Concat({"@Posta elettronica",
+              "@Posta inviata", "{ENTER}", "{ESC}", "{ALT}", "@Archivia messaggio", "{ENTER}",
+              "@Archivio posta inviata", "{ENTER}", "{ALT}", "@Elimina messaggio", "{ENTER}",
+              "@Cestino", "{ENTER}", "{ALT}", "@Elimina definitivamente", "{ENTER}",
+              "@Bozze", "{ENTER}", "@No", "@No", "@No", "{ENTER}", "@No", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}",
+              "@Posta in uscita", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Assert.Contains("Buon compleanno!", u.Parlato())
+        Assert.Empty(Cartella(u, "Archivio Inviate"))
+        Assert.Empty(Cartella(u, "Eliminata"))
+        Assert.Empty(Cartella(u, "InUscita"))
+        ' the draft, sent: it arrived and is in Sent (the draft stays in Bozze)
+        Dim spesa = Assert.Single(Ricevuti("carla@example.org"))
+        Assert.Contains("Subject: Spesa", spesa)
+        Assert.Contains("Pane e latte", spesa)
+        Assert.EndsWith(" spesa.eml", Assert.Single(Cartella(u, "Inviate")))
+    End Sub
+
+    <Fact>
+    Public Sub M5_SimplifiedModeAsksOneRecipientAndTheCleanUpRemovesARecentOne()
+        Dim u As New Utente(registrato:=True)
+        Account1(u)
+        Directory.CreateDirectory(Path.Combine(u.Dati, "Posta"))
+        File.WriteAllLines(Path.Combine(u.Dati, "Posta", "Recipients.txt"), {"carla@example.org", "luca@example.org"})
+        u.Usa(Avvio.Concat({"@Impostazioni", "@Modalità posta elettronica", "@Sì", "@Sì", "@carla@example.org", "@Sì", "{ENTER}", "{ESC}",
+              "@Posta elettronica", "@Nuovo messaggio", "@luca@example.org", "Saluti{ENTER}", "A presto.", "{ALT}", "@Invia messaggio", "{ENTER}",
+              "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Assert.Equal({1}, File.ReadAllBytes(Path.Combine(u.Dati, "Impostazioni", "email.wlc")).Select(Function(b) CInt(b)))
+        Assert.Equal({"luca@example.org"}, File.ReadAllLines(Path.Combine(u.Dati, "Posta", "Recipients.txt")))
+        Assert.Contains("Subject: Saluti", Assert.Single(Ricevuti("luca@example.org")))
     End Sub
 
 End Class

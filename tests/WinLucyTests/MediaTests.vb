@@ -57,12 +57,29 @@ Public Class MediaTests
     End Sub
 
     <Fact>
+    Public Sub D1_InSottofondoIlBranoContinuaMentreSiUsaIlMenu_CheRiapreIlLettore()
+        Dim u As New Utente(registrato:=True)
+        Musica(u, "Primo brano.wav")
+        Dim audio = Registro(u)
+        u.Usa({"{ESC}", "@Media", "@Lettore multimediale", "{ENTER}", "{ALT}", "@Riproduci in sottofondo",
+               "{DOWN}", "{UP}", "@Lettore multimediale", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
+        Assert.Contains("Radio web", u.Parlato())
+        ' opened with the list, played with Enter, opened again with the list when reopened
+        Dim inviati = Comandi(audio)
+        Assert.Equal(3, Aperti(audio).Length)
+        Dim suonato = Array.FindIndex(inviati, Function(l) l.Contains("""pause"",false"))
+        Dim riaperto = Array.FindLastIndex(inviati, Function(l) l.Contains("""loadfile""")) - 1   ' after its own "pause"
+        Assert.DoesNotContain(inviati.Skip(suonato).Take(riaperto - suonato), Function(l) l.Contains("""stop""") OrElse l.Contains("""pause"",true"))
+    End Sub
+
+    <Fact>
     Public Sub D1_UnBranoApertoDaGestioneFile_SuccessivoEPrecedenteLoRiprendono()
         Dim u As New Utente(registrato:=True)
         Dim cartella = Musica(u, "Canzone.wav")
         Dim audio = Registro(u)
         Dim risali = Enumerable.Repeat("{ESC}", cartella.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries).Length + 2)
-        u.Usa({"{ESC}", "@Gestione file", "@Vai alla musica di WinLucy", "@Canzone.wav", "{ALT}", "@Brano successivo",
+        ' in the file manager: the third entry is the music folder, whose only file is the song
+        u.Usa({"{ESC}", "@Gestione file", "{DOWN}{DOWN}{ENTER}", "{ENTER}", "{ALT}", "@Brano successivo",
                "{ALT}", "@Brano precedente", "{ESC}", "{ESC}"}.Concat(risali).Concat(Fine).ToArray())
         Assert.Equal(Enumerable.Repeat(Path.Combine(cartella, "Canzone.wav"), 3), Aperti(audio))
     End Sub
@@ -100,15 +117,26 @@ Public Class MediaTests
     End Sub
 
     <Fact>
+    Public Sub D2_UnaStazioneSpentaChiudeIlLettore_ESiTornaAiRisultati()
+        Dim u As New Utente(registrato:=True)
+        Dim audio = Registro(u)
+        ' the player closes by itself: the next Esc goes to the results list
+        u.Usa({"{ESC}", "@Media", "@Radio web", "@Ricerca generica", "silenzio{ENTER}", "@Radio Silenzio",
+               "SelezionaStringaInLista>{ESC}", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
+        Assert.Equal({"http://radiosilenzio.example:8000/live"}, Aperti(audio))
+    End Sub
+
+    <Fact>
     Public Sub D3_YouTube_CercaLegge_ETutteLePagineDeiRisultati_ESuonaQuelloScelto()
         Dim u As New Utente(registrato:=True)
         Dim audio = Registro(u)
         ' the first Esc after the search is passed over by the player, the second closes it
-        u.Usa({"{ESC}", "@Media", "@Youtube", "musica classica{ENTER}", "@Vivaldi", "{UP}", "{ESC}", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
+        u.Usa({"{ESC}", "@Media", "@Youtube", "musica classica{ENTER}", "@Vivaldi", "{UP}", "{ALT}", "@Alza il volume",
+               "{ESC}", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
         Assert.Contains("Musica classica per studiare 1di8", u.Parlato())
         Assert.Equal(1, Aperti(audio).Length)
         Assert.StartsWith("https://rr1---sn-standin.googlevideo.com/videoplayback?id=uK6l7M8n9O0&", Aperti(audio)(0))
-        Assert.Contains("{""command"":[""set_property"",""volume"",90]}", Comandi(audio))
+        Assert.Contains("{""command"":[""set_property"",""volume"",100]}", Comandi(audio))
     End Sub
 
     <Fact>

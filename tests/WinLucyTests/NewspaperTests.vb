@@ -67,9 +67,19 @@ Public Class NewspaperTests
         Dim parlato = u.Parlato()
         ' the article's file (città1.xml) came out of the tar; PIEMME INTERA pages make no section
         Assert.Contains("Treviso più verde Piantati mille alberi in città, anche lungo le mura.", parlato)
-        Assert.Contains("Seleziona la sezione Primo Piano 1di2", parlato)
+        Assert.Contains("Primo Piano 1di2", parlato)
         ' the edition read is removed when the paper closes
         Assert.False(Directory.Exists(Path.Combine(u.Dati, "Giornali", "IlGazzettino", Date.Today.ToString("yyyyMMdd"))))
+    End Sub
+
+    <Fact>
+    Public Sub I9_AGazzettinoSectionChosenAgainListsItsArticlesOnce()
+        Dim u = Lettrice()
+        u.Usa("{ESC}", "@Internet", "@Il Gazzettino", Lista("@Oggi"), Lista("@Udine"), Lista("@Primo Piano"), Lista("{ESC}"), Lista("@Primo Piano"),
+              Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Udine, il castello illuminato 1di1", parlato)
+        Assert.DoesNotContain("Udine, il castello illuminato 1di2", parlato)
     End Sub
 
     <Fact>
@@ -86,7 +96,9 @@ Public Class NewspaperTests
         u.Usa("{ESC}", "@Internet", "@Il Mattino", Lista("{ENTER}"), Lista("@Nazionale"), Lista("@Primo Piano"), Lista("@Il Vesuvio"),
               "VisualizzaTesto>{ESC}", Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()
-        Assert.Contains("Seleziona il giornale " & Giorno(1) & " 1di2", parlato)
+        ' yesterday's edition is the first of the list, and no "Oggi" entry is offered
+        Assert.Contains(Giorno(1) & " 1di2", parlato)
+        Assert.DoesNotContain("Oggi " & Giorno(0), parlato)
         Assert.Contains("Napoli Il Vesuvio da oggi più vicino Nuova navetta dalla stazione al cratere", parlato)
     End Sub
 
@@ -106,7 +118,7 @@ Public Class NewspaperTests
         u.Usa({"{ESC}", "@Internet", "@L'Adige"}.Concat(giorniSenza).Concat({Lista("@Oggi"), Lista("@Sport"), Lista("@Aquila"),
               "VisualizzaTesto>{ESC}", Lista("{ESC}"), Lista("{ESC}"), Lista("{ESC}"), "Form1>{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
         Dim parlato = u.Parlato()
-        Assert.Contains("Seleziona il giornale Oggi " & Giorno(0) & " 1di2", parlato)
+        Assert.Contains("Oggi " & Giorno(0) & " 1di2", parlato)
         Assert.Contains("Aquila Basket, vittoria in rimonta  Ottanta a settantotto alla BLM Group Arena.", parlato)
     End Sub
 

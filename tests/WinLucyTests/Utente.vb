@@ -70,16 +70,25 @@ Public Class Utente
                            fatto.Set()
                        End Try
                    End Sub)
-        If Not fatto.Wait(TimeSpan.FromSeconds(90)) Then
+        If Not Attendi(fatto, 90) Then
             ' ends this run, so that the next test gets the UI thread
             Dim aperta = Application.OpenForms.Cast(Of Form).FirstOrDefault()
             If aperta IsNot Nothing Then aperta.BeginInvoke(New Action(AddressOf Application.Exit))
-            fatto.Wait(TimeSpan.FromSeconds(10))
+            Attendi(fatto, 10)
             Throw New TimeoutException("WinLucy still running; answered: " & String.Join(" | ", Finestre))
         End If
         If Errore IsNot Nothing Then Throw Errore
         Assert.True(risposte.Count = 0, "WinLucy ended before these answers: " & String.Join(" | ", risposte))
     End Sub
+
+    ''' <summary>Waits for the run to end, at most the seconds given (a polling wait: Mono's timed waits were seen to overrun).</summary>
+    Private Shared Function Attendi(fatto As ManualResetEventSlim, secondi As Integer) As Boolean
+        Dim limite = DateTime.UtcNow.AddSeconds(secondi)
+        Do Until fatto.IsSet OrElse DateTime.UtcNow > limite
+            Thread.Sleep(200)
+        Loop
+        Return fatto.IsSet
+    End Function
 
     Private Sub Tick(sender As Object, e As EventArgs) Handles orologio.Tick
         ' Mono leaves ActiveForm unset (or on the dialog before) when a dialog instance is shown

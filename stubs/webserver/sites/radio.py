@@ -10,7 +10,8 @@
 # Every query needs a developer key (k=) and takes limit=N or limit=offset,N.
 # yp.shoutcast.com/sbin/tunein-station.pls?id= gives the station's playlist (.pls); a stream
 # server answers /listen.pls with its stations' playlist and each stream path with sound (the
-# station's name and song spoken, then music: a tone), as audio/mpeg.
+# station's name and song spoken, then music: a tone), as audio/mpeg; a station whose data says
+# "online": false is off the air (503).
 
 import random
 from xml.sax.saxutils import quoteattr
@@ -117,6 +118,8 @@ def radio_stream(req):
         return _radio_pls(mine) if mine else None
     for s in mine:
         if urllib.parse.urlsplit(s["stream"]).path == req.path:
+            if not s.get("online", True):
+                return text("Service Unavailable", 503)
             sound = spoken_mp3("%s. In onda: %s." % (s["name"], s["ct"]), 60, 220 + s["id"] % 10 * 40)
             return media_response(req, sound, "audio/mpeg")
     return None

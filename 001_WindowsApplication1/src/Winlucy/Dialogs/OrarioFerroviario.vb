@@ -226,7 +226,7 @@ Public Class OrarioFerroviario
 
         ' Split on blank lines before whitespace is collapsed below, since collapsing removes the
         ' line breaks that separate departures.
-        Dim blocks As String() = testo.Split(New String() {Environment.NewLine & Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
+        Dim blocks As String() = testo.Split(New String() {vbCrLf & vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
         Dim spacesRegex As New Regex("\s+")
 
         For i As Integer = 0 To blocks.Length - 1

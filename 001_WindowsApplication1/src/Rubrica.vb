@@ -705,7 +705,7 @@ inserimentoAnnullato:
     ''' <summary>
     ''' Returns the chosen address. With one address it is returned directly, and with two the user
     ''' picks one. A contact with no address shows a message and the name list reappears. Esc on the
-    ''' address choice returns an empty string.
+    ''' name list or on the address choice returns an empty string.
     ''' </summary>
     Public Function RichiediEmailDaRubrica(ByVal nomeRubrica As String) As String
         Dim msg As New Messaggio
@@ -729,7 +729,7 @@ inserimentoAnnullato:
                     If iCount < 0 Then Exit Do
                     frm.ShowDialog()
                     ' Exit if the user presses "esc"
-                    If frm.escape Then Return False
+                    If frm.escape Then Return ""
 
                     iIndexPerson = frm.iResult
                     If iIndexPerson >= 0 And iIndexPerson < gContacts.Count Then
@@ -770,12 +770,12 @@ inserimentoAnnullato:
                         End If
 
                     Else
-                        Return False
+                        Return ""
                     End If
                 Loop
 
 
-                Return False
+                Return ""
             Catch ex As Exception
                 msg.sLabel = gsMsg_ErroreConsultazione
                 msg.ShowDialog()

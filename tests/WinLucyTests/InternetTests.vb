@@ -30,6 +30,20 @@ Public Class InternetTests
     End Sub
 
     <Fact>
+    Public Sub I1_AggiungeAiPreferitiRifiutaUnIndirizzoSbagliatoECercaConGoogle()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Navigazione web", "www.uiciechi.it/notizie.html{ENTER}", "WebBrowserFree>{ALT}", "@Aggiungi ai preferiti", "{ENTER}",
+              "WebBrowserFree>{ALT}", "@Nuovo indirizzo web", "pagina sbagliata{ENTER}", "{ENTER}", "www.google.it{ENTER}", "alpi wikipedia{ENTER}",
+              "WebBrowserFree>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("www.uiciechi.it/notizie.html", Righe(Path.Combine(u.Dati, "Impostazioni", "browserlibero.txt")))
+        Dim parlato = u.Parlato()
+        Assert.Contains("pagina sbagliata sintassi errata.", parlato)
+        ' of a search only the titles of the results (h3) are shown
+        Assert.Contains("Monte Bianco - Wikipedia", parlato)
+        Assert.DoesNotContain("La montagna più alta delle Alpi", parlato)
+    End Sub
+
+    <Fact>
     Public Sub I2_TelevideoLeggeUnaPaginaConLeSottopagineSegueUnLinkESalva()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Televideo", "101{ENTER}",
@@ -42,12 +56,29 @@ Public Class InternetTests
     End Sub
 
     <Fact>
+    Public Sub I2_UnaPaginaFuoriDaiLimitiSiRichiede()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Televideo", "950{ENTER}", "Messaggio>{ENTER}", "{BS}{BS}{BS}{BS}102{ENTER}", "WebTelevideo>{ESC}",
+              "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Numero errato. Minimo 100, massimo 899", parlato)
+        Assert.Contains("La protezione civile ha diramato l'allerta gialla", parlato)
+    End Sub
+
+    <Fact>
     Public Sub I3_OrariTreniCercaLaStazioneEElencaLePartenze()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Orari treni", "torino{ENTER}", "OrarioFerroviario>{DOWN}", "{DOWN}", "{ESC}",
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()
         Assert.Contains("REG 10203 per MILANO CENTRALE delle ore 07:20 binario previsto 5", parlato)
+    End Sub
+
+    <Fact>
+    Public Sub I3_UnaStazioneSenzaPartenzeLoDice()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Orari treni", "asti{ENTER}", "OrarioFerroviario>{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("Nessun viaggio trovato.", u.Parlato())
     End Sub
 
     <Fact>
@@ -62,6 +93,16 @@ Public Class InternetTests
     End Sub
 
     <Fact>
+    Public Sub I4_UnaLocalitaSconosciutaSiRichiedeEPoiLaSettimana()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Meteo", "@Meteo della settimana", "Atlantide{ENTER}", "Messaggio>{ENTER}", "@Meteo della settimana", "{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}Milano{ENTER}",
+              "Meteo>{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Atlantide non trovato.", parlato)
+        Assert.Contains("Previsioni per Milano", parlato)
+    End Sub
+
+    <Fact>
     Public Sub I5_PagineBiancheTrovaGliAbbonatiPerNomeELocalita()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Pagine Bianche", "@Nome", "Rossi{ENTER}", "Torino{ENTER}", "VisualizzaTesto>{ESC}", "{ESC}",
@@ -69,6 +110,17 @@ Public Class InternetTests
         Dim parlato = u.Parlato()
         Assert.Contains("Rossi Mario", parlato)
         Assert.DoesNotContain("Rossi Giuseppe", parlato)
+    End Sub
+
+    <Fact>
+    Public Sub I5_PerNumeroTrovaLAbbonatoENessunRisultatoLoDice()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Pagine Bianche", "@Numero", "0115550042{ENTER}", "VisualizzaTesto>{ESC}",
+              "@Nome", "{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}Neri{ENTER}", "Napoli{ENTER}", "VisualizzaTesto>{ESC}", "{ESC}",
+              "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Bianchi Luisa", parlato)
+        Assert.Contains("Nessun risultato per Neri Napoli.", parlato)
     End Sub
 
     <Fact>
@@ -82,6 +134,16 @@ Public Class InternetTests
     End Sub
 
     <Fact>
+    Public Sub I6_UnaRicercaDiUnaSolaLetteraNonValeESiRipete()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Borsa e Finanza", "e{ENTER}", "{ENTER}", "intesa{ENTER}", "{ENTER}", "{ESC}", "{ESC}",
+              "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Valore non valido.", parlato)
+        Assert.Contains("Nome: INTESA SANPAOLO", parlato)
+    End Sub
+
+    <Fact>
     Public Sub I7_MappeStradaliDaIlPercorsoAPiediConLaDistanzaTotale()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Mappe stradali", "Stazione Porta Nuova, Torino{ENTER}", "Piazza Castello, Torino{ENTER}", "@A piedi",
@@ -89,6 +151,14 @@ Public Class InternetTests
         Dim parlato = u.Parlato()
         Assert.Contains("Procedi in direzione nord su Via Roma 650 m", parlato)
         Assert.Contains("Distanza totale 1,3 km", parlato)
+    End Sub
+
+    <Fact>
+    Public Sub I7_UnLuogoSconosciutoDaErrore()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Internet", "@Mappe stradali", "Torino{ENTER}", "Atlantide{ENTER}", "@Auto", "Messaggio>{ENTER}",
+              "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("Errore: Non trovato. Premi invio.", u.Parlato())
     End Sub
 
     <Fact>
@@ -102,6 +172,27 @@ Public Class InternetTests
         Assert.StartsWith("Le Alpi sono la principale catena montuosa d", testo(0))
         Assert.Contains("Clima", testo)
         Assert.DoesNotContain("Indice", testo)
+    End Sub
+
+    <Fact>
+    Public Sub C6_UnaRicercaSenzaVoceElencaIRisultatiONessuno()
+        Dim u As New Utente(registrato:=True)
+        u.Usa("{ESC}", "@Cultura", "@Wikipedia", "ghiaccio{ENTER}", "WebWikipedia>{ALT}", "@Nuova ricerca", "unicorno{ENTER}",
+              "WebWikipedia>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Dim parlato = u.Parlato()
+        Assert.Contains("Risultati 1 - 1 di 1", parlato)
+        Assert.Contains("La ricerca non ha prodotto risultati.", parlato)
+    End Sub
+
+    <Fact>
+    Public Sub AlmanaccoDellAgendaDaIlGiornoDiOggi()
+        Dim u As New Utente(registrato:=True)
+        File.WriteAllBytes(Path.Combine(u.Dati, "Impostazioni", "almanac.wlc"), {0})   ' no greeting at start
+        u.Usa("{ESC}", "@Organizer", "@Agenda", "@Almanacco", "VisualizzaTesto>{ESC}", "{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.DoesNotContain("almanacco", u.Finestre)
+        Dim parlato = u.Parlato()
+        Assert.Contains(Date.Today.ToString("d MMMM yyyy", New Globalization.CultureInfo("it-IT")), parlato)
+        Assert.Contains("ACCADDE OGGI:", parlato)
     End Sub
 
 End Class

@@ -3,6 +3,7 @@ Imports System.Net.Sockets
 
 ' Posta elettronica (M1–M5) from the main menu, against the SMTP and POP3 stand-in of
 ' stubs/mailserver, which each test starts on free ports of 127.0.0.1 with its own folder.
+' The first answer of each run closes the news window (Utente passes the almanac greeting).
 Public Class MailTests
     Implements IDisposable
 
@@ -11,8 +12,6 @@ Public Class MailTests
     Private ReadOnly smtp As Integer = PortaLibera()
     Private ReadOnly pop3 As Integer = PortaLibera()
     Private ReadOnly server As Process
-    ' The answer at start: the news window (Utente passes the almanac greeting).
-    Private Shared ReadOnly Avvio As String() = {"{ESC}"}
 
     Public Sub New()
         Dim script = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "stubs", "mailserver", "mailserver.py"))
@@ -65,8 +64,8 @@ Public Class MailTests
 
     ' Account 1 of the user, on the stand-in (SMTP with STARTTLS), written by the program's own
     ' SaveAccountSettings.
-    Private Sub Account1(u As Utente)
-        Dim acc As New WindowsApplication1.EMAIL_ACCOUNT With {.UserName = "anna@example.org", .Password = "Segreta1!", .NomeCompleto = "Anna Rossi",
+    Private Sub Account1(u As Utente, Optional password As String = "Segreta1!")
+        Dim acc As New WindowsApplication1.EMAIL_ACCOUNT With {.UserName = "anna@example.org", .Password = password, .NomeCompleto = "Anna Rossi",
             .sServerSmtp = "127.0.0.1", .iPortaSmtp = smtp, .bEnableSSLSmtp = True, .sServerPop3 = "127.0.0.1", .iPortaPop3 = pop3}
         Type.GetType("WindowsApplication1.Common, WinLucy").GetMethod("SaveAccountSettings").Invoke(Nothing, New Object() {acc, Path.Combine(u.Dati, "Impostazioni", "em1.wlc")})
     End Sub
@@ -90,10 +89,10 @@ Public Class MailTests
     <Fact>
     Public Sub M1_Account1RefusesAShortPasswordAndIsReadBackEncryptedAfterARestart()
         Dim u As New Utente(registrato:=True)
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Configurazione accounts", "@Inserisci Account 1", "@Sì",
+        u.Usa("{ESC}", "@Posta elettronica", "@Configurazione accounts", "@Inserisci Account 1", "@Sì",
               "anna@example.org{ENTER}", "corta{ENTER}", "{BS}{BS}{BS}{BS}{BS}Segreta1!{ENTER}", "127.0.0.1{ENTER}", smtp & "{ENTER}", "@No",
               "127.0.0.1{ENTER}", pop3 & "{ENTER}", "@No", "Anna Rossi{ENTER}", "{ENTER}", "{ESC}",
-              "@Impostazioni", "@Almanacco", "@No", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "@Impostazioni", "@Almanacco", "@No", "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Minimo 8 caratteri", u.Parlato())
         Dim file = IO.File.ReadAllBytes(Path.Combine(u.Dati, "Impostazioni", "em1.wlc"))
         Assert.DoesNotContain("Segreta1!", Text.Encoding.UTF8.GetString(file))
@@ -113,12 +112,12 @@ Public Class MailTests
         InArrivo("anna@example.org", "1", "From: Servizio WinLucy <support@mailservice.example>" & vbLf & "To: anna@example.org" & vbLf &
                  "Subject: Benvenuta" & vbLf & "Date: Mon, 14 Dec 2026 10:00:00 +0100" & vbLf & vbLf & "Il tuo account e' attivo." & vbLf)
         Dim u As New Utente(registrato:=True)
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Configurazione accounts", "@Richiedi account email Winlucy",
+        u.Usa("{ESC}", "@Posta elettronica", "@Configurazione accounts", "@Richiedi account email Winlucy",
               "Anna{ENTER}", "Rossi{ENTER}", "anna.rossi{ENTER}", "{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}anna.rossi@example.org{ENTER}", "{ENTER}", "password1{ENTER}",
               "{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}Segreta1!{ENTER}", "{ENTER}",
               "@Configurazione accounts", "@Inserisci Account WinLucy", "@Sì", "anna@example.org{ENTER}", "{ENTER}", "Segreta1!{ENTER}", "Anna Rossi{ENTER}", "{ENTER}",
               "@Posta in arrivo", "{ENTER}", "{ESC}",
-              "@Configurazione accounts", "@Elimina Account WinLucy", "@Sì", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "@Configurazione accounts", "@Elimina Account WinLucy", "@Sì", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere")
         ' the request went to the WinLucy mail service (the stand-in, by WinLucy.exe.config's setting)
         Dim richiesta = Assert.Single(Ricevuti("support@mailservice.example"))
         Assert.Contains("Subject: Richiesta attivazione email Winlucy", richiesta)
@@ -139,12 +138,12 @@ Public Class MailTests
         File.WriteAllLines(Path.Combine(u.Dati, "Posta", "Recipients.txt"), {"carla@example.org"})
         Directory.CreateDirectory(Path.Combine(u.Dati, "Documenti"))
         File.WriteAllText(Path.Combine(u.Dati, "Documenti", "lettera.txt"), "Cara Carla, ecco la lettera.")
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Nuovo messaggio",
+        u.Usa("{ESC}", "@Posta elettronica", "@Nuovo messaggio",
               "@Seleziona dalla rubrica", "@S.r.l. Unipersonale Garrovel", "@Sì",
               "@Aggiungi manualmente", "luca{ENTER}", "{BS}{BS}{BS}{BS}luca@example.org{ENTER}", "@No",
               "@Sì", "@carla@example.org", "@No", "@No",
               "Prova con allegato{ENTER}", "@Sì", "@lettera.txt", "@No",
-              "Ciao a tutti.", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "Ciao a tutti.", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Indirizzo email non valido", u.Parlato())
         ' Outbox, then Sent
         Assert.Empty(Cartella(u, "InUscita"))
@@ -163,8 +162,8 @@ Public Class MailTests
     Public Sub M2_AMessageSavedAsDraftStaysInBozzeUnsent()
         Dim u As New Utente(registrato:=True)
         Account1(u)
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Nuovo messaggio", "@Aggiungi manualmente", "luca@example.org{ENTER}", "@No", "@No", "@No",
-              "Da finire{ENTER}", "@No", "Prima riga", "{ALT}", "@Salva nelle bozze", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        u.Usa("{ESC}", "@Posta elettronica", "@Nuovo messaggio", "@Aggiungi manualmente", "luca@example.org{ENTER}", "@No", "@No", "@No",
+              "Da finire{ENTER}", "@No", "Prima riga", "{ALT}", "@Salva nelle bozze", "{ESC}", "@Esci", "@Esci senza spegnere")
         Dim bozza = File.ReadAllText(Assert.Single(Cartella(u, "Bozze")))
         Assert.Contains("luca@example.org", bozza)
         Assert.Contains("Subject: Da finire", bozza)
@@ -177,10 +176,10 @@ Public Class MailTests
         InArrivo("anna@example.org", "2", Orario)
         Dim u As New Utente(registrato:=True)
         Account1(u)
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "@, non letto""Carla",
+        u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "@, non letto""Carla",
               "{ALT}", "@Salva allegati", "{ENTER}",
               "{ALT}", "@Aggiungi ai contatti", "Bianchi{ENTER}", "Carla{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}",
-              "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ESC}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ESC}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("2 nuovi messaggi nell'account 1", u.Parlato())
         Assert.Contains(", non letto""Carla Bianchi"" <carla@example.org> Orario 1 allegato", u.Parlato())
         Assert.Contains("Ti mando l'orario.", u.Parlato())
@@ -197,10 +196,8 @@ Public Class MailTests
     Public Sub M3_AWrongPasswordIsRefusedByThePop3ServerAndReported()
         InArrivo("anna@example.org", "1", Cena)
         Dim u As New Utente(registrato:=True)
-        Dim acc As New WindowsApplication1.EMAIL_ACCOUNT With {.UserName = "anna@example.org", .Password = "Sbagliata1!", .NomeCompleto = "Anna Rossi",
-            .sServerSmtp = "127.0.0.1", .iPortaSmtp = smtp, .sServerPop3 = "127.0.0.1", .iPortaPop3 = pop3}
-        Type.GetType("WindowsApplication1.Common, WinLucy").GetMethod("SaveAccountSettings").Invoke(Nothing, New Object() {acc, Path.Combine(u.Dati, "Impostazioni", "em1.wlc")})
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        Account1(u, "Sbagliata1!")
+        u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Errore durante la ricezione della posta", u.Parlato())
         Assert.Single(Ricevuti("anna@example.org"))
         Assert.Empty(Cartella(u, "Ricevute"))
@@ -211,8 +208,8 @@ Public Class MailTests
         Dim u As New Utente(registrato:=True)
         Account1(u)
         Metti(u, "Ricevute", "20261214193000000 cena.eml", Cena)
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Rispondi a tutti", "@No", "@No", "@No",
-              "Ci saremo.", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Rispondi a tutti", "@No", "@No", "@No",
+              "Ci saremo.", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere")
         For Each destinatario In {"mario@example.org", "luca@example.org", "carla@example.org"}
             Dim risposta = Assert.Single(Ricevuti(destinatario))
             Assert.Contains("Subject: R: Cena", risposta)
@@ -228,9 +225,9 @@ Public Class MailTests
         Dim u As New Utente(registrato:=True)
         Account1(u)
         Metti(u, "Ricevute", "20261214201500000 orario.eml", Orario)
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Inoltra messaggio",
+        u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Inoltra messaggio",
               "@Aggiungi manualmente", "luca@example.org{ENTER}", "@No", "@No", "@No",
-              "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere")
         Dim inoltro = Assert.Single(Ricevuti("luca@example.org"))
         Assert.Contains("Subject: I: Orario", inoltro)
         Assert.Contains("Ti mando l'orario.", inoltro)
@@ -244,8 +241,8 @@ Public Class MailTests
         Account1(u)
         Metti(u, "Ricevute", "20261214193000000 cena.eml", Cena)
         Metti(u, "Ricevute", "20261214201500000 orario.eml", Orario)
-        u.Usa(Avvio.Concat({"@Posta elettronica", "@Posta in arrivo", "{ENTER}", "@""Mario", "{ALT}", "@Elimina messaggio",
-              "{ALT}", "@Archivia messaggio", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+        u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "@""Mario", "{ALT}", "@Elimina messaggio",
+              "{ALT}", "@Archivia messaggio", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Empty(Cartella(u, "Ricevute"))
         Assert.EndsWith("20261214193000000 cena.eml", Assert.Single(Cartella(u, "Eliminata")))
         Assert.EndsWith("20261214201500000 orario.eml", Assert.Single(Cartella(u, "Archivio Ricevute")))
@@ -259,12 +256,12 @@ Public Class MailTests
               "Date: Mon, 14 Dec 2026 10:00:00 +0100" & vbLf & vbLf & "Buon compleanno!" & vbLf)
         Metti(u, "Bozze", "20261214110000000 spesa.eml", "From: anna@example.org" & vbLf & "To: carla@example.org" & vbLf & "Subject: Spesa" & vbLf &
               "Date: Mon, 14 Dec 2026 11:00:00 +0100" & vbLf & vbLf & "Pane e latte" & vbLf)
-        u.Usa(Avvio.Concat({"@Posta elettronica",
+        u.Usa("{ESC}", "@Posta elettronica",
               "@Posta inviata", "{ENTER}", "{ESC}", "{ALT}", "@Archivia messaggio", "{ENTER}",
               "@Archivio posta inviata", "{ENTER}", "{ALT}", "@Elimina messaggio", "{ENTER}",
               "@Cestino", "{ENTER}", "{ALT}", "@Elimina definitivamente", "{ENTER}",
               "@Bozze", "{ENTER}", "@No", "@No", "@No", "{ENTER}", "@No", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}",
-              "@Posta in uscita", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "@Posta in uscita", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Buon compleanno!", u.Parlato())
         Assert.Empty(Cartella(u, "Archivio Inviate"))
         Assert.Empty(Cartella(u, "Eliminata"))
@@ -282,9 +279,9 @@ Public Class MailTests
         Account1(u)
         Directory.CreateDirectory(Path.Combine(u.Dati, "Posta"))
         File.WriteAllLines(Path.Combine(u.Dati, "Posta", "Recipients.txt"), {"carla@example.org", "luca@example.org"})
-        u.Usa(Avvio.Concat({"@Impostazioni", "@Modalità posta elettronica", "@Sì", "@Sì", "@carla@example.org", "@Sì", "{ENTER}", "{ESC}",
+        u.Usa("{ESC}", "@Impostazioni", "@Modalità posta elettronica", "@Sì", "@Sì", "@carla@example.org", "@Sì", "{ENTER}", "{ESC}",
               "@Posta elettronica", "@Nuovo messaggio", "@luca@example.org", "Saluti{ENTER}", "A presto.", "{ALT}", "@Invia messaggio", "{ENTER}",
-              "{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray())
+              "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Equal({1}, File.ReadAllBytes(Path.Combine(u.Dati, "Impostazioni", "email.wlc")).Select(Function(b) CInt(b)))
         Assert.Equal({"luca@example.org"}, File.ReadAllLines(Path.Combine(u.Dati, "Posta", "Recipients.txt")))
         Assert.Contains("Subject: Saluti", Assert.Single(Ricevuti("luca@example.org")))

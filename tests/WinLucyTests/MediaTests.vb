@@ -66,10 +66,12 @@ Public Class MediaTests
         Assert.Contains("Radio web", u.Parlato())
         ' opened with the list, played with Enter, opened again with the list when reopened
         Dim inviati = Comandi(audio)
-        Assert.Equal(3, Aperti(audio).Length)
-        Dim suonato = Array.FindIndex(inviati, Function(l) l.Contains("""pause"",false"))
-        Dim riaperto = Array.FindLastIndex(inviati, Function(l) l.Contains("""loadfile""")) - 1   ' after its own "pause"
-        Assert.DoesNotContain(inviati.Skip(suonato).Take(riaperto - suonato), Function(l) l.Contains("""stop""") OrElse l.Contains("""pause"",true"))
+        Dim aperture = Enumerable.Range(0, inviati.Length).Where(Function(i) inviati(i).Contains("""loadfile""")).ToArray()
+        Assert.Equal(3, aperture.Length)
+        ' from playing to the reopening (whose own "pause" comes just before its loadfile)
+        Dim frattanto = inviati.Skip(aperture(1) + 1).Take(aperture(2) - aperture(1) - 2).ToArray()
+        Assert.Contains("{""command"":[""set_property"",""pause"",false]}", frattanto)
+        Assert.DoesNotContain(frattanto, Function(l) l.Contains("""stop""") OrElse l.Contains("""pause"",true"))
     End Sub
 
     <Fact>

@@ -57,7 +57,9 @@ Public Class OrganizerTests
                "{ALT}", "@Copia", "{ENTER}", "{ESC}", "@Musica", "@campanello.wav", "{ESC}",
                "{ALT}", "@Incolla", "{ENTER}", "{ALT}", "@Dove mi trovo", "{ENTER}"}.
               Concat(FinoAlMenu(musica)).Concat({"@Esci", "@Esci senza spegnere"}).ToArray())
+        Assert.Contains("Editor: {ALT}", u.Finestre)
         Assert.Contains("Pane e latte", u.Parlato())
+        Assert.Contains("MediaPlayer: {ESC}", u.Finestre)
         Assert.Equal("Pane e latte", File.ReadAllText(Path.Combine(musica, "spesa.txt")))
         Assert.True(File.Exists(Path.Combine(documenti, "spesa.txt")))
         Assert.Contains("Sei nella cartella " & musica, u.Parlato())
@@ -85,7 +87,7 @@ Public Class OrganizerTests
         Dim u As New Utente(registrato:=True)
         ScriviRubrica(u, {"Bianchi", "Luca", "Torino"})
         u.Usa("{ESC}", "@Organizer", "@Rubrica", "@Modifica nominativo", "@Bianchi Luca", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}",
-              "Asti{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}",
+              "Asti{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}",
               "@Indietro", "{ESC}", "@Esci", "@Esci senza spegnere")
         Dim luca = Nominativi(u).Single()
         Assert.Equal("Asti", luca.Element("Città").Value)

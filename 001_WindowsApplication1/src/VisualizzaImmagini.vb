@@ -132,6 +132,8 @@ Public Class VisualizzaImmagini
     End Sub
 
     Private Sub VisualizzatoreImmagini_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        ' Shown comes even after Load closed the form on an empty folder: there is no picture to show.
+        If nImmagini = 0 Then Exit Sub
         If bFullScreen = True Then statoForm.Maximize(Me)
         indiceCorrente = 0
 

@@ -64,7 +64,7 @@ Public Class WinLucyUpdate
 
 	End Sub
 	Public Function IsPortable() As Boolean
-		Return System.IO.Directory.Exists(System.Windows.Forms.Application.StartupPath & "\Winlucy")
+		Return System.IO.Directory.Exists(System.Windows.Forms.Application.StartupPath & "\Selvavio")
 	End Function
 	Sub DownloadUpdate()
 		Try
@@ -143,6 +143,10 @@ Public Class WinLucyUpdate
 		Braille.BrailleOutString(Txt2, Len(Txt2))
 		Threading.Thread.Sleep(3000)
 		File.Copy(Application.StartupPath & "\update.exe", nuovo, True)
+		' Under Mono update.exe reaches user32 through the dllmap of its .config and the native library beside it.
+		For Each sAccanto As String In {"update.exe.config", "libwinlucynative.so"}
+			If System.IO.File.Exists(Application.StartupPath & "\" & sAccanto) Then File.Copy(Application.StartupPath & "\" & sAccanto, Common.CARTELLA_WLUPDATE & "\" & sAccanto, True)
+		Next
 		exeUpdater.StartInfo.FileName = nuovo
 		exeUpdater.StartInfo.Arguments = """" & Dst & """"
 		exeUpdater.Start()

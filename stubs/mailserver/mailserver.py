@@ -160,8 +160,10 @@ class Session(socketserver.StreamRequestHandler):
     def handle(self):
         try:
             self.converse()
-        except (EOFError, ConnectionError, ssl.SSLError) as e:
-            log(self.__class__.__name__, "session ended:", type(e).__name__)
+        except EOFError:
+            pass  # the client closed the connection
+        except (ConnectionError, ssl.SSLError) as e:
+            log(self.__class__.__name__, "session ended:", type(e).__name__, e)
 
 
 class Smtp(Session):

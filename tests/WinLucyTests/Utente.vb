@@ -107,6 +107,7 @@ Public Class Utente
         If testo IsNot Nothing AndAlso testo.Text.Contains("per andare al menu principale") AndAlso Not Finestre.Contains("almanacco") Then
             Finestre.Add("almanacco")
             ultimo = Nothing
+            Focalizza(f)
             Digita("{ENTER}")
             Return
         End If
@@ -133,7 +134,16 @@ Public Class Utente
             lista.SelectedIndex = i
             risposta = "{ENTER}"
         End If
+        Focalizza(f)
         Digita(risposta)
+    End Sub
+
+    ' Gives the window the keyboard focus first, as a user's click would: keys typed before the
+    ' window manager has focused a new window would go elsewhere.
+    Private Shared Sub Focalizza(f As Form)
+        Using p = Process.Start(New ProcessStartInfo("xdotool", "windowfocus --sync " & f.Handle.ToInt64()) With {.UseShellExecute = False})
+            p.WaitForExit(3000)
+        End Using
     End Sub
 
     ''' <summary>Types on the keyboard (X events through xdotool): text, and {KEY} for a named key.</summary>

@@ -135,7 +135,7 @@ Public Class EditorTests
         Dim vetro = ScannerConFogli(u, "Il gatto dorme sul divano")
         ScriviPagina(Path.Combine(Cartella(u, "Immagini"), "cartello.png"), "Vietato fumare in sala")
         Try
-            MotoreOcrCaricato()
+            MotoreOcrCaricato(u)
             u.Usa("{ESC}", "@Editor", "{ALT}", "@Scansione", "@Scansione e riconoscimento testo",
                   "{ALT}", "@Scansione", "@Riconoscimento testo da file PDF o immagine", "@cartello.png",
                   "{ALT}", "@Documento", "@Salva documento con nome", "scansione{ENTER}", "@.txt", "{ENTER}",
@@ -209,7 +209,7 @@ Public Class EditorTests
         Dim u As New Utente(registrato:=True)
         Dim vetro = ScannerConFogli(u, "Prima riga del libro", "Capitolo primo del romanzo")
         Try
-            MotoreOcrCaricato()
+            MotoreOcrCaricato(u)
             u.Usa("{ESC}", "@Editor", "{ALT}", "@Scansione", "@Scansione e salvataggio immagine", "foto{ENTER}", "{ENTER}",
                   "{ALT}", "@Scansione", "@Scansione e salvataggio PDF", "romanzo{ENTER}", "{ENTER}",
                   "{ALT}", "@Scansione", "@Riconoscimento testo da file PDF o immagine", "@romanzo.pdf",
@@ -382,11 +382,25 @@ Public Class EditorTests
 
     ''' <summary>
     ''' Behind the FineReader licence check (Form1.InitFineReader, which stays in force): the state it
-    ''' leaves when the engine is loaded, an engine in WL.Common.Engine and the scanner in use.
+    ''' leaves when the engine is loaded, an engine in Common.Engine and the scanner in use. Once the
+    ''' user has left the Editor the scanner is put away again: at exit the program would unload the
+    ''' engine calling GC.WaitForPendingFinalizers in FormClosing, which under Mono's Application.Exit
+    ''' (it holds its list of forms, which a closed dialog's finalizer needs) never returns.
     ''' </summary>
-    Private Shared Sub MotoreOcrCaricato()
+    Private Shared Sub MotoreOcrCaricato(u As Utente)
         WL.Common.Engine = New FREngine.Engine()
         WL.Common.useScanner = True
+        Threading.Tasks.Task.Run(Sub()
+                                     Dim fine = DateTime.Now.AddMinutes(3)
+                                     Do Until DateTime.Now > fine
+                                         Try
+                                             If u.Parlato().Contains("Esci dall'editor") Then Exit Do
+                                         Catch ex As IOException
+                                         End Try
+                                         Threading.Thread.Sleep(200)
+                                     Loop
+                                     WL.Common.useScanner = False
+                                 End Sub)
     End Sub
 
     Private Shared Sub MotoreOcrScaricato(vetro As String)

@@ -756,7 +756,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub OpenVelocitaInternet()
         Dim url As New System.Uri("http://www.product-site.example/download/speedtest.txt")
-        Dim PingUrl As String = "www.google.com"
+        Dim PingUrl As String = My.Settings.HostPingVelocita
         Try
             Dim mySelect As New SelezionaStringaInLista
             mySelect.sLabel = "Dati connessione: "

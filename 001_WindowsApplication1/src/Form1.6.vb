@@ -28,11 +28,11 @@ Partial Public Class Form1
                     account.UserName = "richieste@servizio.example"
                     account.Password = "PASSWORD_PLACEHOLDER"
                     account.NomeCompleto = "Assistenza Tecnica"
-                    account.sServerSmtp = "smtp.servizio.example"
+                    account.sServerSmtp = My.Settings.ServerSmtpAssistenza
                     ' SmtpClient.EnableSsl upgrades the plain connection with STARTTLS. It does
                     ' not do implicit TLS, so the port must be one that accepts STARTTLS.
                     account.bEnableSSLSmtp = True
-                    account.iPortaSmtp = 25
+                    account.iPortaSmtp = My.Settings.PortaSmtpAssistenza
                     Dim msg As New System.Net.Mail.MailMessage
                     msg.IsBodyHtml = False
                     msg.From = New System.Net.Mail.MailAddress(account.UserName)

@@ -550,7 +550,7 @@ Public Class ProdottiGarrovel
         Dim s As New SelezionaStringaInLista
         s.sLabel = "Prodotti: "
 
-        If ListaProdotti.Capacity = 0 Then
+        If ListaProdotti.Count = 0 Then
             ReDim Preserve s.stringhe(1)
             s.stringhe(0) = "Nessun prodotto."
             s.iElemToSelect = 0
@@ -1145,10 +1145,10 @@ Public Class ProdottiGarrovel
             myNoteAccount.NomeCompleto = "Garrovel"
             Dim mail As System.Net.Mail.MailMessage = New System.Net.Mail.MailMessage()
 
-            myNoteAccount.sServerSmtp = "smtp.vetrina.example"
+            myNoteAccount.sServerSmtp = My.Settings.ServerSmtpVetrina
             myNoteAccount.bEnableSSLSmtp = True
 
-            myNoteAccount.iPortaSmtp = 25
+            myNoteAccount.iPortaSmtp = My.Settings.PortaSmtpVetrina
 
             mail.IsBodyHtml = False
             mail.From = New System.Net.Mail.MailAddress(myNoteAccount.UserName)

@@ -44,6 +44,18 @@ Public Class InternetTests
     End Sub
 
     <Fact>
+    Public Sub I1_UnLinkDiUnMessaggioSiApreNelNavigatore()
+        Dim u As New Utente(registrato:=True)
+        Directory.CreateDirectory(Path.Combine(u.Dati, "Posta", "Ricevute"))
+        File.WriteAllText(Path.Combine(u.Dati, "Posta", "Ricevute", "20261214193000000 notizie.eml"), String.Join(vbCrLf,
+            "From: Carla Bianchi <carla@example.org>", "To: anna@example.org", "Subject: Notizie", "Date: Mon, 14 Dec 2026 19:30:00 +0100",
+            "MIME-Version: 1.0", "Content-Type: text/html; charset=utf-8", "", "<p>Guarda le <a href=""http://www.uiciechi.it/notizie.html"">notizie della UICI</a>.</p>", ""))
+        u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Link", "@notizie della UICI", "@Sì",
+              "WebBrowserFree>{ESC}", "{ESC}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("Corsi di braille per adulti", u.Parlato())
+    End Sub
+
+    <Fact>
     Public Sub I2_TelevideoLeggeUnaPaginaConLeSottopagineSegueUnLinkESalva()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Televideo", "101{ENTER}",

@@ -51,7 +51,7 @@ Public Class InternetTests
             "From: Carla Bianchi <carla@example.org>", "To: anna@example.org", "Subject: Notizie", "Date: Mon, 14 Dec 2026 19:30:00 +0100",
             "MIME-Version: 1.0", "Content-Type: text/html; charset=utf-8", "", "<p>Guarda le <a href=""http://www.uiciechi.it/notizie.html"">notizie della UICI</a>.</p>", ""))
         u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Link", "@notizie della UICI", "@Sì",
-              "WebBrowserFree>{ESC}", "{ESC}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere")
+              "WebBrowserFree>{ESC}", "{ESC}", "{ESC}", "{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Corsi di braille per adulti", u.Parlato())
     End Sub
 

@@ -147,7 +147,8 @@ Public Class WinLucyUpdate
 		For Each sAccanto As String In {"update.exe.config", "libwinlucynative.so"}
 			If System.IO.File.Exists(Application.StartupPath & "\" & sAccanto) Then File.Copy(Application.StartupPath & "\" & sAccanto, Common.CARTELLA_WLUPDATE & "\" & sAccanto, True)
 		Next
-		exeUpdater.StartInfo.FileName = nuovo
+		' Mono finds update.exe.config (its dllmap) only by the path it was started with, so that path takes the system's separator.
+		exeUpdater.StartInfo.FileName = nuovo.Replace("\", IO.Path.DirectorySeparatorChar)
 		exeUpdater.StartInfo.Arguments = """" & Dst & """"
 		exeUpdater.Start()
 		Application.Exit()

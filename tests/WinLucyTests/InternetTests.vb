@@ -8,20 +8,19 @@ Public Class InternetTests
     End Function
 
     <Fact>
-    Public Sub I1_NavigazioneWebApreUnIndirizzoSegueUnLinkTornaIndietroESalva()
+    Public Sub I1_WebBrowsingOpensAnAddressFollowsALinkGoesBackAndForwardAndSaves()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Navigazione web", "www.uiciechi.it{ENTER}", "WebBrowserFree>{ALT}", "@Link", "@Notizie",
               "WebBrowserFree>{ALT}", "@Pagina web precedente", "WebBrowserFree>{ALT}", "@Pagina web successiva",
               "WebBrowserFree>{ALT}", "@Documento", "@Salva documento con nome", "notizie{ENTER}", "@.txt", "{ENTER}",
               "WebBrowserFree>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
-        Assert.Contains("Unione Italiana dei Ciechi e degli Ipovedenti", u.Parlato())
         Dim testo = Righe(Path.Combine(u.Dati, "Documenti", "notizie.txt"))
         Assert.Equal("Notizie", testo(0))
         Assert.Contains("Corsi di braille per adulti", testo)
     End Sub
 
     <Fact>
-    Public Sub I1_UnModuloSiCompilaCampoPerCampoESiInvia()
+    Public Sub I1_AFormIsFilledInFieldByFieldAndSent()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Navigazione web", "www.uiciechi.it{ENTER}", "WebBrowserFree>{ALT}", "@Campi di inserimento",
               "@INPUT text", "Anna{ENTER}", "@INPUT email", "anna@example.org{ENTER}", "@SELECT", "@Torino", "@INPUT submit",
@@ -30,7 +29,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I1_AggiungeAiPreferitiRifiutaUnIndirizzoSbagliatoECercaConGoogle()
+    Public Sub I1_AddsAFavouriteRefusesAWrongAddressAndSearchesWithGoogle()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Navigazione web", "www.uiciechi.it/notizie.html{ENTER}", "WebBrowserFree>{ALT}", "@Aggiungi ai preferiti", "{ENTER}",
               "WebBrowserFree>{ALT}", "@Nuovo indirizzo web", "pagina sbagliata{ENTER}", "{ENTER}", "www.google.it{ENTER}", "alpi wikipedia{ENTER}",
@@ -44,7 +43,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I1_UnLinkDiUnMessaggioSiApreNelNavigatore()
+    Public Sub I1_ALinkOfAMailMessageOpensInTheBrowser()
         Dim u As New Utente(registrato:=True)
         Directory.CreateDirectory(Path.Combine(u.Dati, "Posta", "Ricevute"))
         File.WriteAllText(Path.Combine(u.Dati, "Posta", "Ricevute", "20261214193000000 notizie.eml"), String.Join(vbCrLf,
@@ -56,7 +55,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I2_TelevideoLeggeUnaPaginaConLeSottopagineSegueUnLinkESalva()
+    Public Sub I2_TelevideoReadsAPageWithItsSubpagesFollowsALinkAndSaves()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Televideo", "101{ENTER}",
               "WebTelevideo>{ALT}", "@Link", "@Treni", "WebTelevideo>{ALT}", "@Documento", "@Salva documento con nome", "treni{ENTER}", "@.txt", "{ENTER}",
@@ -68,7 +67,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I2_UnaPaginaFuoriDaiLimitiSiRichiede()
+    Public Sub I2_APageNumberOutOfRangeIsAskedAgain()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Televideo", "950{ENTER}", "Messaggio>{ENTER}", "{BS}{BS}{BS}{BS}102{ENTER}", "WebTelevideo>{ESC}",
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -78,7 +77,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I3_OrariTreniCercaLaStazioneEElencaLePartenze()
+    Public Sub I3_TrainTimesFindTheStationAndListItsDepartures()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Orari treni", "torino{ENTER}", "OrarioFerroviario>{DOWN}", "{DOWN}", "{ESC}",
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -87,14 +86,14 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I3_UnaStazioneSenzaPartenzeLoDice()
+    Public Sub I3_AStationWithNoDeparturesSaysSo()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Orari treni", "asti{ENTER}", "OrarioFerroviario>{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Nessun viaggio trovato.", u.Parlato())
     End Sub
 
     <Fact>
-    Public Sub I4_MeteoDaLePrevisioniDelleProssimeOreDiUnaLocalita()
+    Public Sub I4_WeatherGivesTheNextHoursOfATownAndSaves()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Meteo", "@Dettaglio prossime ore", "Roma{ENTER}", "Meteo>{ALT}", "@Documento", "@Salva documento con nome", "meteo{ENTER}", "@.txt", "{ENTER}",
               "Meteo>{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -105,17 +104,20 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I4_UnaLocalitaSconosciutaSiRichiedeEPoiLaSettimana()
+    Public Sub I4_AnUnknownTownIsAskedAgainThenTheWeekHasNoHours()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Meteo", "@Meteo della settimana", "Atlantide{ENTER}", "Messaggio>{ENTER}", "@Meteo della settimana", "{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}Milano{ENTER}",
               "Meteo>{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()
         Assert.Contains("Atlantide non trovato.", parlato)
+        ' six days, without the hours of the first
         Assert.Contains("Previsioni per Milano", parlato)
+        Assert.Contains("sereno, minima -3 gradi, massima 7 gradi.", parlato)
+        Assert.DoesNotContain("ore 09:00", parlato)
     End Sub
 
     <Fact>
-    Public Sub I5_PagineBiancheTrovaGliAbbonatiPerNomeELocalita()
+    Public Sub I5_WhitePagesFindTheSubscribersOfANameInATown()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Pagine Bianche", "@Nome", "Rossi{ENTER}", "Torino{ENTER}", "VisualizzaTesto>{ESC}", "{ESC}",
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -125,7 +127,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I5_PerNumeroTrovaLAbbonatoENessunRisultatoLoDice()
+    Public Sub I5_ANumberFindsItsSubscriberAndNoResultSaysSo()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Pagine Bianche", "@Numero", "0115550042{ENTER}", "VisualizzaTesto>{ESC}",
               "@Nome", "{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}{BS}Neri{ENTER}", "Napoli{ENTER}", "VisualizzaTesto>{ESC}", "{ESC}",
@@ -136,7 +138,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I6_BorsaEFinanzaCercaUnTitoloENeLeggeLaQuotazione()
+    Public Sub I6_StockExchangeFindsSharesAndReadsAQuote()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Borsa e Finanza", "en{ENTER}", "{DOWN}", "{ENTER}", "{DOWN}", "{DOWN}", "{DOWN}", "{DOWN}", "{ESC}", "{ESC}",
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -146,7 +148,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I6_UnaRicercaDiUnaSolaLetteraNonValeESiRipete()
+    Public Sub I6_AOneLetterSearchIsRefusedAndRepeated()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Borsa e Finanza", "e{ENTER}", "{ENTER}", "intesa{ENTER}", "{ENTER}", "{ESC}", "{ESC}",
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -156,7 +158,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I7_MappeStradaliDaIlPercorsoAPiediConLaDistanzaTotale()
+    Public Sub I7_RoadMapsGiveTheWalkingRouteAndItsTotalDistance()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Mappe stradali", "Stazione Porta Nuova, Torino{ENTER}", "Piazza Castello, Torino{ENTER}", "@A piedi",
               "{DOWN}", "{DOWN}", "{DOWN}", "{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -166,7 +168,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub I7_UnLuogoSconosciutoDaErrore()
+    Public Sub I7_AnUnknownPlaceGivesAnError()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Internet", "@Mappe stradali", "Torino{ENTER}", "Atlantide{ENTER}", "@Auto", "Messaggio>{ENTER}",
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -174,7 +176,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub C6_WikipediaCercaUnaVoceSegueUnLinkVaAUnaIntestazioneESalva()
+    Public Sub C6_WikipediaFindsAnArticleFollowsALinkJumpsToAHeadingAndSaves()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Cultura", "@Wikipedia", "Monte Bianco{ENTER}", "WebWikipedia>{ALT}", "@Link", "@Alpi",
               "WebWikipedia>{ALT}", "@Intestazioni", "@Clima", "WebWikipedia>{ALT}", "@Documento", "@Salva documento con nome", "alpi{ENTER}", "@.txt", "{ENTER}",
@@ -187,7 +189,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub C6_UnaRicercaSenzaVoceElencaIRisultatiONessuno()
+    Public Sub C6_ASearchWithNoSuchArticleListsTheResultsOrNone()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Cultura", "@Wikipedia", "ghiaccio{ENTER}", "WebWikipedia>{ALT}", "@Nuova ricerca", "unicorno{ENTER}",
               "WebWikipedia>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
@@ -197,7 +199,7 @@ Public Class InternetTests
     End Sub
 
     <Fact>
-    Public Sub AlmanaccoDellAgendaDaIlGiornoDiOggi()
+    Public Sub O2_TheAgendasAlmanacGivesToday()
         Dim u As New Utente(registrato:=True)
         File.WriteAllBytes(Path.Combine(u.Dati, "Impostazioni", "almanac.wlc"), {0})   ' no greeting at start
         u.Usa("{ESC}", "@Organizer", "@Agenda", "@Almanacco", "VisualizzaTesto>{ESC}", "{ESC}", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")

@@ -471,6 +471,14 @@ Partial Module Common
         gsTipoStampanteBraille = ""
         gsNomeStampanteBraille = ""
         bGeminiSuperInkDoubleSize = False
+        ' Finche' l'utente non sceglie le impostazioni di stampa in braille (stampaBraille.wlc), i
+        ' valori che LoadBraillePrintSettings da' ai campi che mancano: con 0 caratteri per riga
+        ' l'impaginazione non finirebbe mai.
+        ginCarPerRigaStampaBraille = 32
+        ginRighePerPaginaStampaBraille = 22
+        giLarghezzaFoglioStampaBrailleInPollici = 9
+        giLunghezzaFoglioStampaBrailleInPollici = 12
+        gbPageNumber = True
 
         ' Editor: formati di "Salva con nome" (SalvaFileConNomeDaRTBox) e numero di segnalibri.
         FormatiFileSalvataggioEditor = {".txt", ".rtf", ".bra"}

@@ -210,9 +210,11 @@ Public Class EditorTests
         Dim vetro = ScannerConFogli(u, "Prima riga del libro", "Capitolo primo del romanzo")
         Try
             MotoreOcrCaricato(u)
+            ' after these saves Mono leaves no control with the focus (the message box of the Editor was
+            ' hidden with it): Tab brings it back to the text
             u.Usa("{ESC}", "@Editor", "{ALT}", "@Scansione", "@Scansione e salvataggio immagine", "foto{ENTER}", "{ENTER}",
-                  "{ALT}", "@Scansione", "@Scansione e salvataggio PDF", "romanzo{ENTER}", "{ENTER}",
-                  "{ALT}", "@Scansione", "@Riconoscimento testo da file PDF o immagine", "@romanzo.pdf",
+                  "{TAB}{ALT}", "@Scansione", "@Scansione e salvataggio PDF", "romanzo{ENTER}", "{ENTER}",
+                  "{TAB}{ALT}", "@Scansione", "@Riconoscimento testo da file PDF o immagine", "@romanzo.pdf",
                   "{ALT}", "@Esci dall'editor", "@No", "@Esci", "@Esci senza spegnere")
         Finally
             MotoreOcrScaricato(vetro)

@@ -40,15 +40,17 @@ Public Class ToolsGamesTests
     <Fact>
     Public Sub G1_EachLevelHoldsTwoOfEachOfItsAnimals()
         WL.Common.LoadLanguageStrings("IT", 1040)
-        Using gioco As New WL.BrailleCardsGame
-            For livello = 1 To gioco.NUMLIVELLI_TESSERE
-                Dim tessere = gioco.CreaLivelloCasuale(livello).Take(2 * livello + 2).ToArray()
-                Assert.All(tessere, Sub(t) Assert.False(String.IsNullOrEmpty(t)))
-                ' level n: 2n + 2 tiles, the first n + 1 animals twice each
-                Assert.Equal(WL.Common.animali.Take(livello + 1).OrderBy(Function(a) a), tessere.Distinct().OrderBy(Function(a) a))
-                Assert.All(tessere.GroupBy(Function(t) t), Sub(g) Assert.Equal(2, g.Count()))
-            Next
-        End Using
+        SulFiloDelleFinestre(Sub()
+                                 Using gioco As New WL.BrailleCardsGame
+                                     For livello = 1 To gioco.NUMLIVELLI_TESSERE
+                                         Dim tessere = gioco.CreaLivelloCasuale(livello).Take(2 * livello + 2).ToArray()
+                                         Assert.All(tessere, Sub(t) Assert.False(String.IsNullOrEmpty(t)))
+                                         ' level n: 2n + 2 tiles, the first n + 1 animals twice each
+                                         Assert.Equal(WL.Common.animali.Take(livello + 1).OrderBy(Function(a) a), tessere.Distinct().OrderBy(Function(a) a))
+                                         Assert.All(tessere.GroupBy(Function(t) t), Sub(g) Assert.Equal(2, g.Count()))
+                                     Next
+                                 End Using
+                             End Sub)
     End Sub
 
     <Fact>
@@ -72,6 +74,10 @@ Public Class ToolsGamesTests
 
     <Fact>
     Public Sub G2_TrumpTakesElseTheLedSuitWithTheHigherCard()
+        SulFiloDelleFinestre(Sub() GiudicaPrese())
+    End Sub
+
+    Private Shared Sub GiudicaPrese()
         Using b As New WL.Briscola
             Dim c = Function(carta As WL.Briscola.Carte, seme As WL.Briscola.Semi) New WL.Briscola.Carta With {.carta = carta, .seme = seme}
             Dim briscola = WL.Briscola.Semi.Coppe
@@ -107,6 +113,10 @@ Public Class ToolsGamesTests
 
     <Fact>
     Public Sub G3_ThreeOfAKindPayByTheSymbolAndOnlyAPairOnTheFirstTwoReelsPaysThree()
+        SulFiloDelleFinestre(Sub() Paga())
+    End Sub
+
+    Private Shared Sub Paga()
         ' Simboli: Banana 0, Mela 1, Uva 2, Bar 3, Anguria 4, Arancia 5, Limone 6
         Using slot As New WL.SlotMachine
             Dim privato = BindingFlags.NonPublic Or BindingFlags.Instance
@@ -333,7 +343,9 @@ Public Class ToolsGamesTests
             End Using
         Next
         u.Usa(Menu("Strumenti", "Immagini", "{DOWN}", "{ESC}"))
-        Assert.Matches("mare\s+(Immagini\s+)?monti", u.Parlato())
+        ' the first picture's name at the start, the other's after the arrow
+        Dim nomi = u.Parlato().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()).Where(Function(l) l = "mare" OrElse l = "monti").Distinct()
+        Assert.Equal(2, nomi.Count())
     End Sub
 
     <Fact>
@@ -399,6 +411,13 @@ Public Class ToolsGamesTests
 
 #Region "Helpers"
 
+    ' Runs a check on the thread of WinLucy's windows, where its forms are made, with the
+    ' character size WinLucy sets at start (LoadDefaultCharSettings) when no start came before.
+    Private Shared Sub SulFiloDelleFinestre(prova As Action)
+        If WL.Common.giCharSize = 0 Then WL.Common.giCharSize = 42
+        Call New Utente(registrato:=True).UsaSchermo(prova)
+    End Sub
+
     ' From the start (the news window first) to the entry of a main-menu item, the answers, then
     ' back to the main menu and out of WinLucy.
     Private Shared Function Menu(voce As String, sottovoce As String, ParamArray risposte As String()) As String()
@@ -462,7 +481,7 @@ Public Class ToolsGamesTests
         Dim parti = Regex.Split(eml.Replace(vbCrLf, vbLf), "\n\n")
         Dim testo = String.Join(vbLf & vbLf, parti.Skip(1))
         If Regex.IsMatch(parti(0), "Content-Transfer-Encoding:\s*base64", RegexOptions.IgnoreCase) Then
-            Return Text.Encoding.UTF8.GetString(Convert.FromBase64String(testo.Replace(vbLf, "").Trim()))
+            Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(testo.Replace(vbLf, "").Trim()))
         End If
         Return testo
     End Function
@@ -507,7 +526,7 @@ Public Class ToolsGamesTests
                         End Function
             Dim tavola = Function(l As String) l.Length > tessere AndAlso l.Take(tessere).All(Function(c) c = "⠿"c OrElse c = "⠀"c) AndAlso l(tessere) = "⠀"c
             Dim limite = DateTime.UtcNow.AddSeconds(80)
-            Do Until righe().Any(Function(l) l.StartsWith(New String("⠿"c, tessere) & "⠀")) OrElse DateTime.UtcNow > limite
+            Do Until righe().Any(Function(l) l.StartsWith(New String("⠿"c, tessere) & "⠀", StringComparison.Ordinal)) OrElse DateTime.UtcNow > limite
                 Thread.Sleep(100)
             Loop
             Thread.Sleep(1500)

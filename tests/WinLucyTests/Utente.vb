@@ -20,6 +20,7 @@ Public Class Utente
     Private WithEvents orologio As System.Windows.Forms.Timer
     Private ultimo As Form
     Private attesa As Integer
+    Private mancati As Integer
 
     Public Sub New(registrato As Boolean)
         If Directory.Exists(Dati) Then Directory.Delete(Dati, True)
@@ -115,19 +116,26 @@ Public Class Utente
         ' window it leaves active gets nothing.
         Dim perTipo = Text.RegularExpressions.Regex.Match(risposte.Peek(), "^(\w+)>(.*)$")
         If perTipo.Success AndAlso f.GetType().Name <> perTipo.Groups(1).Value Then Return
-        Dim risposta = risposte.Dequeue()
-        If perTipo.Success Then risposta = perTipo.Groups(2).Value
-        Finestre.Add(f.GetType().Name & ": " & risposta)
-        ultimo = Nothing
+        Dim risposta = If(perTipo.Success, perTipo.Groups(2).Value, risposte.Peek())
+        Dim lista = TryCast(f.ActiveControl, ListBox)
+        Dim i = -1
         If risposta.StartsWith("@") Then
-            Dim lista = TryCast(f.ActiveControl, ListBox)
-            Dim i = If(lista Is Nothing, -1, lista.Items.Cast(Of Object).ToList().FindIndex(Function(x) x.ToString().StartsWith(risposta.Substring(1))))
+            i = If(lista Is Nothing, -1, lista.Items.Cast(Of Object).ToList().FindIndex(Function(x) x.ToString().StartsWith(risposta.Substring(1))))
+            ' the list may not be there yet (a window still busy): it is waited for, ten seconds at most
             If i < 0 Then
+                mancati += 1
+                If mancati < 40 Then Return
                 Errore = New InvalidOperationException(risposta & " is no entry of " & f.GetType().Name)
                 risposte.Clear()
                 Application.Exit()
                 Return
             End If
+        End If
+        mancati = 0
+        risposte.Dequeue()
+        Finestre.Add(f.GetType().Name & ": " & risposta)
+        ultimo = Nothing
+        If risposta.StartsWith("@") Then
             ' In a multi-selection list (the file manager's) setting SelectedIndex adds to the
             ' selection: the entry picked must be the only one, as after the arrow keys.
             If lista.SelectionMode <> SelectionMode.One Then lista.ClearSelected()

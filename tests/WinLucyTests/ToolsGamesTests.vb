@@ -245,10 +245,20 @@ Public Class ToolsGamesTests
         Next
         Assert.NotEqual(0, pid)
         Assert.Contains("WU.exe", File.ReadAllText("/proc/" & pid & "/cmdline"))
-        Try
-            Process.GetProcessById(pid).WaitForExit(30000)
-        Catch ex As ArgumentException
-        End Try
+        ' it reaches user32 (FindWindow: is WinLucy still open?) through the native stand-in
+        Dim nativa = False
+        Do While Not nativa AndAlso Directory.Exists("/proc/" & pid)
+            Try
+                nativa = File.ReadAllText("/proc/" & pid & "/maps").Contains("libwinlucynative.so")
+            Catch ex As IOException
+            End Try
+            Thread.Sleep(10)
+        Loop
+        Assert.True(nativa)
+        Dim limite = DateTime.UtcNow.AddSeconds(30)
+        Do While Directory.Exists("/proc/" & pid) AndAlso DateTime.UtcNow < limite
+            Thread.Sleep(100)
+        Loop
     End Sub
 
     <Fact>

@@ -119,7 +119,8 @@ Public Class EditorTests
         u.Usa("{ESC}", "@Editor", "{ALT}", "@Documento", "@Apri documento", "@libro.txt",
               "{ALT}", "@Crea mp3", "libro{ENTER}", "@Sì", "Messaggio>{ENTER}", "@No",
               "{ALT}", "@Esci dall'editor", "@Esci", "@Esci senza spegnere")
-        ' 80 sentences of 59 characters are two blocks of about 4096 characters: two MP3 files
+        ' 80 sentences of 59 characters: a block of about 4096 characters and the rest, two MP3 files;
+        ' with no removable drive the copy is only asked about (and declined)
         Dim cartellaMp3 = Path.Combine(u.Dati, "Mp3", "libro")
         Assert.Equal({"libro001.mp3", "libro002.mp3"}, Directory.GetFiles(cartellaMp3).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray())
         For Each mp3 In Directory.GetFiles(cartellaMp3)
@@ -210,8 +211,8 @@ Public Class EditorTests
         Dim vetro = ScannerConFogli(u, "Prima riga del libro", "Capitolo primo del romanzo")
         Try
             MotoreOcrCaricato(u)
-            ' after these saves Mono leaves no control with the focus (the message box of the Editor was
-            ' hidden with it): Tab brings it back to the text
+            ' after these saves no control of the Editor has the focus under Mono (the hidden message box
+            ' had it): Tab brings it back to the text
             u.Usa("{ESC}", "@Editor", "{ALT}", "@Scansione", "@Scansione e salvataggio immagine", "foto{ENTER}", "{ENTER}",
                   "{TAB}{ALT}", "@Scansione", "@Scansione e salvataggio PDF", "romanzo{ENTER}", "{ENTER}",
                   "{TAB}{ALT}", "@Scansione", "@Riconoscimento testo da file PDF o immagine", "@romanzo.pdf",

@@ -54,13 +54,13 @@ namespace TalteVan
         public static void closeTeamViewr()
         {
 
-            Process.GetProcesses().Where(x => x.ProcessName.ToLower() == "teamviewer").ToList().ForEach(x => x.Kill()); ;
+            Process.GetProcessesByName("teamviewer").ToList().ForEach(x => x.Kill()); ;
         }
 
         public static IntPtr startTeamViewer(IntPtr winHanle)
         {
          
-            Process.GetProcesses().Where(x => x.ProcessName.ToLower() == "teamviewer").ToList().ForEach(x => x.Kill()); ;
+            Process.GetProcessesByName("teamviewer").ToList().ForEach(x => x.Kill()); ;
 
             #region STARTING QUICK SUPPORT
 
@@ -86,7 +86,8 @@ namespace TalteVan
                 uint pid;
                 activewindow = GetForegroundWindow();
                 GetWindowThreadProcessId(activewindow, out pid);
-                if (Process.GetProcesses().Where(x => x.ProcessName.ToLower() == "teamviewer" && x.Id == pid).ToList().Count > 0)
+                // by name: Mono reads a listed process's name only when asked, and throws for one that has ended meanwhile
+                if (Process.GetProcessesByName("teamviewer").Where(x => x.Id == pid).ToList().Count > 0)
                 {
                     SetForegroundWindow(winHanle);
                     i = 0;

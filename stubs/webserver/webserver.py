@@ -26,7 +26,10 @@ the files.
 """
 
 import argparse
+import base64
 import datetime
+import hashlib
+import io
 import json
 import mimetypes
 import os
@@ -38,7 +41,9 @@ import subprocess
 import sys
 import tempfile
 import threading
+import time
 import urllib.parse
+import zipfile
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 
 HERE = os.path.dirname(os.path.abspath(__file__))
@@ -98,6 +103,29 @@ class Response:
 
 def text(body, status=200, content_type="text/plain; charset=utf-8"):
     return Response(body, status, content_type)
+
+
+def zip_of_folder(folder):
+    """The folder's files as a zip, their names relative to the folder."""
+    buffer = io.BytesIO()
+    with zipfile.ZipFile(buffer, "w", zipfile.ZIP_DEFLATED) as z:
+        for parent, dirs, files in os.walk(folder):
+            dirs.sort()
+            for name in sorted(files):
+                full = os.path.join(parent, name)
+                z.write(full, os.path.relpath(full, folder).replace(os.sep, "/"))
+    return buffer.getvalue()
+
+
+def token_ok(token, secret, max_age=300):
+    """The clients' token, Base64("<sha1 hex of secret+time>|#|<time>"): made with secret, and its
+    time at most max_age seconds away from now."""
+    try:
+        digest, _, stamp = base64.b64decode(token).decode("ascii").partition("|#|")
+        fresh = abs(time.time() - int(stamp)) <= max_age
+    except (ValueError, UnicodeError):
+        return False
+    return fresh and secrets.compare_digest(digest, hashlib.sha1((secret + stamp).encode("ascii")).hexdigest())
 
 
 ROUTES = []  # (host, path or compiled regex, methods, function)

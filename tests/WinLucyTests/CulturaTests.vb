@@ -1,5 +1,3 @@
-Imports System.Configuration
-Imports System.Net.Sockets
 
 ' Cultura (C1–C5, C7, C8) from the main menu, against the stand-in web server's book services
 ' (stubs/webserver/sites/cultura.py and data/): each test answers the screens as a user would.
@@ -12,13 +10,6 @@ Public Class CulturaTests
         u.Usa(Avvio.Concat(risposte).Concat(Fine).ToArray())
     End Sub
 
-    Private Shared Function PortaLibera() As Integer
-        Dim l As New TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Dim porta = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-        Return porta
-    End Function
 
     <Fact>
     Public Sub C1_TreccaniListsTheWordsThatStartWithTheTextAndShowsAnEntry()
@@ -81,18 +72,11 @@ Public Class CulturaTests
         ' the FTP stand-in (Debian's pyftpdlib) with the account the program uploads with
         Dim cartella = Path.Combine(Path.GetTempPath(), "ftp-" & Path.GetRandomFileName())
         Directory.CreateDirectory(cartella)
-        Dim porta = PortaLibera()
+        Dim porta = Utente.PortaLibera()
         Dim ftp = Process.Start(New ProcessStartInfo("/usr/bin/python3", String.Format("-m pyftpdlib -i 127.0.0.1 -p {0} -w -u YOUR_FTP_USER -P YOUR_FTP_PASSWORD -d ""{1}""", porta, cartella)) With {.UseShellExecute = False, .RedirectStandardError = True})
         Try
-            For i = 1 To 100
-                Try
-                    Using c As New TcpClient("127.0.0.1", porta) : End Using
-                    Exit For
-                Catch ex As SocketException
-                    Threading.Thread.Sleep(100)
-                End Try
-            Next
-            Dim impostazioni = CType(Type.GetType("WindowsApplication1.My.MySettings, WinLucy").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+            Utente.AttendiPorta(porta)
+            Dim impostazioni = Utente.Impostazioni
             impostazioni("ServerFtpLibroParlato") = "127.0.0.1:" & porta
             Dim u As New Utente(registrato:=True)
             Usa(u, "@Libro Parlato Feltre", "@Audiolibri gratuiti", "anna@example.org{ENTER}", "SelezionaStringaInLista>@De Amicis Edmondo. Cuore",

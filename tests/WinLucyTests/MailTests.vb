@@ -1,5 +1,3 @@
-Imports System.Configuration
-Imports System.Net.Sockets
 
 ' Posta elettronica (M1–M5) from the main menu, against the SMTP and POP3 stand-in of
 ' stubs/mailserver, which each test starts on free ports of 127.0.0.1 with its own folder.
@@ -9,23 +7,16 @@ Public Class MailTests
 
     ' The stand-in's folder: accounts.txt and one mailbox folder per address.
     Private ReadOnly posta As String = Path.Combine(Path.GetTempPath(), "posta-" & Path.GetRandomFileName())
-    Private ReadOnly smtp As Integer = PortaLibera()
-    Private ReadOnly pop3 As Integer = PortaLibera()
+    Private ReadOnly smtp As Integer = Utente.PortaLibera()
+    Private ReadOnly pop3 As Integer = Utente.PortaLibera()
     Private ReadOnly server As Process
 
     Public Sub New()
         Dim script = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "stubs", "mailserver", "mailserver.py"))
         server = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" --dir ""{1}"" --smtp {2} --pop3 {3} --account anna@example.org:Segreta1! --account ""requests@mailservice.example:<SMTP_PASSWORD>""", script, posta, smtp, pop3)) With {.UseShellExecute = False})
-        For i = 1 To 100
-            Try
-                Using c As New TcpClient("127.0.0.1", pop3) : End Using
-                Exit For
-            Catch ex As SocketException
-                Threading.Thread.Sleep(100)
-            End Try
-        Next
+        Utente.AttendiPorta(pop3)
         ' WinLucy.exe.config's settings for the WinLucy mail service, pointed at the stand-in
-        Dim impostazioni = CType(Type.GetType("WindowsApplication1.My.MySettings, WinLucy").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        Dim impostazioni = Utente.Impostazioni
         impostazioni("ServerSmtpWinLucy") = "127.0.0.1"
         impostazioni("PortaSmtpWinLucy") = smtp
         impostazioni("ServerPop3WinLucy") = "127.0.0.1"
@@ -37,13 +28,6 @@ Public Class MailTests
         server.WaitForExit()
     End Sub
 
-    Private Shared Function PortaLibera() As Integer
-        Dim l As New TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Dim porta = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-        Return porta
-    End Function
 
     ' The messages the stand-in received for an address (raw text).
     Private Function Ricevuti(indirizzo As String) As String()

@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports System.Globalization
 
 ' Newspapers and periodicals of the Internet menu (I8–I15). The FTP papers are read from the FTP
@@ -16,7 +15,7 @@ Public Class ServerFtpGiornali
         server = Process.Start(New ProcessStartInfo("/usr/bin/python3", String.Format("""{0}"" --port 0 --root ""{1}"" --log ""{1}.log""", script, cartella)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim porta = server.StandardOutput.ReadLine().Split(" "c)(1)
         ' WinLucy.exe.config's FTP server addresses, pointed at the stand-in
-        Dim impostazioni = CType(Type.GetType("WindowsApplication1.My.MySettings, WinLucy").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        Dim impostazioni = Utente.Impostazioni
         impostazioni("ServerFtpGiornali") = "127.0.0.1:" & porta
         impostazioni("ServerFtpLAdige") = "127.0.0.1:" & porta
     End Sub

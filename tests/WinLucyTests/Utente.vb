@@ -35,6 +35,34 @@ Public Class Utente
         End If
     End Sub
 
+    ''' <summary>A free TCP port on 127.0.0.1, for a stand-in server a test starts.</summary>
+    Public Shared Function PortaLibera() As Integer
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim porta = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Return porta
+    End Function
+
+    ''' <summary>Waits, ten seconds at most, until a server that a test started listens on the port.</summary>
+    Public Shared Sub AttendiPorta(porta As Integer)
+        For i = 1 To 100
+            Try
+                Using c As New Net.Sockets.TcpClient("127.0.0.1", porta) : End Using
+                Return
+            Catch ex As Net.Sockets.SocketException
+                Thread.Sleep(100)
+            End Try
+        Next
+    End Sub
+
+    ''' <summary>WinLucy.exe.config's settings (My.Settings), which tests point at the stand-ins.</summary>
+    Public Shared ReadOnly Property Impostazioni As Configuration.ApplicationSettingsBase
+        Get
+            Return CType(Type.GetType("WindowsApplication1.My.MySettings, WinLucy").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        End Get
+    End Property
+
     ''' <summary>What WinLucy has spoken so far, one string a line.</summary>
     Public Function Parlato() As String
         Dim f = Path.Combine(Dati, "parlato.txt")

@@ -19,7 +19,6 @@
 import base64
 import bz2
 import gzip
-import hashlib
 import io
 import json
 import os
@@ -36,17 +35,6 @@ def _json(value, status=200):
 def _load_json(host, *parts):
     with open(os.path.join(DATA_DIR, host, *parts), encoding="utf-8") as f:
         return json.load(f)
-
-
-def _zip_of_folder(folder):
-    buffer = io.BytesIO()
-    with zipfile.ZipFile(buffer, "w", zipfile.ZIP_DEFLATED) as z:
-        for parent, dirs, files in os.walk(folder):
-            dirs.sort()
-            for name in sorted(files):
-                full = os.path.join(parent, name)
-                z.write(full, os.path.relpath(full, folder).replace(os.sep, "/"))
-    return buffer.getvalue()
 
 
 def _tar_of_folder(folder):
@@ -67,7 +55,7 @@ def _zip_response(req):
     """<name>.zip built from the data folder <name>.zip/, else None (then the files answer)."""
     folder = req.data_path(*[p for p in req.path.split("/") if p not in ("", ".", "..")])
     if req.path.lower().endswith(".zip") and os.path.isdir(folder):
-        return Response(_zip_of_folder(folder), 200, "application/zip")
+        return Response(zip_of_folder(folder), 200, "application/zip")
     return None
 
 
@@ -79,14 +67,9 @@ BIBLIOTECA_VALIDITA_TOKEN = 300  # seconds a token's time may be away from now
 
 def _biblioteca_token_valido(token):
     """token = Base64(sha1hex(secret + time) + "|#|" + time), time from q=time, still recent."""
-    try:
-        digest, _, istante = base64.b64decode(token).decode("ascii").partition("|#|")
-        with open(os.path.join(DATA_DIR, BIBLIOTECA, "biblioteca", "segreto.txt"), encoding="utf-8") as f:
-            segreto = f.read().strip()
-        atteso = hashlib.sha1((segreto + istante).encode("ascii")).hexdigest()
-        return secrets.compare_digest(digest, atteso) and abs(time.time() - int(istante)) <= BIBLIOTECA_VALIDITA_TOKEN
-    except (ValueError, UnicodeError):
-        return False
+    with open(os.path.join(DATA_DIR, BIBLIOTECA, "biblioteca", "segreto.txt"), encoding="utf-8") as f:
+        segreto = f.read().strip()
+    return token_ok(token, segreto, BIBLIOTECA_VALIDITA_TOKEN)
 
 
 @route(BIBLIOTECA, "^/biblioteca/")
@@ -215,7 +198,7 @@ def uici(req):
         return _json({"values": [b for b in catalogo if titolo in b["titolo"].lower() and autore in b["autore"].lower()]})
     if q == "download":
         if any(b["id"] == req.arg("id") for b in catalogo):
-            return Response(_zip_of_folder(req.data_path("libri", req.arg("id") + ".zip")), 200, "application/zip")
+            return Response(zip_of_folder(req.data_path("libri", req.arg("id") + ".zip")), 200, "application/zip")
         return _json({"error": "Libro non trovato"}, 404)
     return _json({"error": "Richiesta non valida"}, 400)
 

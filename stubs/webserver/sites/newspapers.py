@@ -7,8 +7,6 @@
 # GEDI and the periodicals check the client's token: Base64("<sha1 hex of secret+time>|#|<time>"),
 # time being what q=time gave (within five minutes); the secrets are the clients' own.
 
-import base64 as _np_base64
-import hashlib as _np_hashlib
 import io as _np_io
 import time as _np_time
 import zipfile as _np_zipfile
@@ -20,28 +18,6 @@ NP_SECRETS = {"gedi": "YOUR_SHARED_SECRET", "get": "PAPERS_SECRET_PLACEHOLDER",
 
 def _np_json(value, status=200):
     return Response(json.dumps(value, ensure_ascii=False), status, "application/json; charset=utf-8")
-
-
-def _np_token_ok(req, secret):
-    """The token names a time given out in the last five minutes and hashes it with secret."""
-    try:
-        digest, _, stamp = _np_base64.b64decode(req.arg("token")).decode("ascii").partition("|#|")
-        fresh = abs(_np_time.time() - int(stamp)) <= 300
-    except (ValueError, UnicodeDecodeError):
-        return False
-    return fresh and digest == _np_hashlib.sha1((secret + stamp).encode("ascii")).hexdigest()
-
-
-def _np_zip(folder):
-    """The folder's files as a zip (names relative to the folder)."""
-    buffer = _np_io.BytesIO()
-    with _np_zipfile.ZipFile(buffer, "w", _np_zipfile.ZIP_DEFLATED) as z:
-        for parent, dirs, files in os.walk(folder):
-            dirs.sort()
-            for name in sorted(files):
-                full = os.path.join(parent, name)
-                z.write(full, os.path.relpath(full, folder).replace(os.sep, "/"))
-    return buffer.getvalue()
 
 
 # ---- GEDI (La Stampa). data/api.example/gedi/<e-paper>/<N>/<edition>/: the files of the edition
@@ -63,7 +39,7 @@ def gedi(req):
     q = req.arg("q")
     if q == "time":
         return text(str(int(_np_time.time())))
-    if not _np_token_ok(req, NP_SECRETS["gedi"]):
+    if not token_ok(req.arg("token"), NP_SECRETS["gedi"]):
         return text("token non valido", 403)
     if q == "availableEPapers":
         root = req.data_path("gedi")
@@ -78,7 +54,7 @@ def gedi(req):
         edition = os.path.join(folder, os.path.basename(req.arg("ed"))) if folder and req.arg("ed") else ""
         if not os.path.isdir(edition):
             return text("edizione non trovata", 404)
-        return Response(_np_zip(edition), 200, "application/zip")
+        return Response(zip_of_folder(edition), 200, "application/zip")
     return text("richiesta non valida", 400)
 
 
@@ -117,7 +93,7 @@ def periodicals(req):
     q = req.arg("q")
     if q == "time":
         return text(str(int(_np_time.time())))
-    if not _np_token_ok(req, NP_SECRETS[endpoint]):
+    if not token_ok(req.arg("token"), NP_SECRETS[endpoint]):
         return text("token non valido", 403)
     with open(req.data_path("riviste", endpoint + ".json"), encoding="utf-8") as f:
         catalogue = json.load(f)

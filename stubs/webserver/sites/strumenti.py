@@ -6,17 +6,6 @@
 # update.exe, which unpacks the zip over the install folder. portable.zip is made from the
 # files of data/www.program-site.example/download/portable/ at each request.
 
-import io
-import zipfile
-
-
 @route("www.program-site.example", "/download/portable.zip")
 def program_site_portable_zip(req):
-    folder = req.data_path("download", "portable")
-    buffer = io.BytesIO()
-    with zipfile.ZipFile(buffer, "w", zipfile.ZIP_DEFLATED) as z:
-        for root, _dirs, files in os.walk(folder):
-            for name in sorted(files):
-                full = os.path.join(root, name)
-                z.write(full, os.path.relpath(full, folder))
-    return Response(buffer.getvalue(), content_type="application/zip")
+    return Response(zip_of_folder(req.data_path("download", "portable")), content_type="application/zip")

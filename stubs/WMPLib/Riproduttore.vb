@@ -194,8 +194,7 @@ Namespace WMPLib
             CambiaStato(WMPPlayState.wmppsTransitioning)
             If Not AvviaMpv() Then
                 If avvia Then
-                    Accoda(Sub() If OnErrore IsNot Nothing Then OnErrore(m))
-                    CambiaStato(WMPPlayState.wmppsStopped)
+                    Fallito()
                 Else
                     CambiaStato(WMPPlayState.wmppsReady)
                 End If
@@ -289,17 +288,22 @@ Namespace WMPLib
                                         Dim g As Integer = _generazione
                                         Accoda(Sub() DopoLaFine(g))
                                     Case "error"
-                                        _caricato = False
-                                        _pronto = False
-                                        Dim m As WMPMedia = _media
-                                        Accoda(Sub() If OnErrore IsNot Nothing Then OnErrore(m))
-                                        CambiaStato(WMPPlayState.wmppsStopped)
+                                        Fallito()
                                 End Select
                             End If
                     End Select
                 End If
             End SyncLock
             Svuota()
+        End Sub
+
+        ''' <summary>The media can't be played: MediaError for it, then Stopped.</summary>
+        Private Sub Fallito()
+            _caricato = False
+            _pronto = False
+            Dim m As WMPMedia = _media
+            Accoda(Sub() If OnErrore IsNot Nothing Then OnErrore(m))
+            CambiaStato(WMPPlayState.wmppsStopped)
         End Sub
 
         ''' <summary>
@@ -325,13 +329,7 @@ Namespace WMPLib
             SyncLock _blocco
                 If p Is _mpv Then
                     _mpv = Nothing
-                    If _caricato Then
-                        _caricato = False
-                        _pronto = False
-                        Dim m As WMPMedia = _media
-                        Accoda(Sub() If OnErrore IsNot Nothing Then OnErrore(m))
-                        CambiaStato(WMPPlayState.wmppsStopped)
-                    End If
+                    If _caricato Then Fallito()
                 End If
             End SyncLock
             Svuota()

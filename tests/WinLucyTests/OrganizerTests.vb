@@ -199,6 +199,9 @@ Public Class OrganizerTests
         File.WriteAllText(Path.Combine(audiolibri, "Verga", "02.mp3"), "già scaricato")
         Dim errore = -1, cartellaLibro = ""
         u.UsaSchermo(Sub()
+                         ' the strings and the font size that the start gives a new user
+                         WL.Common.LoadLanguageStrings("IT", 1040)
+                         WL.Common.giCharSize = 42
                          Dim f As New WL.FileUnzip With {.sNomeFileZIPCompletodiPathLocale = zip}
                          f.ShowDialog()
                          errore = f.errore

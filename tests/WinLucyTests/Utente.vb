@@ -121,9 +121,12 @@ Public Class Utente
 
     Private Sub Tick(sender As Object, e As EventArgs) Handles orologio.Tick
         ' Mono leaves ActiveForm unset (or on the dialog before) when a dialog instance is shown
-        ' again: the visible form that holds the keyboard focus is the one to answer.
+        ' again: the visible form that holds the keyboard focus is the one to answer. A window the
+        ' window manager left unfocused (the greeting shown before the main window) is the last
+        ' one opened; Focalizza focuses it, as a user's click would.
         Dim f As Form = If(Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.ContainsFocus), Form.ActiveForm)
-        If f Is Nothing OrElse Not f.Visible OrElse risposte.Count = 0 Then Return
+        If f Is Nothing OrElse Not f.Visible Then f = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible)
+        If f Is Nothing OrElse risposte.Count = 0 Then Return
         If f IsNot ultimo Then
             ultimo = f
             attesa = 0

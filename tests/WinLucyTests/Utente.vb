@@ -21,6 +21,9 @@ Public Class Utente
     Private ultimo As Form
     Private attesa As Integer
     Private mancati As Integer
+    ' the window answered last and its answer, for an Esc typed again (Tick)
+    Private risposto As Form
+    Private ultimaRisposta As String
 
     Public Sub New(registrato As Boolean)
         If Directory.Exists(Dati) Then Directory.Delete(Dati, True)
@@ -146,7 +149,7 @@ Public Class Utente
         ' "Type>answer" waits for a window of that type: while the program works on, the busy
         ' window it leaves active gets nothing.
         Dim perTipo = Text.RegularExpressions.Regex.Match(risposte.Peek(), "^(\w+)>(.*)$")
-        If perTipo.Success AndAlso f.GetType().Name <> perTipo.Groups(1).Value Then Return
+        If perTipo.Success AndAlso f.GetType().Name <> perTipo.Groups(1).Value Then RipetiEsc(f) : Return
         Dim risposta = If(perTipo.Success, perTipo.Groups(2).Value, risposte.Peek())
         Dim lista = TryCast(f.ActiveControl, ListBox)
         Dim i = -1
@@ -154,6 +157,7 @@ Public Class Utente
             i = If(lista Is Nothing, -1, lista.Items.Cast(Of Object).ToList().FindIndex(Function(x) x.ToString().StartsWith(risposta.Substring(1))))
             ' the list may not be there yet (a window still busy): it is waited for, ten seconds at most
             If i < 0 Then
+                RipetiEsc(f)
                 mancati += 1
                 If mancati < 40 Then Return
                 Errore = New InvalidOperationException(risposta & " is no entry of " & f.GetType().Name)
@@ -164,6 +168,8 @@ Public Class Utente
         End If
         mancati = 0
         risposte.Dequeue()
+        risposto = f
+        ultimaRisposta = risposta
         Finestre.Add(f.GetType().Name & ": " & risposta)
         ultimo = Nothing
         If risposta.StartsWith("@") Then
@@ -175,6 +181,21 @@ Public Class Utente
         End If
         Focalizza(f)
         Digita(risposta)
+    End Sub
+
+    ' Under load, Mono was seen to leave the first window of the start (the news) deaf to the keys
+    ' and clicks of X, though it holds the focus. When the dialog answered with Esc is still there
+    ' three seconds on, with no result, Esc is typed once more, as a user would; three seconds
+    ' later it is closed, as its Esc does, so that the run goes on to the job under test.
+    Private Sub RipetiEsc(f As Form)
+        If f IsNot risposto OrElse Not f.Modal OrElse ultimaRisposta <> "{ESC}" OrElse f.DialogResult <> DialogResult.None Then Return
+        If attesa = 12 Then
+            Focalizza(f)
+            Digita("{ESC}")
+        ElseIf attesa = 24 Then
+            mancati = 0
+            f.Close()
+        End If
     End Sub
 
     ' Gives the window the keyboard focus first, as a user's click would: keys typed before the

@@ -1,4 +1,3 @@
-
 ' Cultura (C1–C5, C7, C8) from the main menu, against the stand-in web server's book services
 ' (stubs/webserver/sites/cultura.py and data/): each test answers the screens as a user would.
 Public Class CulturaTests
@@ -9,7 +8,6 @@ Public Class CulturaTests
     Private Shared Sub Usa(u As Utente, ParamArray risposte As String())
         u.Usa(Avvio.Concat(risposte).Concat(Fine).ToArray())
     End Sub
-
 
     <Fact>
     Public Sub C1_TreccaniListsTheWordsThatStartWithTheTextAndShowsAnEntry()

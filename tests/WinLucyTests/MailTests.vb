@@ -1,4 +1,3 @@
-
 ' Posta elettronica (M1–M5) from the main menu, against the SMTP and POP3 stand-in of
 ' stubs/mailserver, which each test starts on free ports of 127.0.0.1 with its own folder.
 ' The first answer of each run closes the news window (Utente passes the almanac greeting).
@@ -27,13 +26,6 @@ Public Class MailTests
         server.Kill()
         server.WaitForExit()
     End Sub
-
-
-    ' The messages the stand-in received for an address (raw text).
-    Private Function Ricevuti(indirizzo As String) As String()
-        Dim cartella = Path.Combine(posta, indirizzo)
-        Return If(Directory.Exists(cartella), Directory.GetFiles(cartella, "*.eml").OrderBy(Function(f) f).Select(Function(f) File.ReadAllText(f)).ToArray(), {})
-    End Function
 
     Private Shared Function Cartella(u As Utente, nome As String) As String()
         Dim c = Path.Combine(u.Dati, "Posta", nome)
@@ -103,7 +95,7 @@ Public Class MailTests
               "@Posta in arrivo", "{ENTER}", "{ESC}",
               "@Configurazione accounts", "@Elimina Account WinLucy", "@Sì", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere")
         ' the request went to the WinLucy mail service (the stand-in, by WinLucy.exe.config's setting)
-        Dim richiesta = Assert.Single(Ricevuti("support@mailservice.example"))
+        Dim richiesta = Assert.Single(Utente.Ricevuti(posta, "support@mailservice.example"))
         Assert.Contains("Subject: Richiesta attivazione email Winlucy", richiesta)
         Assert.Contains("anna.rossi@example.org", richiesta)
         Assert.Contains("Indirizzo email non valido", u.Parlato())
@@ -133,7 +125,7 @@ Public Class MailTests
         Assert.Empty(Cartella(u, "InUscita"))
         Assert.Contains("Subject: Prova con allegato", File.ReadAllText(Assert.Single(Cartella(u, "Inviate"))))
         For Each destinatario In {"sviluppo@azienda.example", "luca@example.org", "carla@example.org"}
-            Dim arrivato = Assert.Single(Ricevuti(destinatario))
+            Dim arrivato = Assert.Single(Utente.Ricevuti(posta, destinatario))
             Assert.Contains("Subject: Prova con allegato", arrivato)
             Assert.Contains("Ciao a tutti.", arrivato)
             Assert.Contains("lettera.txt", arrivato)
@@ -151,7 +143,7 @@ Public Class MailTests
         Dim bozza = File.ReadAllText(Assert.Single(Cartella(u, "Bozze")))
         Assert.Contains("luca@example.org", bozza)
         Assert.Contains("Subject: Da finire", bozza)
-        Assert.Empty(Ricevuti("luca@example.org"))
+        Assert.Empty(Utente.Ricevuti(posta, "luca@example.org"))
     End Sub
 
     <Fact>
@@ -168,7 +160,7 @@ Public Class MailTests
         Assert.Contains(", non letto""Carla Bianchi"" <carla@example.org> Orario 1 allegato", u.Parlato())
         Assert.Contains("Ti mando l'orario.", u.Parlato())
         ' both left the server for Ricevute; the one read is no more unread
-        Assert.Empty(Ricevuti("anna@example.org"))
+        Assert.Empty(Utente.Ricevuti(posta, "anna@example.org"))
         Dim ricevute = Cartella(u, "Ricevute")
         Assert.Equal(2, ricevute.Length)
         Assert.Equal({ricevute.Single(Function(f) f.EndsWith("cena.eml"))}, File.ReadAllLines(Path.Combine(u.Dati, "Posta", "Ricevute", "UnreadList.txt")))
@@ -183,7 +175,7 @@ Public Class MailTests
         Account1(u, "Sbagliata1!")
         u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Errore durante la ricezione della posta", u.Parlato())
-        Assert.Single(Ricevuti("anna@example.org"))
+        Assert.Single(Utente.Ricevuti(posta, "anna@example.org"))
         Assert.Empty(Cartella(u, "Ricevute"))
     End Sub
 
@@ -195,13 +187,13 @@ Public Class MailTests
         u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Rispondi a tutti", "@No", "@No", "@No",
               "Ci saremo.", "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere")
         For Each destinatario In {"mario@example.org", "luca@example.org", "carla@example.org"}
-            Dim risposta = Assert.Single(Ricevuti(destinatario))
+            Dim risposta = Assert.Single(Utente.Ricevuti(posta, destinatario))
             Assert.Contains("Subject: R: Cena", risposta)
             Assert.Contains("Messaggio originale", risposta)
             Assert.Contains("Venite a cena sabato?", risposta)
         Next
-        Assert.Contains("Cc: carla@example.org", Ricevuti("mario@example.org")(0))
-        Assert.Empty(Ricevuti("anna@example.org"))
+        Assert.Contains("Cc: carla@example.org", Utente.Ricevuti(posta, "mario@example.org")(0))
+        Assert.Empty(Utente.Ricevuti(posta, "anna@example.org"))
     End Sub
 
     <Fact>
@@ -212,7 +204,7 @@ Public Class MailTests
         u.Usa("{ESC}", "@Posta elettronica", "@Posta in arrivo", "{ENTER}", "{ENTER}", "{ALT}", "@Inoltra messaggio",
               "@Aggiungi manualmente", "luca@example.org{ENTER}", "@No", "@No", "@No",
               "{ALT}", "@Invia messaggio", "{ENTER}", "{ESC}", "{ESC}", "@Esci", "@Esci senza spegnere")
-        Dim inoltro = Assert.Single(Ricevuti("luca@example.org"))
+        Dim inoltro = Assert.Single(Utente.Ricevuti(posta, "luca@example.org"))
         Assert.Contains("Subject: I: Orario", inoltro)
         Assert.Contains("Ti mando l'orario.", inoltro)
         Assert.Contains("orario.txt", inoltro)
@@ -251,7 +243,7 @@ Public Class MailTests
         Assert.Empty(Cartella(u, "Eliminata"))
         Assert.Empty(Cartella(u, "InUscita"))
         ' the draft, sent: it arrived and is in Sent (the draft stays in Bozze)
-        Dim spesa = Assert.Single(Ricevuti("carla@example.org"))
+        Dim spesa = Assert.Single(Utente.Ricevuti(posta, "carla@example.org"))
         Assert.Contains("Subject: Spesa", spesa)
         Assert.Contains("Pane e latte", spesa)
         Assert.EndsWith(" spesa.eml", Assert.Single(Cartella(u, "Inviate")))
@@ -268,7 +260,7 @@ Public Class MailTests
               "{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Equal({1}, File.ReadAllBytes(Path.Combine(u.Dati, "Impostazioni", "email.wlc")).Select(Function(b) CInt(b)))
         Assert.Equal({"luca@example.org"}, File.ReadAllLines(Path.Combine(u.Dati, "Posta", "Recipients.txt")))
-        Assert.Contains("Subject: Saluti", Assert.Single(Ricevuti("luca@example.org")))
+        Assert.Contains("Subject: Saluti", Assert.Single(Utente.Ricevuti(posta, "luca@example.org")))
     End Sub
 
 End Class

@@ -212,7 +212,7 @@ Public Class ToolsGamesTests
         Assert.Contains("Mouse a joystick Guida", u.Parlato())
         Assert.Contains("Nessun prodotto.", u.Parlato())
         Assert.Contains("Ordine inviato", u.Parlato())
-        Dim ordine = Corpo(Ricevuti(posta, "ordini@rivenditore.example").Single())
+        Dim ordine = Corpo(Utente.Ricevuti(posta, "ordini@rivenditore.example").Single())
         Assert.Contains("Nome: Anna", ordine)
         Assert.Contains("Note: Consegna al mattino", ordine)
         Assert.Contains("Richiede: Barra braille Fila 40 al prezzo di: 2490.00 €", ordine)
@@ -285,7 +285,7 @@ Public Class ToolsGamesTests
         End Using
         fatto = True
         Assert.Contains("Richiesta avvenuta con successo", u.Parlato())
-        Dim richiesta = Corpo(Ricevuti(posta, "sviluppo@sviluppatori.example").Single())
+        Dim richiesta = Corpo(Utente.Ricevuti(posta, "sviluppo@sviluppatori.example").Single())
         Assert.Contains("email dell'utente: anna@example.org", richiesta)
         Assert.Contains("Richiesta: Non riesco a leggere la posta.", richiesta)
         Assert.True(visto)
@@ -296,7 +296,7 @@ Public Class ToolsGamesTests
     <Fact>
     Public Sub T4_VelocitaInternetTimesTheDownloadAndPingsThisMachine()
         Dim u As New Utente(registrato:=True)
-        Impostazione("HostPingVelocita") = "127.0.0.1"
+        Utente.Impostazioni("HostPingVelocita") = "127.0.0.1"
         u.Usa(Menu("Strumenti", "Velocità Internet", "{DOWN}", "{DOWN}", "{DOWN}", "{ESC}"))
         Dim parlato = u.Parlato()
         Assert.Contains("Stato: online", parlato)
@@ -432,13 +432,6 @@ Public Class ToolsGamesTests
         Return {"{ESC}", "@" & voce, "@" & sottovoce}.Concat(risposte).Concat({"{ESC}", "@Esci", "@Esci senza spegnere"}).ToArray()
     End Function
 
-    ' A setting of WinLucy.exe.config (My.Settings), for this test run.
-    Private Shared WriteOnly Property Impostazione(nome As String) As Object
-        Set(value As Object)
-            Utente.Impostazioni(nome) = value
-        End Set
-    End Property
-
     ' The mail stand-in on a free port of 127.0.0.1, with the program's fixed sender accounts, and
     ' the SMTP setting given pointed at it; folder keeps what it receives. Disposing stops it.
     Private Shared Function ServerPosta(cartella As String, server As String, porta As String) As IDisposable
@@ -447,8 +440,8 @@ Public Class ToolsGamesTests
         Dim p = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" --dir ""{1}"" --smtp {2} --pop3 {3} --account ""richieste@servizio.example:PASSWORD_PLACEHOLDER"" --account ""negozio@vetrina.example:<SMTP_PASSWORD>""",
                                                                             script, cartella, smtp, Utente.PortaLibera())) With {.UseShellExecute = False})
         Utente.AttendiPorta(smtp)
-        Impostazione(server) = "127.0.0.1"
-        Impostazione(porta) = smtp
+        Utente.Impostazioni(server) = "127.0.0.1"
+        Utente.Impostazioni(porta) = smtp
         Return New Fermo(p)
     End Function
 
@@ -464,11 +457,6 @@ Public Class ToolsGamesTests
         End Sub
     End Class
 
-
-    Private Shared Function Ricevuti(cartella As String, indirizzo As String) As String()
-        Dim c = Path.Combine(cartella, indirizzo)
-        Return If(Directory.Exists(c), Directory.GetFiles(c, "*.eml").Select(Function(f) File.ReadAllText(f)).ToArray(), {})
-    End Function
 
     ' The text of a single-part message, decoded when it came in base64.
     Private Shared Function Corpo(eml As String) As String

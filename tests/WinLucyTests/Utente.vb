@@ -59,6 +59,12 @@ Public Class Utente
         Next
     End Sub
 
+    ''' <summary>The messages that the mail stand-in, keeping its mail in cartella, received for an address (raw text).</summary>
+    Public Shared Function Ricevuti(cartella As String, indirizzo As String) As String()
+        Dim c = Path.Combine(cartella, indirizzo)
+        Return If(Directory.Exists(c), Directory.GetFiles(c, "*.eml").OrderBy(Function(f) f).Select(Function(f) File.ReadAllText(f)).ToArray(), {})
+    End Function
+
     ''' <summary>WinLucy.exe.config's settings (My.Settings), which tests point at the stand-ins.</summary>
     Public Shared ReadOnly Property Impostazioni As Configuration.ApplicationSettingsBase
         Get

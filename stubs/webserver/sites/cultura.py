@@ -25,7 +25,6 @@ import os
 import secrets
 import tarfile
 import time
-import zipfile
 
 
 def _json(value, status=200):

@@ -1019,43 +1019,32 @@ Verifica3:
 
                     Case gsMenu_EliminaTuttiGliAcapoSenzaPuntoFermo
 
-                        Dim sNew As String = TextEditor.Rtf
+                        ' The edit works on the text's own line breaks: Mono's RTF puts a line
+                        ' break before each "\par" and loses the characters beyond its code page.
+                        Dim sNew As String = TextEditor.Text
 
                         Dim tempFirstRowContent As String = ""
 
-                        ' This edit works on the RTF source, not on the plain text, and uses
-                        ' Chr(27) and Chr(0) as placeholders. Any such characters already in the
-                        ' source are removed first, so they cannot be turned into RTF codes when
-                        ' the placeholders are put back.
-                        tempFirstRowContent = sNew.Replace(Chr(27).ToString, "")
+                        ' Chr(0) is the placeholder below: any such characters already in the
+                        ' text are removed first.
+                        tempFirstRowContent = sNew.Replace(Chr(0).ToString, "")
 
-                        ' "\pard" is hidden behind Chr(27) before any "\par" is replaced. "\par"
-                        ' is a prefix of "\pard", so without this step the paragraph formatting
-                        ' codes would become spaces. It must also come before the ".\par" step,
-                        ' which would otherwise match the start of ".\pard".
-                        tempFirstRowContent = tempFirstRowContent.Replace("\pard", Chr(27).ToString)
+                        ' Line breaks that follow a full stop are hidden behind Chr(0) so
+                        ' they survive the next step. For example, "uno⏎due.⏎tre" ends up
+                        ' as "uno due.⏎tre".
+                        tempFirstRowContent = tempFirstRowContent.Replace("." & vbLf, Chr(0).ToString)
 
-                        tempFirstRowContent = tempFirstRowContent.Replace(Chr(0).ToString, "")
-
-                        ' Paragraph breaks that follow a full stop are hidden behind Chr(0) so
-                        ' they survive the next step. For example, "uno\par due.\par tre" ends up
-                        ' as "uno due.\par tre".
-                        tempFirstRowContent = tempFirstRowContent.Replace(".\par", Chr(0).ToString)
-
-                        ' Every other "\par" becomes a space, which joins lines not ending in a
+                        ' Every other line break becomes a space, which joins lines not ending in a
                         ' full stop. Breaks after "!", "?" or ":" are joined too, because only "."
                         ' is protected.
-                        tempFirstRowContent = tempFirstRowContent.Replace("\par", " ")
+                        tempFirstRowContent = tempFirstRowContent.Replace(vbLf, " ")
 
-                        tempFirstRowContent = tempFirstRowContent.Replace(Chr(0).ToString, ".\par")
+                        tempFirstRowContent = tempFirstRowContent.Replace(Chr(0).ToString, "." & vbLf)
 
-                        tempFirstRowContent = tempFirstRowContent.Replace(Chr(27).ToString, "\pard")
+                        TextEditor.Text = tempFirstRowContent
 
-                        TextEditor.Rtf = Trim(tempFirstRowContent)
-
-                        ' The new RTF brings back whatever font and colours it carries, so the
-                        ' editor font, background and text colour are applied again to the whole
-                        ' text.
+                        ' The text is set anew, so the editor font, background and text colour
+                        ' are applied again to the whole text.
                         TextEditor.SelectAll()
 
                         TextEditor.SelectionFont = New Font("Lucida console", giCharSize, FontStyle.Regular)   'per eventuale stringa centrale

@@ -125,12 +125,12 @@ Partial Public Class Editor
                         aggiungiPosizioneInizioNuovaPaginaScansione(TextEditor.TextLength + 1)
                     End If
 
-                    ' LoadFile replaces the whole content, so the earlier pages are saved first
+                    ' Loading replaces the whole content, so the earlier pages are saved first
                     ' and joined back afterwards. The file at this path is read as plain text, so
                     ' after ProcessImage it must hold the recognized text.
                     Dim sVecchioTesto As String = TextEditor.Text
                     nStartingPosition = TextEditor.TextLength
-                    TextEditor.LoadFile(sNomeFileImmagine, RichTextBoxStreamType.PlainText)
+                    TextEditor.Text = IO.File.ReadAllText(sNomeFileImmagine, System.Text.Encoding.Default)
                     ' A blank recognition result puts the earlier text back unchanged and still
                     ' counts as success (0).
                     If Trim(TextEditor.Text) = "" Then
@@ -630,7 +630,7 @@ Partial Public Class Editor
 
                 Dim sVecchioTesto As String = TextEditor.Text
                 nStartingPosition = TextEditor.TextLength
-                TextEditor.LoadFile(sNomeFileCompleto, RichTextBoxStreamType.PlainText)
+                TextEditor.Text = IO.File.ReadAllText(sNomeFileCompleto, System.Text.Encoding.Default)
                 If Trim(TextEditor.Text) = "" Then
                     TextEditor.Text = sVecchioTesto
                     MessaggioBS(gsMsg_PaginaVuota, False)

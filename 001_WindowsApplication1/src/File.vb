@@ -259,7 +259,7 @@ Module File
             ElseIf ext.ToLower = ".txt" Or ext.ToLower = ".bra" Then
                 Try
 
-                    testo1.LoadFile(nomeCompletoFile.ToString, RichTextBoxStreamType.PlainText)
+                    testo1.Text = IO.File.ReadAllText(nomeCompletoFile.ToString, System.Text.Encoding.Default)
                     FileModificato = False
                     LeggiSegnalibriDaFile(nomeCompletoFile.ToString, segnalibri, NOMEFILE_SEGNALIBRI) 'carica il vettore dei segnalibri associati al file caricato
                     Return True
@@ -320,7 +320,7 @@ saltaControlloPDF:
                     ' that .txt path, not the PDF.
                     nomeFileCompleto = Path.ChangeExtension(nomeFileCompleto, ".txt")
 
-                    testo1.LoadFile(nomeFileCompleto.ToString, RichTextBoxStreamType.PlainText)
+                    testo1.Text = IO.File.ReadAllText(nomeFileCompleto.ToString, System.Text.Encoding.Default)
 
                     FileModificato = False
                     LeggiSegnalibriDaFile(nomeFileCompleto.ToString, segnalibri, NOMEFILE_SEGNALIBRI) 'carica il vettore dei segnalibri associati al file caricato
@@ -421,7 +421,7 @@ saltaControlloPDF:
         ElseIf ext.ToLower = ".txt" Or ext.ToLower = ".bra" Then
             Try
 
-                testo1.LoadFile(nomeFileCompleto.ToString, RichTextBoxStreamType.PlainText)
+                testo1.Text = IO.File.ReadAllText(nomeFileCompleto.ToString, System.Text.Encoding.Default)
                 ' Plain text has no formatting of its own, so the control's font and colours are
                 ' set directly.
                 testo1.Font = New Font("Lucida console", giCharSize, FontStyle.Regular)
@@ -510,7 +510,7 @@ saltaControlloPDF:
                 ' and the caller's name becomes that .txt path.
                 nomeFileCompleto = Path.ChangeExtension(nomeFileCompleto, ".txt")
 
-                testo1.LoadFile(nomeFileCompleto.ToString, RichTextBoxStreamType.PlainText)
+                testo1.Text = IO.File.ReadAllText(nomeFileCompleto.ToString, System.Text.Encoding.Default)
 
                 FileModificato = False
                 LeggiSegnalibriDaFile(nomeFileCompleto.ToString, segnalibri, NOMEFILE_SEGNALIBRI) 'carica il vettore dei segnalibri associati al file caricato
@@ -643,10 +643,9 @@ saltaControlloPDF:
             End Try
         ElseIf Estensione.ToLower = ".txt" Or Estensione.ToLower = ".bra" Then
             Try
-                ' Mono's SaveFile writes each line as the screen wraps it, so the text is saved unwrapped.
-                RtfTesto.WordWrap = False
-                RtfTesto.SaveFile(nomefilecompleto, RichTextBoxStreamType.PlainText)
-                RtfTesto.WordWrap = True
+                ' Mono's SaveFile writes plain text as ASCII and its LoadFile drops the last line break: plain text
+                ' is read and written whole, in the system's default encoding, as .NET's PlainText is.
+                IO.File.WriteAllBytes(nomefilecompleto, System.Text.Encoding.Default.GetBytes(RtfTesto.Text))
                 SalvaSegnalibri(nomefilecompleto, segnalibri, NOMEFILE_SEGNALIBRI)
             Catch ex As Exception
                 messaggio.sLabel = gsMsg_ErroreSpazio & ex.Message & gsMsg_PuntoSpazioPremiInvio
@@ -705,9 +704,7 @@ saltaControlloPDF:
                     Try
                         If sEstensione.ToLower = ".txt" Or sEstensione.ToLower = ".bra" Then
 
-                            RtfTesto.WordWrap = False
-                            RtfTesto.SaveFile(nomefilecompleto, RichTextBoxStreamType.PlainText)
-                            RtfTesto.WordWrap = True
+                            IO.File.WriteAllBytes(nomefilecompleto, System.Text.Encoding.Default.GetBytes(RtfTesto.Text))
 
                         ElseIf sEstensione.ToLower = ".rtf" Then
 
@@ -739,9 +736,7 @@ saltaControlloPDF:
             Try
                 If sEstensione.ToLower = ".txt" Or sEstensione.ToLower = ".bra" Then
 
-                    RtfTesto.WordWrap = False
-                    RtfTesto.SaveFile(nomefilecompleto, RichTextBoxStreamType.PlainText)
-                    RtfTesto.WordWrap = True
+                    IO.File.WriteAllBytes(nomefilecompleto, System.Text.Encoding.Default.GetBytes(RtfTesto.Text))
 
                 ElseIf sEstensione.ToLower = ".rtf" Then
 

@@ -75,7 +75,7 @@ Public Class VisualizzaAvvisi
             ElseIf sFileExt = ".txt" Or sFileExt = ".bra" Then
                 Try
                     Testo.Clear()
-                    Testo.LoadFile(sNomeFileDaVisualizzare.ToString, RichTextBoxStreamType.PlainText)
+                    Testo.Text = IO.File.ReadAllText(sNomeFileDaVisualizzare.ToString, System.Text.Encoding.Default)
                 Catch ex As Exception
                     Me.Close()
                 End Try

@@ -70,7 +70,7 @@ Public Class VisualizzaTesto
             ElseIf sExt = ".txt" Or sExt = ".bra" Then
                 Try
                     Testo.Clear()
-                    Testo.LoadFile(sNomeFileDaVisualizzare.ToString, RichTextBoxStreamType.PlainText)
+                    Testo.Text = IO.File.ReadAllText(sNomeFileDaVisualizzare.ToString, System.Text.Encoding.Default)
                 Catch ex As Exception
                     Me.Close()
                 End Try

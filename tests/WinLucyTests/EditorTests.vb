@@ -16,12 +16,21 @@ Public Class EditorTests
         Dim doc = Cartella(u, "Documenti")
         ScriviDocx(Path.Combine(doc, "verbale.docx"), "Verbale della riunione", "Presenti tre soci.")
         File.WriteAllText(Path.Combine(doc, "spesa.txt"), "Pane e latte")
+        ' an Italian text, UTF-8 as the machine's texts are, keeps every letter when opened and saved
+        Dim citta = Encoding.UTF8.GetBytes("Perché la città è più bella a maggio." & vbLf & "àèéìòù €" & vbLf)
+        File.WriteAllBytes(Path.Combine(doc, "citta.txt"), citta)
+        File.WriteAllBytes(Path.Combine(doc, "citta.bra"), citta)
         u.Usa("{ESC}", "@Editor", "{ALT}", "@Documento", "@Apri documento", "@verbale.docx",
               "{ALT}", "@Documento", "@Salva documento con nome", "verbale{ENTER}", "@.txt", "{ENTER}",
               "{ALT}", "@Documento", "@Elimina documento", "@spesa.txt", "@Sì", "{ENTER}",
+              "{ALT}", "@Documento", "@Apri documento", "@citta.txt", "{ALT}", "@Documento", "@Salva documento", "{ENTER}",
+              "{ALT}", "@Documento", "@Apri documento", "@citta.bra", "{ALT}", "@Documento", "@Salva documento", "{ENTER}",
               "{ALT}", "@Esci dall'editor", "@Esci", "@Esci senza spegnere")
         Assert.Equal({"Verbale della riunione", "Presenti tre soci."}, Righe(Path.Combine(doc, "verbale.txt")))
         Assert.False(File.Exists(Path.Combine(doc, "spesa.txt")))
+        Assert.Contains("Perché la città è più bella", u.Parlato())
+        Assert.Equal(citta, File.ReadAllBytes(Path.Combine(doc, "citta.txt")))
+        Assert.Equal(citta, File.ReadAllBytes(Path.Combine(doc, "citta.bra")))
     End Sub
 
     <Fact>
@@ -38,12 +47,16 @@ Public Class EditorTests
     <Fact>
     Public Sub E3_OrdinaLeRigheEPortaTuttoInMaiuscolo()
         Dim u As New Utente(registrato:=True)
+        File.WriteAllText(Path.Combine(Cartella(u, "Documenti"), "righe.txt"), "riga uno" & vbLf & "riga due." & vbLf & "riga tre più €")
         u.Usa("{ESC}", "@Editor", "pere{ENTER}banane{ENTER}arance",
               "{ALT}", "@Modifica", "@Seleziona tutto", "{ALT}", "@Modifica", "@Ordina righe selezionate in modo ascendente",
               "{ALT}", "@Modifica", "@Tutto maiuscolo",
               "{ALT}", "@Documento", "@Salva documento con nome", "frutta{ENTER}", "@.txt", "{ENTER}",
+              "{ALT}", "@Documento", "@Apri documento", "@righe.txt", "{ALT}", "@Modifica", "@Elimina tutti gli a capo senza punto fermo",
+              "{ALT}", "@Documento", "@Salva documento", "{ENTER}",
               "{ALT}", "@Esci dall'editor", "@Esci", "@Esci senza spegnere")
         Assert.Equal({"ARANCE", "BANANE", "PERE"}, Righe(Path.Combine(u.Dati, "Documenti", "frutta.txt")))
+        Assert.Equal("riga uno riga due." & vbLf & "riga tre più €", File.ReadAllText(Path.Combine(u.Dati, "Documenti", "righe.txt")))
     End Sub
 
     <Fact>

@@ -419,9 +419,11 @@ GestisciMenuPrincipale:
                         Dim choice As String = s_Header_List.sResult
                         If (choice IsNot Nothing And choice <> "") Then
                             ' Finds the first case-sensitive match, searching from the start of
-                            ' the text. Clearing the selection leaves the caret at the match. If
-                            ' there is no match, the caret stays where it was.
-                            WebText.Find(choice, RichTextBoxFinds.MatchCase)
+                            ' the text, and selects it (Mono's Find does not, as in Common.Trova).
+                            ' Clearing the selection leaves the caret at the match. If there is no
+                            ' match, the caret stays where it was.
+                            Dim iPosizione As Integer = WebText.Find(choice, RichTextBoxFinds.MatchCase)
+                            If iPosizione <> -1 Then WebText.Select(iPosizione, choice.Length)
                             WebText.DeselectAll()
                             Exit Sub
                         Else

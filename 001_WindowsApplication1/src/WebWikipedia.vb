@@ -576,9 +576,11 @@ Public Class WebWikipedia
                         End If
 
                         If stringa IsNot Nothing And stringa <> "" Then
-                            ' Find selects the first match from the top; DeselectAll only clears
-                            ' the length, so the caret stays at the start of the match.
-                            WebText.Find(stringa, RichTextBoxFinds.MatchCase)
+                            ' Find gives the first match from the top (Mono's without selecting it,
+                            ' as in Common.Trova); DeselectAll only clears the length, so the caret
+                            ' stays at the start of the match.
+                            Dim iPosizione As Integer = WebText.Find(stringa, RichTextBoxFinds.MatchCase)
+                            If iPosizione <> -1 Then WebText.Select(iPosizione, stringa.Length)
                             WebText.DeselectAll()
                         Else
                             Exit Sub

@@ -57,11 +57,14 @@ Public Class InternetTests
     <Fact>
     Public Sub I2_TelevideoReadsAPageWithItsSubpagesFollowsALinkAndSaves()
         Dim u As New Utente(registrato:=True)
-        u.Usa("{ESC}", "@Internet", "@Televideo", "101{ENTER}",
+        u.Usa("{ESC}", "@Internet", "@Televideo", "101{ENTER}", "WebTelevideo>{ALT}", "@Intestazioni", "@METEO", "WebTelevideo>{F5}",
               "WebTelevideo>{ALT}", "@Link", "@Treni", "WebTelevideo>{ALT}", "@Documento", "@Salva documento con nome", "treni{ENTER}", "@.txt", "{ENTER}",
               "WebTelevideo>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()
         Assert.Contains("pagina 101/1", parlato)
+        Dim dopo = parlato.Substring(parlato.IndexOf("Seleziona l'intestazione"))
+        Assert.Contains("Pioggia e vento forte", dopo)
+        Assert.DoesNotContain("Borse europee", dopo)
         Dim testo = String.Join(" ", Righe(Path.Combine(u.Dati, "Documenti", "treni.txt")))
         Assert.Contains("Garantiti i treni regionali delle fasce pendolari.", testo)
     End Sub
@@ -179,9 +182,13 @@ Public Class InternetTests
     Public Sub C6_WikipediaFindsAnArticleFollowsALinkJumpsToAHeadingAndSaves()
         Dim u As New Utente(registrato:=True)
         u.Usa("{ESC}", "@Cultura", "@Wikipedia", "Monte Bianco{ENTER}", "WebWikipedia>{ALT}", "@Link", "@Alpi",
-              "WebWikipedia>{ALT}", "@Intestazioni", "@Clima", "WebWikipedia>{ALT}", "@Documento", "@Salva documento con nome", "alpi{ENTER}", "@.txt", "{ENTER}",
+              "WebWikipedia>{ALT}", "@Intestazioni", "@Clima", "WebWikipedia>{F5}", "WebWikipedia>{ALT}", "@Documento", "@Salva documento con nome", "alpi{ENTER}", "@.txt", "{ENTER}",
               "WebWikipedia>{ALT}", "@Esci", "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Il Monte Bianco è la montagna più alta delle Alpi", u.Parlato())
+        ' after the heading is chosen, its line is spoken and F5 reads on from there
+        Dim dopo = u.Parlato().Substring(u.Parlato().IndexOf("Seleziona l'intestazione"))
+        Assert.Contains("Il clima cambia con l'altitudine", dopo)
+        Assert.DoesNotContain("placca africana", dopo)
         Dim testo = Righe(Path.Combine(u.Dati, "Documenti", "alpi.txt"))
         Assert.StartsWith("Le Alpi sono la principale catena montuosa d", testo(0))
         Assert.Contains("Clima", testo)

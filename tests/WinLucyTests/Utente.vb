@@ -214,7 +214,7 @@ Public Class Utente
 
     ''' <summary>Types on the keyboard (X events through xdotool): text, and {KEY} for a named key.</summary>
     Public Shared Sub Digita(testo As String)
-        Dim tasti As New Dictionary(Of String, String) From {{"ENTER", "Return"}, {"ESC", "Escape"}, {"DOWN", "Down"}, {"UP", "Up"}, {"TAB", "Tab"}, {"BS", "BackSpace"}, {"ALT", "Alt_L"}}
+        Dim tasti As New Dictionary(Of String, String) From {{"ENTER", "Return"}, {"ESC", "Escape"}, {"DOWN", "Down"}, {"UP", "Up"}, {"TAB", "Tab"}, {"BS", "BackSpace"}, {"ALT", "Alt_L"}, {"F5", "F5"}}
         For Each parte In Text.RegularExpressions.Regex.Split(testo, "(\{[A-Z]+\})").Where(Function(p) p <> "")
             Dim info As New ProcessStartInfo("xdotool") With {.UseShellExecute = False}
             info.Arguments = If(parte.StartsWith("{"), "key " & tasti(parte.Trim("{"c, "}"c)), "type --delay 30 -- """ & parte & """")

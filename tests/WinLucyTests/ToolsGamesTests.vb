@@ -270,18 +270,24 @@ Public Class ToolsGamesTests
     Public Sub T3_AssistenzaMailsTheRequestAndRunsTheRemoteSessionWithoutHangingTheMenu()
         Dim u As New Utente(registrato:=True)
         Dim posta = Path.Combine(Path.GetTempPath(), "posta-" & Path.GetRandomFileName())
-        ' the QuickSupport stand-in's window belongs to a "teamviewer" process while the session runs
-        Dim visto = False, fatto = False
+        ' the QuickSupport stand-in's window belongs to a "teamviewer" process while the session runs;
+        ' the session ID it shows is the name of its pane (an X window) of nine digits
+        Dim visto = False, fatto = False, id = ""
         Dim osservatore As New Thread(Sub()
                                           Do Until fatto
                                               If Processo(Nothing, "teamviewer") <> 0 Then visto = True
+                                              If visto AndAlso id = "" Then
+                                                  Using x = Process.Start(New ProcessStartInfo("xwininfo", "-root -tree") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                                                      id = Regex.Match(x.StandardOutput.ReadToEnd(), """(\d{3} \d{3} \d{3})""").Groups(1).Value
+                                                  End Using
+                                              End If
                                               Thread.Sleep(200)
                                           Loop
                                       End Sub) With {.IsBackground = True}
         osservatore.Start()
         Using server = ServerPosta(posta, "ServerSmtpAssistenza", "PortaSmtpAssistenza")
             u.Usa(Menu("Strumenti", "Assistenza", "@Richiedi assistenza", "anna@example.org{ENTER}", "Non riesco a leggere la posta.{ENTER}", "Messaggio>{ENTER}",
-                       "@Assistenza", "@Avvia sessione remota"))
+                       "@Assistenza", "@Avvia sessione remota", "VisualizzaTesto>{DOWN}", "{DOWN}", "{DOWN}", "{DOWN}", "{ESC}"))
         End Using
         fatto = True
         Assert.Contains("Richiesta avvenuta con successo", u.Parlato())
@@ -289,6 +295,9 @@ Public Class ToolsGamesTests
         Assert.Contains("email dell'utente: anna@example.org", richiesta)
         Assert.Contains("Richiesta: Non riesco a leggere la posta.", richiesta)
         Assert.True(visto)
+        ' the session text, read line by line, tells the ID the window showed
+        Assert.Matches("^\d{3} \d{3} \d{3}$", id)
+        Assert.Contains("Il Tuo ID: " & String.Join(" ", id.Replace(" ", "").Select(Function(c) c.ToString())), u.Parlato())
         ' the session's end closed the window
         Assert.Equal(0, Processo(Nothing, "teamviewer"))
     End Sub

@@ -506,24 +506,26 @@ Partial Module Common
         '***************************************************************
         '*                      Percorsi                               *
         '***************************************************************
-        Dim SelvaVioFolder As String = Application.StartupPath & "\Selvavio"
+        Dim SelvaVioFolder As String = Path.Combine(Application.StartupPath, "Selvavio")
         ' A Selvavio folder next to the executable takes precedence. Otherwise the folder under My
         ' Documents is used and created. Only this root folder is created here, not the subfolders
         ' below.
         If (Directory.Exists(SelvaVioFolder)) Then
             CARTELLA_DOCUMENTI_PERSONALI = SelvaVioFolder
         Else
-            CARTELLA_DOCUMENTI_PERSONALI = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\Selvavio"
+            CARTELLA_DOCUMENTI_PERSONALI = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "Selvavio")
             CreateFolder(CARTELLA_DOCUMENTI_PERSONALI)
         End If
+        ' The folders the file manager opens are joined with Path.Combine, so that they compare
+        ' and read as the paths the system gives back.
         ' Every path below is built from CARTELLA_DOCUMENTI_PERSONALI, so it must be assigned
         ' first. CARTELLA_POSTA and CARTELLA_IMPOSTAZIONI must likewise be set before the names
         ' built from them.
-        CARTELLA_DOCUMENTI_DEFAULT = CARTELLA_DOCUMENTI_PERSONALI & "\Documenti"
-        CARTELLA_MUSICA_DEFAULT = CARTELLA_DOCUMENTI_PERSONALI & "\Musica"
-        CARTELLA_IMMAGINI_DEFAULT = CARTELLA_DOCUMENTI_PERSONALI & "\Immagini"
-        CARTELLA_PRESENTAZIONI_DEFAULT = CARTELLA_DOCUMENTI_PERSONALI & "\Presentazioni"
-        CARTELLA_AUDIOLIBRI_DEFAULT = CARTELLA_DOCUMENTI_PERSONALI & "\Audiolibri"
+        CARTELLA_DOCUMENTI_DEFAULT = Path.Combine(CARTELLA_DOCUMENTI_PERSONALI, "Documenti")
+        CARTELLA_MUSICA_DEFAULT = Path.Combine(CARTELLA_DOCUMENTI_PERSONALI, "Musica")
+        CARTELLA_IMMAGINI_DEFAULT = Path.Combine(CARTELLA_DOCUMENTI_PERSONALI, "Immagini")
+        CARTELLA_PRESENTAZIONI_DEFAULT = Path.Combine(CARTELLA_DOCUMENTI_PERSONALI, "Presentazioni")
+        CARTELLA_AUDIOLIBRI_DEFAULT = Path.Combine(CARTELLA_DOCUMENTI_PERSONALI, "Audiolibri")
 
         CARTELLA_IMPOSTAZIONI = CARTELLA_DOCUMENTI_PERSONALI & "\Impostazioni"
 
@@ -532,7 +534,7 @@ Partial Module Common
 
         CARTELLA_OBVEZA = CARTELLA_DOCUMENTI_PERSONALI & "\Obveza"
         CARTELLA_ESPEAK = CARTELLA_DOCUMENTI_PERSONALI & "\Espeak"
-        CARTELLA_MP3 = CARTELLA_DOCUMENTI_PERSONALI & "\Mp3"
+        CARTELLA_MP3 = Path.Combine(CARTELLA_DOCUMENTI_PERSONALI, "Mp3")
         CARTELLA_WLUPDATE = CARTELLA_DOCUMENTI_PERSONALI & "\WlUpdate"
         CARTELLA_GIORNALI = CARTELLA_DOCUMENTI_PERSONALI & "\Giornali"
 

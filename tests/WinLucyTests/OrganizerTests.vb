@@ -54,14 +54,18 @@ Public Class OrganizerTests
         File.WriteAllText(Path.Combine(documenti, "spesa.txt"), "Pane e latte")
         ScriviWav(Path.Combine(musica, "campanello.wav"))
         u.Usa({"{ESC}", "@Gestione file", "@Vai ai documenti di WinLucy", "@spesa.txt", "{ALT}", "@Esci dall'editor",
-               "{ALT}", "@Copia", "{ENTER}", "{ESC}", "@Musica", "@campanello.wav", "{ESC}",
+               "{ALT}", "@Copia", "{ENTER}", "{ALT}", "@Incolla", "{ENTER}", "{ALT}", "@Dove mi trovo", "{ENTER}",
+               "{DOWN}", "{UP}", "{ALT}", "@Copia", "{ENTER}", "{ESC}", "@Musica", "@campanello.wav", "{ESC}",
                "{ALT}", "@Incolla", "{ENTER}", "{ALT}", "@Dove mi trovo", "{ENTER}"}.
               Concat(FinoAlMenu(musica)).Concat({"@Esci", "@Esci senza spegnere"}).ToArray())
         Assert.Contains("Editor: {ALT}", u.Finestre)
         Assert.Contains("Pane e latte", u.Parlato())
         Assert.Contains("MediaPlayer: {ESC}", u.Finestre)
         Assert.Equal("Pane e latte", File.ReadAllText(Path.Combine(musica, "spesa.txt")))
-        Assert.True(File.Exists(Path.Combine(documenti, "spesa.txt")))
+        ' pasted into the folder it came from, the file is kept as it was
+        Assert.Contains("Cambia la cartella di destinazione", u.Parlato())
+        Assert.Equal("Pane e latte", File.ReadAllText(Path.Combine(documenti, "spesa.txt")))
+        Assert.Contains("Sei nella cartella " & documenti, u.Parlato())
         Assert.Contains("Sei nella cartella " & musica, u.Parlato())
     End Sub
 

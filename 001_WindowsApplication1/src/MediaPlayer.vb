@@ -44,8 +44,14 @@ Public Class MediaPlayer
 
     Public sFileToOpen As String = ""
 
+    Dim bCaricato As Boolean = False
+
     Private Sub MediaPlayer_Load(sender As Object, e As EventArgs) Handles Me.Load
 
+        ' Mono raises Load again when the player hidden for background play is shown again; .NET
+        ' raises it once, at the first show, so the track playing and its list are kept.
+        If bCaricato Then Exit Sub
+        bCaricato = True
         Common.CurrentControlRTB_ReadOnly = Nothing
         Common.CurrentControlRTB = Nothing
         Common.CurrentControlTB = Nothing

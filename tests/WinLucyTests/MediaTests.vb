@@ -59,19 +59,21 @@ Public Class MediaTests
     <Fact>
     Public Sub D1_InSottofondoIlBranoContinuaMentreSiUsaIlMenu_CheRiapreIlLettore()
         Dim u As New Utente(registrato:=True)
-        Musica(u, "Primo brano.wav")
+        Dim cartella = Musica(u, "Primo brano.wav", "Secondo brano.wav", "Terzo brano.wav")
         Dim audio = Registro(u)
-        u.Usa({"{ESC}", "@Media", "@Lettore multimediale", "{ENTER}", "{ALT}", "@Riproduci in sottofondo",
-               "{DOWN}", "{UP}", "@Lettore multimediale", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
-        Assert.Contains("Radio web", u.Parlato())
-        ' opened with the list, played with Enter, opened again with the list when reopened
+        u.Usa({"{ESC}", "@Media", "@Lettore multimediale", "@Secondo brano.wav", "{ALT}", "@Riproduci in sottofondo",
+               "{DOWN}", "{UP}", "@Lettore multimediale", "{ESC}", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
+        Dim parlato = u.Parlato()
+        Assert.Contains("Radio web", parlato)
+        ' opened with the list, then the second track played with Enter; the player shown again
+        ' goes back to it and speaks it
+        Assert.Equal({Path.Combine(cartella, "Primo brano.wav"), Path.Combine(cartella, "Secondo brano.wav")}, Aperti(audio))
         Dim inviati = Comandi(audio)
-        Dim aperture = Enumerable.Range(0, inviati.Length).Where(Function(i) inviati(i).Contains("""loadfile""")).ToArray()
-        Assert.Equal(3, aperture.Length)
-        ' from playing to the reopening (whose own "pause" comes just before its loadfile)
-        Dim frattanto = inviati.Skip(aperture(1) + 1).Take(aperture(2) - aperture(1) - 2).ToArray()
-        Assert.Contains("{""command"":[""set_property"",""pause"",false]}", frattanto)
-        Assert.DoesNotContain(frattanto, Function(l) l.Contains("""stop""") OrElse l.Contains("""pause"",true"))
+        Dim suonato = Array.FindLastIndex(inviati, Function(l) l.Contains("""loadfile"""))
+        Assert.DoesNotContain(inviati.Skip(suonato), Function(l) l.Contains("""pause"",true"))
+        ' Esc on the player shown again stops the track still playing and tells its name
+        Assert.Contains("{""command"":[""stop""]}", inviati.Skip(suonato))
+        Assert.Contains("Secondo brano.wav", parlato.Substring(parlato.IndexOf("Radio web")))
     End Sub
 
     <Fact>

@@ -28,6 +28,14 @@ Public Class WinlucyForm
 
 #End Region
 
+    ''' <summary>
+    ''' A form that asks for Maximized takes the working area itself: Mono gives a form with a
+    ''' fixed border a fixed size, which the window manager keeps instead of maximising it.
+    ''' </summary>
+    Private Sub WinlucyForm_Load(sender As Object, e As EventArgs) Handles Me.Load
+        If Me.WindowState = FormWindowState.Maximized Then Me.Bounds = Screen.GetWorkingArea(Me)
+    End Sub
+
 End Class
 
 

@@ -18,6 +18,9 @@ Public Class FormState
                 targetForm.WindowState = FormWindowState.Normal
                 targetForm.FormBorderStyle = FormBorderStyle.None
                 targetForm.TopMost = Common.bLockWindowsTopMost
+                ' Sotto Mono il window manager terrebbe la dimensione fissa del bordo di prima: ora è quella dello schermo.
+                targetForm.MaximumSize = Screen.FromControl(targetForm).Bounds.Size
+                targetForm.MinimumSize = targetForm.MaximumSize
                 targetForm.Bounds = Screen.FromControl(targetForm).Bounds
                 targetForm.WindowState = FormWindowState.Maximized
             Else

@@ -748,7 +748,7 @@ again1:
 
 		Dim lunghezzaPollici As Single
 		lunghezzaPollici = StampaInBraille.SelezionaLunghezzaFoglioStampaBraille()
-		If lunghezzaPollici <> 0.0 Then
+		If lunghezzaPollici <> -1 Then
 			giLunghezzaFoglioStampaBrailleInPollici = lunghezzaPollici
 		Else
 			Exit Sub

@@ -274,10 +274,12 @@ Public Class SettingsTests
         CultureInfo.DefaultThreadCurrentCulture = New CultureInfo("it-IT")
         Dim u As New Utente(registrato:=True)
         Try
-            u.Usa(Voce("Stampa in braille", "@Index", "@8,5", "@11,0", "@40", "@25", "@Sì"))
+            ' then Esc at the sheet lengths, which leaves the saved settings as they were
+            u.Usa(Voce("Stampa in braille", "@Index", "@8,5", "@11,0", "@40", "@25", "@Sì", "@Stampa in braille", "@Index", "@9,0", "{ESC}"))
         Finally
             CultureInfo.DefaultThreadCurrentCulture = Nothing
         End Try
+        Assert.Single(Regex.Matches(u.Parlato(), "Numero di caratteri per riga \d+"))
         Using r = Leggi(u, "stampaBraille.wlc")
             Assert.Equal({40, 25}, {r.ReadInt32(), r.ReadInt32()})
             Assert.Equal("", r.ReadString())

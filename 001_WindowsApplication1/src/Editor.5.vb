@@ -130,7 +130,7 @@ Partial Public Class Editor
                     ' after ProcessImage it must hold the recognized text.
                     Dim sVecchioTesto As String = TextEditor.Text
                     nStartingPosition = TextEditor.TextLength
-                    TextEditor.Text = IO.File.ReadAllText(sNomeFileImmagine, System.Text.Encoding.Default)
+                    TextEditor.Text = LeggiTestoSemplice(sNomeFileImmagine)
                     ' A blank recognition result puts the earlier text back unchanged and still
                     ' counts as success (0).
                     If Trim(TextEditor.Text) = "" Then
@@ -630,7 +630,7 @@ Partial Public Class Editor
 
                 Dim sVecchioTesto As String = TextEditor.Text
                 nStartingPosition = TextEditor.TextLength
-                TextEditor.Text = IO.File.ReadAllText(sNomeFileCompleto, System.Text.Encoding.Default)
+                TextEditor.Text = LeggiTestoSemplice(sNomeFileCompleto)
                 If Trim(TextEditor.Text) = "" Then
                     TextEditor.Text = sVecchioTesto
                     MessaggioBS(gsMsg_PaginaVuota, False)

@@ -259,7 +259,7 @@ Module File
             ElseIf ext.ToLower = ".txt" Or ext.ToLower = ".bra" Then
                 Try
 
-                    testo1.Text = IO.File.ReadAllText(nomeCompletoFile.ToString, System.Text.Encoding.Default)
+                    testo1.Text = LeggiTestoSemplice(nomeCompletoFile.ToString)
                     FileModificato = False
                     LeggiSegnalibriDaFile(nomeCompletoFile.ToString, segnalibri, NOMEFILE_SEGNALIBRI) 'carica il vettore dei segnalibri associati al file caricato
                     Return True
@@ -320,7 +320,7 @@ saltaControlloPDF:
                     ' that .txt path, not the PDF.
                     nomeFileCompleto = Path.ChangeExtension(nomeFileCompleto, ".txt")
 
-                    testo1.Text = IO.File.ReadAllText(nomeFileCompleto.ToString, System.Text.Encoding.Default)
+                    testo1.Text = LeggiTestoSemplice(nomeFileCompleto.ToString)
 
                     FileModificato = False
                     LeggiSegnalibriDaFile(nomeFileCompleto.ToString, segnalibri, NOMEFILE_SEGNALIBRI) 'carica il vettore dei segnalibri associati al file caricato
@@ -421,7 +421,7 @@ saltaControlloPDF:
         ElseIf ext.ToLower = ".txt" Or ext.ToLower = ".bra" Then
             Try
 
-                testo1.Text = IO.File.ReadAllText(nomeFileCompleto.ToString, System.Text.Encoding.Default)
+                testo1.Text = LeggiTestoSemplice(nomeFileCompleto.ToString)
                 ' Plain text has no formatting of its own, so the control's font and colours are
                 ' set directly.
                 testo1.Font = New Font("Lucida console", giCharSize, FontStyle.Regular)
@@ -510,7 +510,7 @@ saltaControlloPDF:
                 ' and the caller's name becomes that .txt path.
                 nomeFileCompleto = Path.ChangeExtension(nomeFileCompleto, ".txt")
 
-                testo1.Text = IO.File.ReadAllText(nomeFileCompleto.ToString, System.Text.Encoding.Default)
+                testo1.Text = LeggiTestoSemplice(nomeFileCompleto.ToString)
 
                 FileModificato = False
                 LeggiSegnalibriDaFile(nomeFileCompleto.ToString, segnalibri, NOMEFILE_SEGNALIBRI) 'carica il vettore dei segnalibri associati al file caricato
@@ -643,9 +643,7 @@ saltaControlloPDF:
             End Try
         ElseIf Estensione.ToLower = ".txt" Or Estensione.ToLower = ".bra" Then
             Try
-                ' Mono's SaveFile writes plain text as ASCII and its LoadFile drops the last line break: plain text
-                ' is read and written whole, in the system's default encoding, as .NET's PlainText is.
-                IO.File.WriteAllBytes(nomefilecompleto, System.Text.Encoding.Default.GetBytes(RtfTesto.Text))
+                ScriviTestoSemplice(nomefilecompleto, RtfTesto.Text)
                 SalvaSegnalibri(nomefilecompleto, segnalibri, NOMEFILE_SEGNALIBRI)
             Catch ex As Exception
                 messaggio.sLabel = gsMsg_ErroreSpazio & ex.Message & gsMsg_PuntoSpazioPremiInvio
@@ -704,7 +702,7 @@ saltaControlloPDF:
                     Try
                         If sEstensione.ToLower = ".txt" Or sEstensione.ToLower = ".bra" Then
 
-                            IO.File.WriteAllBytes(nomefilecompleto, System.Text.Encoding.Default.GetBytes(RtfTesto.Text))
+                            ScriviTestoSemplice(nomefilecompleto, RtfTesto.Text)
 
                         ElseIf sEstensione.ToLower = ".rtf" Then
 
@@ -736,7 +734,7 @@ saltaControlloPDF:
             Try
                 If sEstensione.ToLower = ".txt" Or sEstensione.ToLower = ".bra" Then
 
-                    IO.File.WriteAllBytes(nomefilecompleto, System.Text.Encoding.Default.GetBytes(RtfTesto.Text))
+                    ScriviTestoSemplice(nomefilecompleto, RtfTesto.Text)
 
                 ElseIf sEstensione.ToLower = ".rtf" Then
 
@@ -1111,6 +1109,22 @@ saltaControlloPDF:
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' A .txt or .bra document as RichTextBox's PlainText reads it on .NET: whole, in the system's
+    ''' default encoding. Mono's LoadFile drops the last line break.
+    ''' </summary>
+    Public Function LeggiTestoSemplice(sNomeFile As String) As String
+        Return IO.File.ReadAllText(sNomeFile, System.Text.Encoding.Default)
+    End Function
+
+    ''' <summary>
+    ''' Writes s as RichTextBox's PlainText does on .NET, in the system's default encoding. Mono's
+    ''' SaveFile writes ASCII and breaks the lines where the screen wraps them.
+    ''' </summary>
+    Public Sub ScriviTestoSemplice(sNomeFile As String, s As String)
+        IO.File.WriteAllBytes(sNomeFile, System.Text.Encoding.Default.GetBytes(s))
+    End Sub
 
     ''' <summary>
     ''' On any failure s is left unchanged and False is returned.

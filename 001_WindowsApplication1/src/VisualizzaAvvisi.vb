@@ -75,7 +75,7 @@ Public Class VisualizzaAvvisi
             ElseIf sFileExt = ".txt" Or sFileExt = ".bra" Then
                 Try
                     Testo.Clear()
-                    Testo.Text = IO.File.ReadAllText(sNomeFileDaVisualizzare.ToString, System.Text.Encoding.Default)
+                    Testo.Text = LeggiTestoSemplice(sNomeFileDaVisualizzare.ToString)
                 Catch ex As Exception
                     Me.Close()
                 End Try

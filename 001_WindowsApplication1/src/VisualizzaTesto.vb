@@ -70,7 +70,7 @@ Public Class VisualizzaTesto
             ElseIf sExt = ".txt" Or sExt = ".bra" Then
                 Try
                     Testo.Clear()
-                    Testo.Text = IO.File.ReadAllText(sNomeFileDaVisualizzare.ToString, System.Text.Encoding.Default)
+                    Testo.Text = LeggiTestoSemplice(sNomeFileDaVisualizzare.ToString)
                 Catch ex As Exception
                     Me.Close()
                 End Try

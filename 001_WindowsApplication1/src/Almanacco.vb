@@ -140,7 +140,7 @@ Module Almanacco
         pg = pg.Substring(index + 13)
 
         pg = Regex.Replace(pg, "-\s+", "")
-        pg.Replace(vbCr, "")
+        pg = pg.Replace(vbCr, "")
 
         pg = Regex.Replace(pg, "\n\n+", vbLf)
         pg = Regex.Replace(pg, "[ \t\r]+", " ")

@@ -416,6 +416,7 @@ Partial Public Class Bibbia
                                     ' with the same chapter highlighted, so the next one is a
                                     ' single step away.
                                     oForm.ShowDialog()
+                                    oForm.Dispose()
 
 
                                 Loop

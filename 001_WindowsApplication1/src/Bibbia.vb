@@ -244,7 +244,7 @@ Partial Public Class Bibbia
                 WebText.DeselectAll()
                 WebText.Select(iPosMenu1, iPosPiu1 - iPosMenu1 + 1)
                 ' ho trovato parola faccio uscita barra in posizione e con sintesi su parola
-                BrailleOutString(sCurrTesto, Len(sCurrTesto), True, iPosPiu1, iPosMenu1 - iStopCar, iPosPiu1 - iStopCar)
+                BrailleOutString(sCurrTesto, Len(sCurrTesto), True, iPosPiu1 - iStopCar, iPosMenu1 - iStopCar, iPosPiu1 - iStopCar)
 
                 sSelectedText = WebText.SelectedText.ToString
                 ' Speech happens only when the selection changes, so double clicking the same word
@@ -331,21 +331,22 @@ Partial Public Class Bibbia
             If Directory.Exists(foundFile) Or File.Exists(foundFile) Then
                 ' The whole file is read into memory and reduced to text before anything is
                 ' written.
-                Dim sTxt As String = GetOnlyTextFromHtmlString(File.ReadAllText(foundFile, Encoding.UTF7))
+                Dim sTxt As String = GetOnlyTextFromHtmlString(File.ReadAllText(foundFile, Encoding.Default))
                 sTxt = sTxt.Trim()
                 Dim sFileNameTxt As String = ""
                 ' The .txt file is written next to the .htm file with the same name, and an
                 ' existing .txt with that name is overwritten.
-                sFileNameTxt = foundFile.Replace(".htm", ".txt")
+                sFileNameTxt = Path.ChangeExtension(foundFile, ".txt")
                 Try
                     Dim mystream As New StreamWriter(sFileNameTxt)
                     mystream.Write(sTxt)
                     mystream.Close()
                 Catch e As Exception
                     MsgBox("Errore creazione file " & sFileNameTxt)
+                    Continue For
                 End Try
                 Try
-                    ' The .htm file is deleted once its write has been attempted, so running this
+                    ' The .htm file is deleted once its text has been written, so running this
                     ' a second time finds nothing to convert.
                     File.Delete(foundFile)
                 Catch e As Exception
@@ -387,6 +388,8 @@ Partial Public Class Bibbia
                     File.Copy(foundFile, FilePath1)
                 Catch e As Exception
                     MsgBox("Errore copia file " & foundFile)
+                    iNumOrdine = iNumOrdine + 1
+                    Continue For
                 End Try
                 Try
                     File.Delete(foundFile)

@@ -39,7 +39,7 @@ Public Class BookContainer
 		SetLastDate(xel)
 
 		Dim bi As BookItem
-		For Each n As XNode In xel.Nodes
+		For Each n As XElement In xel.Elements
 			bi = BookItem.Parse(n)
 			If bi IsNot Nothing Then
 				Catalog.Add(bi)

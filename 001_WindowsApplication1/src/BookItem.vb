@@ -95,7 +95,8 @@ Public Class BookItem
 
 	' verifica se DataInserimento è maggiore o uguale a d
 	Public Function IsDateTime(ByVal d As String) As Boolean
-		If Convert.ToDateTime(Me.DataInserimento) >= CType(d, Date) Then
+		Dim dataIns As Date
+		If DateTime.TryParse(Me.DataInserimento, dataIns) AndAlso dataIns >= CType(d, Date) Then
 			Return True
 		Else
 			Return False

@@ -68,7 +68,7 @@ Public Class BorsaFinanza
                     Me.ListBox1.Items.Clear()
                     Me.Panel1.Visible = False
                     WebBrowser1.ScriptErrorsSuppressed = True
-                    WebBrowser1.Navigate("https://finanza.lastampa.it/Ricerca/ricercaTitoli.aspx?s=" & Me.TextBox1.Text & "&sty=AZITA")
+                    WebBrowser1.Navigate("https://finanza.lastampa.it/Ricerca/ricercaTitoli.aspx?s=" & Uri.EscapeDataString(Me.TextBox1.Text) & "&sty=AZITA")
                 End If
 
         End Select
@@ -185,15 +185,19 @@ Public Class BorsaFinanza
         Me.ListBox2.Visible = True
         ' The order fixes the positions: index 0 is always the share name.
         Me.ListBox2.Items.Add("Nome: " & Me.ListBox1.SelectedItem.ToString)
-        ' Each element id must be present on the loaded quote page.
-        Me.ListBox2.Items.Add("Codice titolo :" & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label1").InnerText).ToString
-        Me.ListBox2.Items.Add("Data aggiornamento: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_HeaderTitle_lblLastUpdate").InnerText).ToString
-        Me.ListBox2.Items.Add("Apertura: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label2").InnerText).ToString
-        Me.ListBox2.Items.Add("Prezzo: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_HeaderTitle_lblPrice").InnerText).ToString
-        Me.ListBox2.Items.Add("Indice: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_HeaderTitle_lblPercentChange").InnerText).ToString
-        Me.ListBox2.Items.Add("Max oggi: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label4").InnerText).ToString
-        Me.ListBox2.Items.Add("Min oggi: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label3").InnerText).ToString
-        Me.ListBox2.Items.Add("Prezzo precedente: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label5").InnerText).ToString
+        ' Lines are added in order until an element id is missing from the loaded quote page.
+        Try
+            Me.ListBox2.Items.Add("Codice titolo :" & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label1").InnerText).ToString
+            Me.ListBox2.Items.Add("Data aggiornamento: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_HeaderTitle_lblLastUpdate").InnerText).ToString
+            Me.ListBox2.Items.Add("Apertura: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label2").InnerText).ToString
+            Me.ListBox2.Items.Add("Prezzo: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_HeaderTitle_lblPrice").InnerText).ToString
+            Me.ListBox2.Items.Add("Indice: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_HeaderTitle_lblPercentChange").InnerText).ToString
+            Me.ListBox2.Items.Add("Max oggi: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label4").InnerText).ToString
+            Me.ListBox2.Items.Add("Min oggi: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label3").InnerText).ToString
+            Me.ListBox2.Items.Add("Prezzo precedente: " & WebBrowser2.Document.GetElementById("ctl00_ContentWideLeft_MTAdata_label5").InnerText).ToString
+        Catch ex As NullReferenceException
+
+        End Try
         ' Selecting index 0 raises SelectedIndexChanged, which shows and speaks the name line.
         Me.ListBox2.SelectedIndex = 0
         Me.ListBox2.Select()
@@ -201,6 +205,7 @@ Public Class BorsaFinanza
     End Sub
 
     Private Sub ListBox2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox2.SelectedIndexChanged
+        If Me.ListBox2.SelectedItem Is Nothing Then Exit Sub
         ZoomBox1.Text = Me.ListBox2.SelectedItem
         Speech.SayString(Me.ListBox2.SelectedItem.ToString, 1)
     End Sub

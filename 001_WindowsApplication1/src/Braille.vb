@@ -752,6 +752,7 @@ Module Braille
     Private bCursorBraille As Boolean = False
     Private iStartSel As Integer = -1
     Private iEndSel As Integer = -1
+    Private ReadOnly lockBufferBraille As New Object
 
     Private PressedKeyList(8) As Byte
     Private ReleasedKeyList(8) As Byte
@@ -834,6 +835,9 @@ Module Braille
                             Common.nomeRigaBraille = "TouchMe 80"
                             Common.tipoRigaBraille = "TouchMe"
                             trd = New Threading.Thread(AddressOf ThreadTaskTouchMeBraille)
+                        Else
+                            BrailleClose()
+                            Continue For
                         End If
                         trd.IsBackground = True
                         trd.Start()
@@ -857,9 +861,11 @@ Module Braille
             Dim ultimoTastoCR As Integer = -1
             If Common.tipoRigaBraille = "TouchMe" Then
                 Do
+                    Try
                     If GetBrailleKey(tasto, tastoCR) Then
                         If tasto > 0 Then
                             If tasto = 1 Then
+                                SyncLock lockBufferBraille
                                 If bCursorBraille Then
                                     SendKeys.SendWait("{UP}")
                                 ElseIf ibufferBraillePosition - Common.lenRigaBraille >= 0 Then
@@ -873,6 +879,7 @@ Module Braille
                                     End If
                                     BrailleOutStringNavigation(riga, riga.Length, False, 0, -1, -1)
                                 End If
+                                End SyncLock
                             ElseIf tasto = 2 Then
                                 SendKeys.SendWait("{UP}")
                             ElseIf tasto = 4 Then
@@ -918,6 +925,7 @@ Module Braille
                                     SendKeys.SendWait("%")
                                 End If
                             ElseIf tasto = 128 Then
+                                SyncLock lockBufferBraille
                                 If bCursorBraille Then
                                     SendKeys.SendWait("{DOWN}")
                                 ElseIf ibufferBraillePosition + Common.lenRigaBraille <= sbufferBraille.Length - 1 Then
@@ -928,6 +936,7 @@ Module Braille
                                     End If
                                     BrailleOutStringNavigation(riga, riga.Length, False, 0, -1, -1)
                                 End If
+                                End SyncLock
                             End If
                         ElseIf tastoCR > 0 Then
                             TastoCRPremuto = tastoCR
@@ -955,6 +964,7 @@ Module Braille
                     If bCursorBraille AndAlso Common.cursorBrailleBlinking Then
                         tempoLampeggio += INTERVAL_TIME_TOUCHME
                         If tempoLampeggio = BLINKING_TIME_TOUCHME Then
+                            SyncLock lockBufferBraille
                             Dim riga As String = sbufferBraille.Substring(ibufferBraillePosition)
                             If riga.Length > Common.lenRigaBraille Then
                                 riga = Left(riga, Common.lenRigaBraille)
@@ -962,8 +972,11 @@ Module Braille
                             bCursoreVisibile = Not bCursoreVisibile
                             tempoLampeggio = 0
                             BrailleOutStringNavigation(riga, riga.Length, bCursoreVisibile, iCursorBraillePosition, iStartSel, iEndSel)
+                            End SyncLock
                         End If
                     End If
+                    Catch ex As Exception
+                    End Try
                     Try
                         tempoClick += INTERVAL_TIME_TOUCHME
                     Catch ex As Exception
@@ -1028,6 +1041,7 @@ Module Braille
                 If GetBrailleKey(tasto, tastoCR) Then
                     If tasto > 0 Then
                         If tasto = 262144 Then
+                            SyncLock lockBufferBraille
                             If bCursorBraille Then
                                 SendKeys.SendWait("{UP}")
                             ElseIf ibufferBraillePosition - Common.lenRigaBraille >= 0 Then
@@ -1041,10 +1055,12 @@ Module Braille
                                 End If
                                 BrailleOutStringNavigation(riga, riga.Length, False, 0, -1, -1)
                             End If
+                            End SyncLock
                         ElseIf tasto = 524288 Then
+                            SyncLock lockBufferBraille
                             If bCursorBraille Then
                                 SendKeys.SendWait("{DOWN}")
-                            ElseIf ibufferBraillePosition + Common.lenRigaBraille <= sbufferBraille.Length - 1 Then
+                            ElseIf sbufferBraille IsNot Nothing AndAlso ibufferBraillePosition + Common.lenRigaBraille <= sbufferBraille.Length - 1 Then
                                 ibufferBraillePosition = ibufferBraillePosition + Common.lenRigaBraille
                                 Dim riga As String = sbufferBraille.Substring(ibufferBraillePosition)
                                 If riga.Length > Common.lenRigaBraille Then
@@ -1052,6 +1068,7 @@ Module Braille
                                 End If
                                 BrailleOutStringNavigation(riga, riga.Length, False, 0, -1, -1)
                             End If
+                            End SyncLock
                         ElseIf tasto = 16777216 Or tasto = 536870912 Then
                             SendKeys.SendWait("{DOWN}")
                         ElseIf tasto = 8388608 Or tasto = 268435456 Then
@@ -1103,6 +1120,7 @@ Module Braille
                 If bCursorBraille AndAlso Common.cursorBrailleBlinking Then
                     tempoLampeggio += INTERVAL_TIME_LUCE
                     If tempoLampeggio >= BLINKING_TIME_LUCE Then
+                        SyncLock lockBufferBraille
                         Dim riga As String = sbufferBraille.Substring(ibufferBraillePosition)
                         If riga.Length > Common.lenRigaBraille Then
                             riga = Left(riga, Common.lenRigaBraille)
@@ -1110,6 +1128,7 @@ Module Braille
                         bCursoreVisibile = Not bCursoreVisibile
                         tempoLampeggio = 0
                         BrailleOutStringNavigation(riga, riga.Length, bCursoreVisibile, iCursorBraillePosition, iStartSel, iEndSel)
+                        End SyncLock
                     End If
                 End If
                 Try
@@ -1780,6 +1799,7 @@ Module Braille
             Case 65536
                 SendKeys.SendWait("{UP}")
             Case 131072
+                SyncLock lockBufferBraille
                 If Common.nomeRigaBraille = "Braille Sense" Then
                     SendKeys.SendWait("{DOWN}")
                 ElseIf Common.nomeRigaBraille = "Braille Edge" Then
@@ -1797,7 +1817,9 @@ Module Braille
                         BrailleOutStringNavigation(riga, riga.Length, False, 0, -1, -1)
                     End If
                 End If
+                End SyncLock
             Case 262144
+                SyncLock lockBufferBraille
                 If Common.nomeRigaBraille = "Braille Sense" Then
                     If bCursorBraille Then
                         SendKeys.SendWait("{UP}")
@@ -1824,7 +1846,9 @@ Module Braille
                         BrailleOutStringNavigation(riga, riga.Length, False, 0, -1, -1)
                     End If
                 End If
+                End SyncLock
             Case 524288
+                SyncLock lockBufferBraille
                 If Common.nomeRigaBraille = "Braille Sense" Then
                     If bCursorBraille Then
                         SendKeys.SendWait("{DOWN}")
@@ -1839,6 +1863,7 @@ Module Braille
                 ElseIf Common.nomeRigaBraille = "Braille Edge" Then
                     SendKeys.SendWait("{DOWN}")
                 End If
+                End SyncLock
             Case 1048576
                 SendKeys.SendWait("+")
             Case 2097152
@@ -1902,6 +1927,7 @@ Module Braille
                     If bCursorBraille AndAlso Common.cursorBrailleBlinking Then
                         tempoLampeggio += INTERVAL_TIME_HIMS
                         If tempoLampeggio = BLINKING_TIME_HIMS Then
+                            SyncLock lockBufferBraille
                             Dim riga As String = sbufferBraille.Substring(ibufferBraillePosition)
                             If riga.Length > Common.lenRigaBraille Then
                                 riga = Left(riga, Common.lenRigaBraille)
@@ -1909,6 +1935,7 @@ Module Braille
                             bCursoreVisibile = Not bCursoreVisibile
                             tempoLampeggio = 0
                             BrailleOutStringNavigation(riga, riga.Length, bCursoreVisibile, iCursorBraillePosition, iStartSel, iEndSel)
+                            End SyncLock
                         End If
                     End If
                     Try
@@ -2054,12 +2081,14 @@ Module Braille
         Dim lenCelle As Integer
         Try
             If Common.useBraille Then
+                SyncLock lockBufferBraille
                 sbufferBraille = stringa
                 ibufferBraillePosition = 0
                 bCursorBraille = cursor
                 iCursorBraillePosition = curPos
                 iStartSel = startSel
                 iEndSel = endSel
+                End SyncLock
                 ReDim celle(Common.lenRigaBraille)
                 If cursor And Not (curPos = -1) Then
                     String2Braille(stringa, lenstringa, celle, lenCelle, True, curPos, startSel, endSel)
@@ -2148,6 +2177,8 @@ Module Braille
                         ElseIf Common.CurrentControlCB IsNot Nothing AndAlso Common.CurrentControlCB.Focused Then
                             Common.CurrentMe.OnCRDoubleClickCb(TastoCRPremuto)
                         End If
+                    ElseIf Common.CurrentControlCB IsNot Nothing AndAlso Common.CurrentControlCB.Focused Then
+                        Common.CurrentMe.OnCRDoubleClickCb(TastoCRPremuto)
                     End If
                 End If
             End If

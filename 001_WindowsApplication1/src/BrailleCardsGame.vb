@@ -77,8 +77,8 @@ Public Class BrailleCardsGame
             ' Reads 14 Int32 values in the order SaveRecords writes them. A short or unreadable
             ' file throws into the empty Catch, keeping the values read before the failure and
             ' zeros for the rest.
-            Dim oFilestream As New FileStream(NOMEFILE_RECORDS_TESSERE_BRAILLE, FileMode.Open, FileAccess.Read)
-            Dim oBinaryfile As New BinaryReader(oFilestream)
+            Using oFilestream As New FileStream(NOMEFILE_RECORDS_TESSERE_BRAILLE, FileMode.Open, FileAccess.Read)
+            Using oBinaryfile As New BinaryReader(oFilestream)
 
             Dim oData3 As Integer
             Dim i As Integer
@@ -90,6 +90,8 @@ Public Class BrailleCardsGame
                 records(i) = oData3
             Next i
             oBinaryfile.Close()
+            End Using
+            End Using
         Catch ex As Exception
         End Try
 
@@ -105,8 +107,8 @@ Public Class BrailleCardsGame
             End If
 
             'crea il file nuovo
-            Dim oFilestream As New FileStream(NOMEFILE_RECORDS_TESSERE_BRAILLE, FileMode.CreateNew, FileAccess.ReadWrite)
-            Dim oBinaryfile As New BinaryWriter(oFilestream)
+            Using oFilestream As New FileStream(NOMEFILE_RECORDS_TESSERE_BRAILLE, FileMode.CreateNew, FileAccess.ReadWrite)
+            Using oBinaryfile As New BinaryWriter(oFilestream)
 
             'salva i records
             Dim i As Integer
@@ -116,6 +118,8 @@ Public Class BrailleCardsGame
                 oBinaryfile.Write(records(i))
             Next i
             oBinaryfile.Close()
+            End Using
+            End Using
         Catch ex As Exception
         End Try
     End Sub
@@ -133,6 +137,8 @@ Public Class BrailleCardsGame
     End Sub
     Private Sub ListBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles ListBox1.KeyPress
         Dim indice As Integer
+        ' During a level only Escape is taken: it ends the level's loop and closes the game.
+        If playing AndAlso e.KeyChar <> ChrW(Keys.Escape) Then Return
         If e.KeyChar = ChrW(Keys.Enter) Then
             'pressione del return
             indice = ListBox1.SelectedIndex
@@ -160,6 +166,8 @@ Public Class BrailleCardsGame
             End If
         ElseIf e.KeyChar = ChrW(Keys.Escape) Then
             'pressione dell'escape
+            StopTimer()
+            fineLivello = True
             Me.Close()
             Return
         End If

@@ -592,7 +592,7 @@ Public Class Briscola
         nPuntiPozzo = ContaPuntiCarte(CartePozzoPC)
         For i As Integer = 0 To elencocarte.Count - 1
             nCartaTemporanea = CType(elencocarte.Item(i), Carta)
-            If CartaVince(nCartaTemporanea, cartaGiocataDaAvversario, semeBriscola) Then
+            If Not CartaVince(cartaGiocataDaAvversario, nCartaTemporanea, semeBriscola) Then
                 ' il computer puo' vincere questa mano, quindi, per le strategie
                 ' vediamo se sta gia' facendo molti punti, se è gia' superiore a 60 sicuramente
                 ' io sarò in perdita: quindi è inutile fare il furbo, meltio sparare il tuono piu'
@@ -1244,6 +1244,10 @@ Public Class Briscola
                 ' rounded when converted to the Point's Integer coordinate.
                 puntoPasteDopp2 = New Point(bi.Width / 4 * 3, 0)
                 g1.DrawImage(brisCarta2bit, puntoPasteDopp2)
+                g1.Dispose()
+                bi.Dispose()
+                brisCarta2bit.Dispose()
+                brisCarta2Img.Dispose()
 
                 PictureBoxCartaGiocata.Image = biCarta1
 
@@ -1276,6 +1280,9 @@ Public Class Briscola
             Dim puntoPasteDopp2 As Point
             puntoPasteDopp2 = New Point(bi.Width / 4 * 3, 0)
             g1.DrawImage(brisCarta2bit, puntoPasteDopp2)
+            g1.Dispose()
+            bi.Dispose()
+            brisCarta2bit.Dispose()
 
             PictureBoxCartaScoperta.Image = biCarta1
 
@@ -1449,6 +1456,8 @@ Public Class Briscola
             fineMano = False
             ' Counts tricks within one game and is reset at the start of each.
             numeroMano = 1
+            puntiGiocatore = 0
+            puntiGiocatoreManoPrecedente = 0
 
             Do While Not (fineMano)
                 If turnoIO Then

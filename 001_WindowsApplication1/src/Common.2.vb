@@ -224,9 +224,9 @@ Partial Module Common
             If indUltimCar = -1 Then indUltimCar = rtb.TextLength
 
             ' These checks keep Substring inside the text. When indUltimCar equals TextLength the
-            ' line is not spoken.
-            If indUltimCar >= 0 And indUltimCar < rtb.TextLength And indPrimoCar >= 0 And indPrimoCar < rtb.TextLength And indUltimCar >= indPrimoCar Then
-                Dim nuovaRiga As String = rtb.Text.Substring(indPrimoCar, indUltimCar - indPrimoCar + 1)
+            ' line runs to the end of the text.
+            If indUltimCar >= 0 And indUltimCar <= rtb.TextLength And indPrimoCar >= 0 And indPrimoCar < rtb.TextLength And indUltimCar >= indPrimoCar Then
+                Dim nuovaRiga As String = rtb.Text.Substring(indPrimoCar, indUltimCar - indPrimoCar)
                 Speech.SayString((nuovaRiga), 1)
             End If
         Else
@@ -283,7 +283,7 @@ Partial Module Common
                     If indUltimCar = -1 Then indUltimCar = rtb.TextLength
 
                     If indUltimCar >= 0 And indUltimCar < rtb.TextLength And indPrimoCar >= 0 And indPrimoCar < rtb.TextLength And indUltimCar >= indPrimoCar Then
-                        Dim nuovaRiga As String = rtb.Text.Substring(indPrimoCar, indUltimCar - indPrimoCar + 1)
+                        Dim nuovaRiga As String = rtb.Text.Substring(indPrimoCar, indUltimCar - indPrimoCar)
                         Speech.SayString((nuovaRiga), 1)
                     End If
                 Else
@@ -504,7 +504,7 @@ Partial Module Common
         Dim iStartDef As Integer = 0
         Dim iEndDef As Integer = 0
 
-        i = rtb.SelectionStart
+        i = Math.Min(rtb.SelectionStart, rtb.TextLength - 1)
         ' The backward scan includes the character under the cursor. The separator it finds is
         ' moved past by one below.
         Do While i >= 0 And i < rtb.TextLength And Not arTrovato

@@ -68,6 +68,8 @@ Public Class EditorTests
               "{ALT}", "@Documento", "@Salva documento con nome", "animali{ENTER}", "@.txt", "{ENTER}",
               "{ALT}", "@Esci dall'editor", "@Esci", "@Esci senza spegnere")
         Assert.Contains("2 volte", u.Parlato())
+        ' the line found is spoken, also when it is the last one
+        Assert.Contains("Il gatto dorme. Il gatto mangia.", u.Parlato())
         Assert.Equal({"Il cane dorme. Il cane mangia."}, Righe(Path.Combine(u.Dati, "Documenti", "animali.txt")))
     End Sub
 

@@ -1417,7 +1417,7 @@ Partial Module Common
             ' All lookups share this one handler, so the stack trace is what tells which step
             ' failed. The progress messages logged along the way narrow it down to a block of
             ' keys.
-            Log("Error loading language strings " + ex.Data.ToString + " " + ex.StackTrace.ToString())
+            Log("Error loading language strings " + ex.Message + " " + ex.StackTrace.ToString())
             ' A False result does not mean the previous language is still in place. Every global
             ' assigned before the failing lookup already holds the new language's text. The
             ' globals after it keep whatever they held before. The menu arrays were not rebuilt,

@@ -76,6 +76,7 @@ Partial Module Common
     ''' <param name="sBcc">I destinatari in copia nascosta.</param>
     Public Sub AggiungiDestinatariAllaLista(ByVal sTo() As String, ByVal sCc() As String, ByVal sBcc() As String)
         Try
+            If ListaEmailDestinatari Is Nothing Then LoadRecipientsFromFile()
             'Salviamo prima tutti i destinatari immessi negli indirizzi To
             If sTo IsNot Nothing Then
                 ' Addresses are added in To, Cc, Bcc order. An address already present, from the

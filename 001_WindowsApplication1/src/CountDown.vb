@@ -69,6 +69,7 @@ Public Class CountDown
           Dim msg As Messaggio = New Messaggio
           msg.sLabel = gsMsg_FineTempo
           msg.ShowDialog()
+          msg.Dispose()
           Me.Close()
         End If
       ElseIf tempoSecondi = -1 Then
@@ -80,7 +81,7 @@ Public Class CountDown
             If tempoOre > 0 Then tempoOre = tempoOre - 1
           End If
         End If
-      ElseIf (tempoMinuti = 0 And tempoSecondi <= 10 And tempoSecondi > 0) Then
+      ElseIf (tempoOre = 0 And tempoMinuti = 0 And tempoSecondi <= 10 And tempoSecondi > 0) Then
         SayString(CStr(tempoSecondi), 1)
       End If
     End If

@@ -136,7 +136,7 @@ Public Class Cronometro
       ' The 60th minute is never announced, because it is rolled into an hour just below without
       ' speech.
       If tempoMinuti = 1 Then
-        SayString(tempoMinuti.ToString & gsMsg_UnMinuto, 1)
+        SayString(gsMsg_UnMinuto, 1)
       ElseIf tempoMinuti < 60 Then
         SayString(tempoMinuti.ToString & gsMsg_Minuti, 1)
       End If

@@ -24,6 +24,7 @@ Public Class DaisyChapter
                 Return Nothing
             End If
         Catch
+            Return Nothing
         End Try
 
 

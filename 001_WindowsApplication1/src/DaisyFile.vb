@@ -46,12 +46,12 @@ Public Class DaisyFile
     Public Function GetDaisyPosition(ByVal aTime As Double, ByRef aChapter As Integer, ByRef aPart As Integer) As Boolean
         aChapter = 0
         aPart = 0
-        Dim chstime As Integer
-        Dim chetime As Integer
+        Dim chstime As Double
+        Dim chetime As Double
 
         For i As Integer = 0 To Chapters.Count - 1
-            chstime = CInt(GetDaisyStart(i))
-            chetime = CInt(chstime + Chapters(i).ChapterLength)
+            chstime = GetDaisyStart(i)
+            chetime = chstime + Chapters(i).ChapterLength
 
             If aTime < chstime Then  ' Before of starting chapter
                 aChapter = i

@@ -4,7 +4,7 @@ Module DocManager
   ''' throwing.
   ''' </summary>
   Public Function GetTextFromDocOrDocxFile(sFilename As String, ByRef sText As String) As Boolean
-    Dim app As Microsoft.Office.Interop.Word.Application
+    Dim app As Microsoft.Office.Interop.Word.Application = Nothing
     Dim doc As Microsoft.Office.Interop.Word._Document
     Dim text_object As IDataObject
     Dim missing As Object
@@ -25,11 +25,15 @@ Module DocManager
       app.Application.Quit(SaveChanges:=missing, OriginalFormat:=missing, RouteDocument:=missing)
       Return True
     Catch ex As Exception
+      Try
+        If app IsNot Nothing Then app.Application.Quit(SaveChanges:=False)
+      Catch
+      End Try
       Return False
     End Try
   End Function
   Public Function SaveTextToDocOrDocxFile(sText As String, sFilename As String) As Boolean
-    Dim app As Microsoft.Office.Interop.Word.Application
+    Dim app As Microsoft.Office.Interop.Word.Application = Nothing
     Dim doc As Microsoft.Office.Interop.Word._Document
     Dim missing As Object
     Try
@@ -44,6 +48,10 @@ Module DocManager
       app.Application.Quit(missing, missing, missing)
       Return True
     Catch ex As Exception
+      Try
+        If app IsNot Nothing Then app.Application.Quit(SaveChanges:=False)
+      Catch
+      End Try
       Return False
     End Try
   End Function

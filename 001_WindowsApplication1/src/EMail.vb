@@ -496,12 +496,13 @@ Public Class EMail
                     ' File.Open with only a mode opens the file for read and write with no
                     ' sharing. The file therefore stays locked until stream.Close further down
                     ' this branch.
-                    Dim stream As System.IO.FileStream = IO.File.Open(sFileName, System.IO.FileMode.Open)
+                    Using stream As System.IO.FileStream = IO.File.Open(sFileName, System.IO.FileMode.Open)
                     Dim mime_message As OpenPop.Mime.Message
                     Try
                         mime_message = OpenPop.Mime.Message.Load(stream)
                     Catch ex As Exception
                         Console.WriteLine(ex.Message)
+                        Continue For
                     End Try
                     If Messaggi Is Nothing Then Messaggi = New ArrayList
 
@@ -611,6 +612,7 @@ Public Class EMail
                     listaMessaggi.Items.Add(sDescrizioneMessaggioBraille)
                     numeroNuoviMessaggi += 1
                     stream.Close()
+                    End Using
                 End If
                 ' 10 ms per file, so 200 files add about 2 seconds.
                 Threading.Thread.Sleep(10)
@@ -989,7 +991,7 @@ Public Class EMail
     Public Function InviaMessaggioConCampi(ByVal accountInvio As EMAIL_ACCOUNT, ByVal sTo() As String, ByVal sCc() As String, ByVal sBcc() As String, ByVal sSubject As String, ByVal sBody As String, ByVal attachmentFileNames() As String, ByRef ErrorIn As String) As Integer
 
         Try
-            Dim messaggio As New MailMessage
+            Using messaggio As New MailMessage
             With messaggio
                 .IsBodyHtml = False
                 ' The From address is the account user name. UserName must be a valid e-mail
@@ -1043,7 +1045,7 @@ Public Class EMail
                     Next
                 End If
             End With       ' end with MailMessage
-            Dim client As New SmtpClient()
+            Using client As New SmtpClient()
             client.Host = accountInvio.sServerSmtp
             client.Port = accountInvio.iPortaSmtp
             ' Only the account credentials are used, never those of the Windows user.
@@ -1141,6 +1143,8 @@ Public Class EMail
                 End If
             Loop
             Return 0
+            End Using
+            End Using
         Catch ex As Exception
             Console.WriteLine(ex.Message + "\n" + ex.StackTrace)
             Return 3
@@ -1231,7 +1235,7 @@ Public Class EMail
             me1.ShowDialog()
         Catch ex As Exception
             ' se sono qui allora il messaggio non è stato spedito
-            me1.sLabel = Common.gsMsg_ErroreInvioEmail & ex.Data.ToString
+            me1.sLabel = Common.gsMsg_ErroreInvioEmail & ex.Message
             me1.ShowDialog()
         End Try
 
@@ -1379,7 +1383,7 @@ Public Class EMail
                                 s = s + Common.gsMsg_BCCSPazio & recepient.ToString + vbCrLf
                             Next recepient
                             s = s + Common.gsMsg_DataEOraSpazio + messaggioAperto.Headers.Date.ToString + vbCrLf
-                            s = s + Common.gsMsg_OggettoSpazio + messaggioAperto.Headers.Subject.ToString + vbCrLf
+                            s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject & vbCrLf
                             s = s + vbCrLf
                             Dim part As MessagePart = messaggioAperto.FindFirstPlainTextVersion()
                             If Not part Is Nothing Then
@@ -1462,7 +1466,7 @@ Public Class EMail
                                     s = s + Common.gsMsg_BCCSPazio & recepient.ToString + vbCrLf
                                 Next recepient
                                 s = s + Common.gsMsg_DataEOraSpazio & messaggioAperto.Headers.Date.ToString + vbCrLf
-                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject.ToString + vbCrLf
+                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject & vbCrLf
                                 s = s + vbCrLf
                                 Dim part As MessagePart = messaggioAperto.FindFirstPlainTextVersion()
                                 If Not part Is Nothing Then
@@ -1506,7 +1510,7 @@ Public Class EMail
                                     s = s + Common.gsMsg_BCCSPazio & recepient.ToString + vbCrLf
                                 Next recepient
                                 s = s + Common.gsMsg_DataEOraSpazio & messaggioAperto.Headers.Date.ToString + vbCrLf
-                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject.ToString + vbCrLf
+                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject & vbCrLf
                                 s = s + vbCrLf
                                 Dim part As MessagePart = messaggioAperto.FindFirstPlainTextVersion()
                                 If Not part Is Nothing Then
@@ -1835,7 +1839,7 @@ Public Class EMail
                                     s = s + Common.gsMsg_BCCSPazio & recepient.ToString + vbCrLf
                                 Next recepient
                                 s = s + Common.gsMsg_DataEOraSpazio & messaggioAperto.Headers.Date.ToString + vbCrLf
-                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject.ToString + vbCrLf
+                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject & vbCrLf
                                 s = s + vbCrLf
                                 Dim part As MessagePart = messaggioAperto.FindFirstPlainTextVersion()
                                 If Not part Is Nothing Then
@@ -1881,7 +1885,7 @@ Public Class EMail
                                     s = s + Common.gsMsg_BCCSPazio & recepient.ToString + vbCrLf
                                 Next recepient
                                 s = s + Common.gsMsg_DataEOraSpazio & messaggioAperto.Headers.Date.ToString + vbCrLf
-                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject.ToString + vbCrLf
+                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject & vbCrLf
                                 s = s + vbCrLf
                                 Dim part As MessagePart = messaggioAperto.FindFirstPlainTextVersion()
                                 If Not part Is Nothing Then
@@ -1925,7 +1929,7 @@ Public Class EMail
                                     s = s + Common.gsMsg_BCCSPazio & recepient.ToString + vbCrLf
                                 Next recepient
                                 s = s + Common.gsMsg_DataEOraSpazio & messaggioAperto.Headers.Date.ToString + vbCrLf
-                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject.ToString + vbCrLf
+                                s = s + Common.gsMsg_OggettoSpazio & messaggioAperto.Headers.Subject & vbCrLf
                                 s = s + vbCrLf
                                 Dim part As MessagePart = messaggioAperto.FindFirstPlainTextVersion()
                                 If Not part Is Nothing Then

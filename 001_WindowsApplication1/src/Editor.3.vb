@@ -116,9 +116,9 @@ Ripeti:
 
                 ' "Stampa copie" is not part of Elenco_Menu_Editor_Scansione. It is added here and
                 ' matched by its literal text below, so the two strings must stay identical.
-                ReDim Preserve MenuPagine.stringhe(num + 1)
+                ReDim Preserve MenuPagine.stringhe(num)
 
-                MenuPagine.stringhe(num + 1) = "Stampa copie"
+                MenuPagine.stringhe(num) = "Stampa copie"
 
                 MenuPagine.ShowDialog()
 
@@ -936,7 +936,7 @@ Verifica3:
                 ' The array has room for every item plus "Tutto minuscolo", which is placed right
                 ' after "Tutto maiuscolo". The inserted text must match Case "Tutto minuscolo"
                 ' below.
-                ReDim Preserve MenuPagine.stringhe(Elenco_Menu_Editor_Modifica.Count + 1)
+                ReDim Preserve MenuPagine.stringhe(Elenco_Menu_Editor_Modifica.Count)
 
                 'Copio le stringhe nel menu delle pagine
                 num = 0

@@ -171,7 +171,7 @@ Partial Public Class Editor
                 ' highlight bounds passed to BrailleOutString are converted to offsets within the
                 ' line by subtracting posIniziale.
                 TextEditor.Select(inizioParola, lunghParola - inizioParola + 1)
-                BrailleOutString(sRiga, Len(sRiga), True, lunghParola, inizioParola - posIniziale, lunghParola - posIniziale)
+                BrailleOutString(sRiga, Len(sRiga), True, lunghParola - posIniziale, inizioParola - posIniziale, lunghParola - posIniziale)
                 sSelectedText = TextEditor.SelectedText.ToString
 
                 If sSelectedText <> sSelectedTextOld Then
@@ -241,7 +241,7 @@ Partial Public Class Editor
                 Case Keys.Delete
                     ' When there is no character under the caret after Delete, the line-change
                     ' check of the default case runs instead.
-                    If currentCar = "" Then GoTo Default_case
+                    If currentCar = ControlChars.NullChar Then GoTo Default_case
                     SayCar(currentCar)
 
                 Case Keys.Home
@@ -338,7 +338,7 @@ Default_case:
                         iCurrentVideoLineOld = iCurrentVideoLine
                         ' Empty lines, and lines holding only CR or LF, are announced with a
                         ' message instead of silence.
-                        If sRiga = "" Or sRiga = vbCr Or Trim(sRiga) = " " Or sRiga = vbLf Then
+                        If sRiga = "" Or sRiga = vbCr Or Trim(sRiga) = "" Or sRiga = vbLf Then
                             SayString(gsMsg_RigaVuota, 1)
                         Else
                             SayString(sRiga, 1)
@@ -397,9 +397,9 @@ Default_case:
 
             ' se c'è dello spazio selezionato ==> lo cancella
             If TextEditor.SelectedText <> "" Then
-                ' Cut removes the selected text by placing it on the clipboard, so the typed
+                ' Clearing SelectedText removes the selected text, so the typed
                 ' character replaces the selection.
-                TextEditor.Cut()
+                TextEditor.SelectedText = ""
             End If
 
             ' The line start is read before the insertion. It stays valid because the character is
@@ -415,8 +415,17 @@ Default_case:
             gpCurrentX = CurrentControlRTB.SelectionStart
             ' Reassigning Text rewrites the whole content, which is why the caret is set
             ' explicitly just after the inserted character.
-            CurrentControlRTB.Text = CurrentControlRTB.Text.Insert(gpCurrentX, c)
-            CurrentControlRTB.SelectionStart = gpCurrentX + 1
+            If c = vbBack Then
+                If gpCurrentX > 0 Then
+                    CurrentControlRTB.Text = CurrentControlRTB.Text.Remove(gpCurrentX - 1, 1)
+                    CurrentControlRTB.SelectionStart = gpCurrentX - 1
+                    gpFirstCar = TextEditor.GetFirstCharIndexOfCurrentLine()
+                    iCurrentVideoLine = TextEditor.GetLineFromCharIndex(gpFirstCar)
+                End If
+            Else
+                CurrentControlRTB.Text = CurrentControlRTB.Text.Insert(gpCurrentX, c)
+                CurrentControlRTB.SelectionStart = gpCurrentX + 1
+            End If
             Dim gpFirstCarLocal As Integer = -1
             Dim gpLastCarLocal As Integer = -1
 
@@ -562,6 +571,7 @@ Default_case:
                 End If
             End If
         End If
+        sf.Dispose()
     End Sub
 
     '-------------------------------------
@@ -780,7 +790,7 @@ Default_case:
                         ' 3) highlights "due".
                         Dim i As Integer = iAbsPos + 1
 
-                        Do While i < TextEditor.Text.Length - 1
+                        Do While i < TextEditor.Text.Length
                             If Char.IsWhiteSpace(TextEditor.Text.Substring(i, 1)) Then Exit Do
                             i = i + 1
                         Loop

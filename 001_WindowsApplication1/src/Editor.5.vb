@@ -289,8 +289,9 @@ Partial Public Class Editor
                         End If
                         ' The scanned file is reopened through the engine, and its color image is
                         ' what gets written.
-                        Dim img As FREngine.Image = Engine.PrepareAndOpenImage(sNomeFileImmagine, Nothing, Nothing, Nothing).ColorImage
+                        Dim img As FREngine.Image = Nothing
                         Try
+                            img = Engine.PrepareAndOpenImage(sNomeFileImmagine, Nothing, Nothing, Nothing).ColorImage
                             img.WriteToFile(sNomeFileImmagineDestinazione, FREngine.ImageFileFormatEnum.IFF_JpegColorJfif, Nothing, Nothing)
                             img = Nothing
 
@@ -415,14 +416,15 @@ Partial Public Class Editor
 
 
                         End If
-                        Dim img As FREngine.Image = Engine.PrepareAndOpenImage(sNomeFileImmagine, Nothing, Nothing, Nothing).ColorImage
+                        Dim img As FREngine.Image = Nothing
                         Try
+                            img = Engine.PrepareAndOpenImage(sNomeFileImmagine, Nothing, Nothing, Nothing).ColorImage
                             img.WriteToFile(sNomeFileImmagineDestinazione, FREngine.ImageFileFormatEnum.IFF_JpegColorJfif, Nothing, Nothing)
                             img = Nothing
                             ' The "Print" verb relies on the shell's file association for .jpeg.
                             ' Start returns without waiting for printing to finish, so the saved
                             ' message may appear before the page is printed.
-                            Dim proc As Process = New Process
+                            Using proc As Process = New Process
                             'avvio la stampa del file
                             With proc
                                 .StartInfo.UseShellExecute = True
@@ -432,6 +434,7 @@ Partial Public Class Editor
                                 .StartInfo.CreateNoWindow = True
                                 .Start()
                             End With
+                            End Using
 
                             MessaggioRapido.Visible = False
                             rsdform4.sLabel = gsMsg_FileSpazio & Path.GetFileName(sNomeFileImmagineDestinazione) & gsMsg_FileSalvato
@@ -551,8 +554,9 @@ Partial Public Class Editor
                             End If
                         End If
 
-                        Dim img As FREngine.Image = Engine.PrepareAndOpenImage(sNomeFileImmagine, Nothing, Nothing, Nothing).ColorImage
+                        Dim img As FREngine.Image = Nothing
                         Try
+                            img = Engine.PrepareAndOpenImage(sNomeFileImmagine, Nothing, Nothing, Nothing).ColorImage
                             img.WriteToFile(sNomeFileImmagineDestinazione, FREngine.ImageFileFormatEnum.IFF_PDF, Nothing, Nothing)
                             img = Nothing
 

@@ -548,7 +548,7 @@ Partial Public Class Editor
 
                         ElseIf sLinguaVoceAttuale.ToLower = "en" Then
 
-                            Speech.SayString("No english voices found on the system", 1)
+                            Speech.SayString("No german voices found on the system", 1)
 
                         ElseIf sLinguaVoceAttuale.ToLower = "de" Then
                             Speech.SayString("Kein Deutsch Sprach gefunden", 1)
@@ -638,7 +638,7 @@ Partial Public Class Editor
                             Speech.SayString("No franch voices found on the system", 1)
 
                         ElseIf sLinguaVoceAttuale.ToLower = "de" Then
-                            Speech.SayString("Kein Deutsch Sprach gefunden", 1)
+                            Speech.SayString("Kein Französisch Sprach gefunden", 1)
 
                         ElseIf sLinguaVoceAttuale.ToLower = "fr" Then
                             Speech.SayString("Aucun voix françaises trouvé", 1)
@@ -806,7 +806,7 @@ Partial Public Class Editor
 
         ' The >= test means a counter already past the limit still ends recognition on this
         ' tick.
-        If tempoTrascorsoDaInizioRiconoscimentoVocale >= TEMPO_DI_ATTESA_COMANDO_VOCALE Then
+        If gsComandoRiconoscimentoVocale = "" AndAlso tempoTrascorsoDaInizioRiconoscimentoVocale >= TEMPO_DI_ATTESA_COMANDO_VOCALE Then
             bRecognitionInProgress = False
             With timer1
                 .Stop()

@@ -66,8 +66,8 @@ Partial Public Class Editor
                 ' completion message follows.
                 If Text2WaveFile(sBlocchiDiTesto(i), sWavPath) = False Then
                     dlgErrore.sLabel = gsMsg_ErroreCreazioneFileAudio
-                    dlgErrore.ShowDialog()
-                    MessaggioRapido.Visible = False
+                    Invoke(New MethodInvoker(Sub() dlgErrore.ShowDialog()))
+                    Invoke(New MethodInvoker(Sub() MessaggioRapido.Visible = False))
 
                     Exit Sub
                 End If
@@ -76,8 +76,8 @@ Partial Public Class Editor
 
                 If ConvertWav2Mp3(sWavPath) = False Then
                     dlgErrore.sLabel = gsMsg_ErroreCreazioneFileAudio
-                    dlgErrore.ShowDialog()
-                    MessaggioRapido.Visible = False
+                    Invoke(New MethodInvoker(Sub() dlgErrore.ShowDialog()))
+                    Invoke(New MethodInvoker(Sub() MessaggioRapido.Visible = False))
 
                     Exit Sub
                 End If
@@ -104,7 +104,7 @@ Partial Public Class Editor
 
             Dim mcc As New Mp3CreationCompleteSafe(AddressOf Mp3CreationComplete)
             Invoke(mcc, False)
-            MessaggioRapido.Visible = False
+            Invoke(New MethodInvoker(Sub() MessaggioRapido.Visible = False))
         Catch ex As Exception
             dlgErrore.sLabel = gsMsg_ErroreCreazioneFileAudio
             dlgErrore.ShowDialog()
@@ -184,7 +184,7 @@ Partial Public Class Editor
 #Region "Methods"
     Private Sub SortLines(ByVal bReverse As Boolean)
         Dim s As String = TextEditor.SelectedText.Trim
-        Dim pos As Integer = TextEditor.SelectionStart
+        Dim pos As Integer = TextEditor.SelectionStart + TextEditor.SelectedText.Length - TextEditor.SelectedText.TrimStart.Length
         Dim n As Integer = s.Length
 
         If s.Length = 0 Then

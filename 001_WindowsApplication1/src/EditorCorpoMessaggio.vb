@@ -129,6 +129,7 @@ Public Class EditorCorpoMessaggio
                         i = i + 1
                     Next
                     q.ShowDialog()
+                    q.Dispose()
                     If q.escape Then Exit Sub
                     r = q.sResult
                     Dim qq As New SelezionaStringaInLista
@@ -190,6 +191,7 @@ Public Class EditorCorpoMessaggio
                                 i2 = i2 + 1
                             Next
                             q2.ShowDialog()
+                            q2.Dispose()
                             If q2.escape Then Exit Sub
                             Dim q2result As String = q2.sResult
                             Dim iRes As Integer = q2.iResult
@@ -214,6 +216,7 @@ Public Class EditorCorpoMessaggio
                                 i = i + 1
                             Next
                             qq.ShowDialog()
+                            qq.Dispose()
                             If qq.escape Then Continue Do
                             r = qq.sResult
 
@@ -334,6 +337,7 @@ Public Class EditorCorpoMessaggio
                                 i = i + 1
                             Next
                             qq.ShowDialog()
+                            qq.Dispose()
                             If qq.escape Then Continue Do
                             r = qq.sResult
                             Select Case r
@@ -376,6 +380,7 @@ Public Class EditorCorpoMessaggio
                                 i = i + 1
                             Next
                             qq.ShowDialog()
+                            qq.Dispose()
                             If qq.escape Then Continue Do
                             r = qq.sResult
                             Select Case r
@@ -414,6 +419,7 @@ Public Class EditorCorpoMessaggio
                                 i2 = i2 + 1
                             Next
                             q2.ShowDialog()
+                            q2.Dispose()
                             If q2.escape = True Then Exit Sub
                             r2 = q2.sResult
                             Dim iStart As Integer = TextEditor.SelectionStart
@@ -524,7 +530,7 @@ Public Class EditorCorpoMessaggio
             If lenParola >= pos Then
                 TextEditor.DeselectAll()
                 TextEditor.Select(pos, lenParola - pos + 1)
-                BrailleOutString(s, Len(s), True, lenParola, pos - iStart, lenParola - iStart)
+                BrailleOutString(s, Len(s), True, lenParola - iStart, pos - iStart, lenParola - iStart)
                 sSelectedText = TextEditor.SelectedText.ToString()
                 If sSelectedText <> sSelectedTextOld Then
                     sSelectedTextOld = sSelectedText
@@ -727,10 +733,19 @@ Public Class EditorCorpoMessaggio
             Dim s As String = ""
             Dim iPos As Integer = 0
             iPos = CurrentControlRTB.SelectionStart
-            CurrentControlRTB.Text = CurrentControlRTB.Text.Insert(iPos, c)
-            ' The caret moves one past the insertion point, so c is expected to be a single
-            ' character.
-            CurrentControlRTB.SelectionStart = iPos + 1
+            If c = vbBack Then
+                If iPos > 0 Then
+                    CurrentControlRTB.Text = CurrentControlRTB.Text.Remove(iPos - 1, 1)
+                    CurrentControlRTB.SelectionStart = iPos - 1
+                    iStart = TextEditor.GetFirstCharIndexOfCurrentLine()
+                    iCurrentVideoLine = TextEditor.GetLineFromCharIndex(iStart)
+                End If
+            Else
+                CurrentControlRTB.Text = CurrentControlRTB.Text.Insert(iPos, c)
+                ' The caret moves one past the insertion point, so c is expected to be a single
+                ' character.
+                CurrentControlRTB.SelectionStart = iPos + 1
+            End If
             Dim iPos2 As Integer = -1
             Dim iLen As Integer = -1
             getCurrentTesto1RowAtScreen(TextEditor, iStart, iCurrentVideoLine, s, iPos, iPos2, iLen)
@@ -791,7 +806,7 @@ Public Class EditorCorpoMessaggio
                 If gbAutoReadModeKaraoke = True Then
                     Try
                         Dim iEndPosition As Integer = iCurrentPosition + 1
-                        Do While iEndPosition < TextEditor.Text.Length - 1
+                        Do While iEndPosition < TextEditor.Text.Length
                             If (Char.IsWhiteSpace(CType(TextEditor.Text.Substring(iEndPosition, 1), Char))) Then
                                 Exit Do
                             End If

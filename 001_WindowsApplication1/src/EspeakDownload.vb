@@ -56,7 +56,7 @@ Public Class EspeakDownload
 
 		Catch ex As Exception
 
-			Return False
+			Throw
 
 		End Try
 

@@ -153,7 +153,7 @@ Public Class FileDownloadViaHttp
                         oldPercent = percent
                     End If
                 Else
-                    If ((percent = 25 Or percent = 50 Or percent = 75) AndAlso Not percent = oldPercent) Then
+                    If ((percent >= 25 AndAlso oldPercent < 25) Or (percent >= 50 AndAlso oldPercent < 50) Or (percent >= 75 AndAlso oldPercent < 75)) Then
                         Speech.SayString(percent & " %", 1)
                         oldPercent = percent
                     End If
@@ -215,7 +215,7 @@ Public Class FileDownloadViaHttp
                     saveFile = New IO.FileStream(sNomeFileCompletodiPathLocale, IO.FileMode.Create)
                 Catch ex As Exception
                     Dim msgErro As New Messaggio
-                    msgErro.sLabel = gsMsg_ErroreScritt & sNomeFileCompletodiPathLocale & " " & ex.Data.ToString
+                    msgErro.sLabel = gsMsg_ErroreScritt & sNomeFileCompletodiPathLocale & " " & ex.Message
                     msgErro.ShowDialog()
 
                     Dim complDel As DownloadCompleteSafe = AddressOf Me.DownloadComplete
@@ -239,8 +239,11 @@ Public Class FileDownloadViaHttp
 
                     Catch ex As Exception
                         Dim msgErro As New Messaggio
-                        msgErro.sLabel = gsMsg_ErroreLett & ex.Data.ToString
+                        msgErro.sLabel = gsMsg_ErroreLett & ex.Message
                         msgErro.ShowDialog()
+                        saveFile.Close()
+                        myHttpWebResponse.Close()
+                        System.IO.File.Delete(sNomeFileCompletodiPathLocale)
                         Dim complDel As DownloadCompleteSafe = AddressOf Me.DownloadComplete
                         Me.Invoke(complDel, New Object() {True})
                         Exit Sub
@@ -258,6 +261,7 @@ Public Class FileDownloadViaHttp
                     ' Bytes received can exceed the length when knownLength is smaller than the
                     ' real size, so the percent is capped at 100.
                     If iOldProgress > 100 Then iOldProgress = 100
+                    If iOldProgress < 0 Then iOldProgress = 0
 
                     'Invoke the most recently created ChangeTexts delegate.
                     Me.Invoke(del, New Object() {length, iNewProgress, _
@@ -269,7 +273,14 @@ Public Class FileDownloadViaHttp
                         ' the final percent is shown.
                         Exit Do
                     Else  'If not then write the bytes to the file.
-                        saveFile.Write(bytes, 0, read)
+                        Try
+                            saveFile.Write(bytes, 0, read)
+                        Catch ex As Exception
+                            saveFile.Close()
+                            myHttpWebResponse.Close()
+                            System.IO.File.Delete(sNomeFileCompletodiPathLocale)
+                            Throw
+                        End Try
 
                     End If
                 Loop 'otherwise it's time to get another 4KB chunk.
@@ -296,7 +307,7 @@ Public Class FileDownloadViaHttp
             End If
         Catch ex As Exception
             Dim msgErro As New Messaggio
-            msgErro.sLabel = "Errore in download. Premi invio." & ex.Data.ToString
+            msgErro.sLabel = "Errore in download. Premi invio." & ex.Message
             msgErro.ShowDialog()
             Dim complDel As DownloadCompleteSafe = AddressOf Me.DownloadComplete
             Me.Invoke(complDel, New Object() {True})

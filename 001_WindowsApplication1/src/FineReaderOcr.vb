@@ -297,7 +297,7 @@ Module FineReaderOcr
         Finally
 
             ' Runs on every exit, including the early Return when no pages were added.
-            FRDocument.Close()
+            If FRDocument IsNot Nothing Then FRDocument.Close()
 
         End Try
 

@@ -25,102 +25,119 @@ Partial Public Class Form1
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Aquila.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "cane.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Cane.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "cavallo.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Cavallo.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "claps.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.claps.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "corvo.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Corvo.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "dino.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Dino.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "gabbiano.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Gabbiano.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "gallo.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Gallo.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "gatto.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Gatto.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "grillo.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Grillo.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "gufo.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Gufo.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "lupo.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Lupo.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "maiale.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Maiale.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "metronomo.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Metronomo.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "mucca.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Mucca.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "scimpanze.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Scimpanze.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
             sFileSuonoDestinazione = Path.Combine(CARTELLA_SUONI, "tigre.wav")
             If Not System.IO.File.Exists(sFileSuonoDestinazione) Then
                 resorseFileStream = New FileStream(sFileSuonoDestinazione, FileMode.CreateNew, FileAccess.Write)
                 My.Resources.Tigre.CopyTo(resorseFileStream)
+                resorseFileStream.Close()
             End If
 
         Catch ex As Exception

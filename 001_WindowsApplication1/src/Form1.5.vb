@@ -36,7 +36,7 @@ Partial Public Class Form1
                 ' The marker file only records that this area has been opened once. Errors
                 ' creating it are swallowed so they never keep the dialog from opening.
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_INTERNET) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET).Close()
                 End If
             Catch ex As Exception
             End Try

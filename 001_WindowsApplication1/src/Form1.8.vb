@@ -76,7 +76,7 @@ Partial Public Class Form1
             Log("Chiusura applicazione")
             Application.Exit()
         Catch ex As Exception
-            Log("Errore " & ex.Data.ToString & " " & ex.StackTrace.ToString)
+            Log("Errore " & ex.Message & " " & ex.StackTrace.ToString)
         End Try
 
     End Sub
@@ -90,7 +90,7 @@ Partial Public Class Form1
             Application.Exit()
             OpenNVDA()
         Catch ex As Exception
-            Log("Errore " & ex.Data.ToString & " " & ex.StackTrace.ToString)
+            Log("Errore " & ex.Message & " " & ex.StackTrace.ToString)
         End Try
 
     End Sub

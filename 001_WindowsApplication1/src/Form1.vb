@@ -45,7 +45,8 @@ Partial Public Class Form1
     Dim sAlmanacco As String = ""
 
     ''' <summary>
-    ''' Becomes True only when registration is missing and is not completed at start. Form1_Load
+    ''' Becomes True when the language strings fail to load, or when registration is missing and
+    ''' is not completed at start. Form1_Load
     ''' then skips all initialisation.
     ''' </summary>
     Dim winlucyExit As Boolean = False
@@ -268,6 +269,10 @@ Partial Public Class Form1
         ' MAESTRO3 sound.
         My.Computer.Audio.Stop()
 
+        If winlucyExit Then
+            Return
+        End If
+
         CheckNews()
 
         ShowRegistrazione()
@@ -301,8 +306,9 @@ Partial Public Class Form1
     End Sub
     Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles Me.Load
 
-        ' Set in ShowRegistrazione when there is no registration and the first registration does
-        ' not complete. In that case none of the menus, contacts or organizer are initialised.
+        ' Set in InitLanguage when the language strings fail to load, or in ShowRegistrazione when
+        ' there is no registration and the first registration does not complete. In that case
+        ' none of the menus, contacts or organizer are initialised.
         If winlucyExit Then
             Return
         End If
@@ -488,11 +494,13 @@ Partial Public Class Form1
         Log("Loading language strings...")
 
         Try
-            ' Application.Exit only asks the message loops to close and then returns. The lines
-            ' after it, and the rest of HandleCreated, still run.
+            ' Application.Exit only asks the message loops to close and then returns, so
+            ' winlucyExit is set to skip the rest of HandleCreated and Form1_Load.
             If Not LoadLanguageStrings(gsLanguageName, gsLanguageID) Then
                 Log("error, exit from WinLucy")
+                winlucyExit = True
                 Application.Exit()
+                Return
             End If
             Log("ok")
 

@@ -129,17 +129,17 @@ Module GoogleMaps
         Try
 
             ' Spaces become "+" so multi-word addresses stay a single query value.
-            sOrigin = sOrigin.Replace(" ", "+")
-            sDestination = sDestination.Replace(" ", "+")
+            sOrigin = Uri.EscapeDataString(sOrigin).Replace("%20", "+")
+            sDestination = Uri.EscapeDataString(sDestination).Replace("%20", "+")
 
             ' language=it makes the instructions and distance texts come back in Italian.
             Dim uriRequest As New Uri("https://maps.googleapis.com/maps/api/directions/xml?origin=" & _
                                  sOrigin & "&destination=" & sDestination & "&language=it&mode=" & sTravelMode & "&key=" & Google_Api_Key)
             Dim wReq As WebRequest = WebRequest.Create(uriRequest)
-            Dim wResponse As HttpWebResponse = CType(wReq.GetResponse(), HttpWebResponse)
+            Using wResponse As HttpWebResponse = CType(wReq.GetResponse(), HttpWebResponse)
             Dim pStream As Stream = wResponse.GetResponseStream()
 
-            Dim reader As StreamReader = New StreamReader(pStream)
+            Using reader As StreamReader = New StreamReader(pStream)
             Dim sResponse As String = reader.ReadToEnd()
 
             reader.Close()
@@ -149,6 +149,8 @@ Module GoogleMaps
             'Return the string of XML, of course, you       could use an XMLReader or
             'XMLDocument to traverse this string here
             Return sResponse
+            End Using
+            End Using
 
         Catch ex As Exception
 

@@ -482,7 +482,8 @@ Public Class Labirinto
                             ' The typed value is compared as an integer. A wrong answer with a
                             ' "no" to retrying leaves the guard cell unchanged, so coming back
                             ' asks again.
-                            If CInt(chiediString.Value) = iRaddoppiato Then
+                            Dim iRispostaData As Integer
+                            If Integer.TryParse(chiediString.Value, iRispostaData) AndAlso iRispostaData = iRaddoppiato Then
                                 My.Computer.Audio.Play(My.Resources.woohoo, AudioPlayMode.WaitToComplete)
                                 message.sLabel = "Bravo! Risposta esatta! Premi invio."
                                 message.ShowDialog()

@@ -173,11 +173,13 @@ Public Class ToolsGamesTests
                          WL.Form1.Main()
                          vicino.Stop()
                      End Sub, Menu("Giochi", "Labirinto", "VisualizzaTesto>{ESC}", "@Gioca", "s{ENTER}", "VisualizzaTesto>{ENTER}",
-                                   "14{ENTER}", "Messaggio>{ENTER}", "@Sì", "{BS}{BS}{BS}8{ENTER}", "Messaggio>{ENTER}",
+                                   "{ENTER}", "Messaggio>{ENTER}", "@Sì", "14{ENTER}", "Messaggio>{ENTER}", "@Sì", "{BS}{BS}{BS}8{ENTER}", "Messaggio>{ENTER}",
                                    "esci{ENTER}", "@Sì", "@No"))
         Dim parlato = u.Parlato()
         Assert.Contains("Il numero che ti dico è 28", parlato)
         Assert.Matches("Sbagliato! Hai perso una vita![\s\S]*Bravo! Risposta esatta!", parlato)
+        ' no answer is a wrong answer too
+        Assert.Equal(2, Regex.Matches(parlato, "Sbagliato! Hai perso una vita!").Count)
     End Sub
 
     ''' <summary>A Random that draws the number given whenever it can.</summary>

@@ -26,7 +26,7 @@ Public Class LibroParlatoFeltre
 
     Private Enum PROVINCIA_REGISTRAZIONE
         Agrigento = 1 : Alessandria = 2 : Ancona = 3 : Aosta = 4 : Arezzo = 7 : Ascoli_Piceno = 5 : Asti = 8 : Avellino = 9
-        Bari = 10 : Belluno = 13 : Benevento = 14 : Bergamo = 11 : Biella = 12 : Bologna = 15 : Bolzano = 18 : Brescia = 17 : Brindisi = 18
+        Bari = 10 : Belluno = 13 : Benevento = 14 : Bergamo = 11 : Biella = 12 : Bologna = 15 : Bolzano = 16 : Brescia = 17 : Brindisi = 18
         Cagliari = 19 : Caltanissetta = 24 : Campobasso = 20 : CarboniaIglesias = 23 : Caserta = 21 : Catania = 29 : Catanzaro = 30 : Chieti = 22 : Como = 26 : Cosenza = 28 : Cremona = 27 : Crotone = 42 : Cuneo = 25
         Enna = 31
         Ferrara = 32 : Firenze = 34 : Foggia = 33 : Forlì_Cesena = 35 : Frosinone = 36
@@ -1968,6 +1968,9 @@ RitornoDaDomandaRichiestaRegistrazione:
                                             sMini.sLabel = "Registrazione fallita.  Errore " & ris_register._error & " " & gsMsg_PremiInvioPerCont : sMini.ShowDialog()
                                             CaiBoss = True
                                         End If
+                                    Else
+                                        sMini.sLabel = "Registrazione fallita. " & gsMsg_PremiInvioPerCont : sMini.ShowDialog()
+                                        CaiBoss = True
                                     End If
                                     If CaiBoss = True Then
                                         GoTo Ricominciodaccapo
@@ -2180,7 +2183,9 @@ ChiediAutore:
                                             ReDim Preserve alSizes(index)
                                             esseLibro.stringhe(index) = sLibroCorrente
                                             alLinks(index) = myBook._link
-                                            alSizes(index) = Long.Parse(myBook._dimensione) * 1000000
+                                            Dim dDimensione As Double = 0
+                                            Double.TryParse(myBook._dimensione, System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, dDimensione)
+                                            alSizes(index) = CLng(dDimensione * 1000000)
                                             index += 1
                                         Next
                                         Dim iDescrCorrente As Integer = -1
@@ -2223,6 +2228,7 @@ ChiediAutore:
                                                                         Dim sDirectory As String = Path.GetFileNameWithoutExtension(sPathLocale)
                                                                         If Directory.Exists(sRisult) = True Then
                                                                             My.Computer.FileSystem.RenameDirectory(sRisult, sDirectory)
+                                                                            sRisult = Path.Combine(Path.GetDirectoryName(sRisult.TrimEnd(Path.DirectorySeparatorChar)), sDirectory)
                                                                         End If
                                                                     Catch ex As Exception
                                                                     End Try
@@ -2908,7 +2914,7 @@ ChiediAutore:
                     If myDrive.IsReady = True AndAlso myDrive.DriveType = DriveType.Removable Then
                         cf = True
                         Dim s As New SiNo
-                        s.sLabel = "Copiare " & Path.GetFileNameWithoutExtension(sLibro) & " su " & myDrive.Name & " " & myDrive.VolumeLabel.ToString & "?"
+                        s.sLabel = "Copiare " & DestinationParentFolder & " su " & myDrive.Name & " " & myDrive.VolumeLabel.ToString & "?"
                         s.ShowDialog()
                         If s.escape = True Then Exit Sub
                         If s.sResult = gsMsg_Si Then
@@ -2988,7 +2994,7 @@ ChiediAutore:
                 Next
                 If cf = True Then Exit Do
                 Dim s1 As New SiNo
-                s1.sLabel = "Copiare " & Path.GetFileNameWithoutExtension(sLibro) & " su un disco rimovibile?"
+                s1.sLabel = "Copiare " & DestinationParentFolder & " su un disco rimovibile?"
                 s1.ShowDialog()
                 If s1.escape = True Or s1.sResult = gsMsg_No Then Exit Sub
                 If s1.sResult = gsMsg_Si Then mymsg.sLabel = gsMsg_ChiavettaNonTrovata : mymsg.ShowDialog() Else Exit Sub

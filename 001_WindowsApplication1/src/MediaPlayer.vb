@@ -175,6 +175,8 @@ Public Class MediaPlayer
     End Sub
 
     Private Sub MediaPlayer_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Call StopMusic()
+        CType(Player, IWMPPlayer4).close()
     End Sub
 
     Private Sub MediaPlayer_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
@@ -247,6 +249,7 @@ Public Class MediaPlayer
         If (CurrentPlaying < 0) Then CurrentPlaying = files.Count - 1
         CType(Player, IWMPPlayer4).URL = files(CurrentPlaying)
         CType(Player, IWMPPlayer4).controls.play()
+        StartTimerListen()
         Call updatePlayer()
         ListaMusica.SetSelected(CurrentPlaying, True)
     End Sub
@@ -258,6 +261,7 @@ Public Class MediaPlayer
         CurrentPlaying = (CurrentPlaying + 1) Mod files.Count
         CType(Player, IWMPPlayer4).URL = files(CurrentPlaying)
         CType(Player, IWMPPlayer4).controls.play()
+        StartTimerListen()
         updatePlayer()
         ' SetSelected raises SelectedIndexChanged, which announces the new track.
         ListaMusica.SetSelected(CurrentPlaying, True)
@@ -305,6 +309,7 @@ Public Class MediaPlayer
     Private Sub Player_MediaError(pMediaObject As Object) Handles Player.MediaError
         Dim mes As New Messaggio()
         mes.sLabel = "Errore nel Media Player. Premi Invio."
+        Call mes.ShowDialog()
         Me.Close()
     End Sub
 
@@ -443,9 +448,9 @@ Public Class MediaPlayer
     End Sub
 
     ''' <summary>
-    ''' KeyPreview lets these single-letter shortcuts work whichever control has focus.
+    ''' Also handles the list and the status box, so these single-letter shortcuts work whichever control has focus.
     ''' </summary>
-    Private Sub MediaPlayer_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown
+    Private Sub MediaPlayer_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown, ListaMusica.PreviewKeyDown, TextBox4.PreviewKeyDown
 
         Select Case e.KeyCode
             Case Keys.N

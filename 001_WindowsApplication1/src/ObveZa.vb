@@ -119,6 +119,9 @@ Module ObveZa
                 ' The text is upper-cased and wrapped in wildcards. For example "roma" becomes
                 ' "%ROMA%", which matches any title containing it.
                 cmd.Parameters.AddWithValue("@Titolo", "%" & textForSearch.ToUpper() & "%")
+                If (Not OleDbRdr Is Nothing) Then
+                    OleDbRdr.Close()
+                End If
                 OleDbRdr = cmd.ExecuteReader()
 
                 nNumero = 0
@@ -202,6 +205,9 @@ Module ObveZa
                 sSQL = "SELECT * FROM File WHERE IdFile=" &
                                idToSearch(rispostaUtente)
                 Dim cmd2 As OleDbCommand = New OleDbCommand(sSQL, DbCon)
+                If (Not OleDbRdr Is Nothing) Then
+                    OleDbRdr.Close()
+                End If
                 OleDbRdr = cmd2.ExecuteReader()
 
 
@@ -410,6 +416,7 @@ Module ObveZa
                     titolo = OleDbRdr3.Item(1).ToString()
                     nomeFile = OleDbRdr3.Item(4).ToString() & ".tar"
                 End If
+                OleDbRdr3.Close()
 
                 Dim sTestoDaVisualizzare As String = Trim(Tar.ExtractFileFromTarFileAsString(Path.Combine(Common.CARTELLA_OBVEZA, nomeFile), titolo))
 
@@ -424,7 +431,7 @@ Module ObveZa
 
             Dim messaggiotesto As New Messaggio()
 
-            messaggiotesto.sLabel = "Errore accesso al database. Premi Invio." & ex.Data.ToString()
+            messaggiotesto.sLabel = "Errore accesso al database. Premi Invio. " & ex.Message
             messaggiotesto.ShowDialog()
 
             If (Not OleDbRdr Is Nothing) Then
@@ -437,6 +444,10 @@ Module ObveZa
 
             If (Not OleDbRdr2 Is Nothing) Then
                 OleDbRdr2.Close()
+            End If
+
+            If (Not OleDbRdr3 Is Nothing) Then
+                OleDbRdr3.Close()
             End If
 
             Exit Sub

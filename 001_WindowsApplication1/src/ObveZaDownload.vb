@@ -24,7 +24,9 @@ Public Class ObveZaDownload
 			Speech.SayString("Download in corso, attendere", 1)
 			Braille.BrailleOutString("Download in corso, attendere", Len("Download in corso, attendere"), False, 0, -1, -1)
 
-			Download()
+			If Not CBool(Download()) Then
+				Return
+			End If
 		Else
 			Me.Close()
 			Return
@@ -52,15 +54,18 @@ Public Class ObveZaDownload
 						frm.sLabel = "Errore download file"
 						frm.ShowDialog()
 						Me.Close()
+						Return False
 					End If
 				End If
 
 			Next
+			Return True
 		Catch ex As Exception
 			Dim frm As New Messaggio
 			frm.sLabel = "Errore: Download non riuscito."
 			frm.ShowDialog()
 			Me.Close()
+			Return False
 		End Try
 	End Function
 
@@ -77,7 +82,7 @@ Public Class ObveZaDownload
       'se il file esiste lo cancello
       If My.Computer.FileSystem.FileExists(Dst) Then IO.File.Delete(Dst)
 
-      Dim WebClient As New System.Net.WebClient()
+      Using WebClient As New System.Net.WebClient()
       WebClient.DownloadFileAsync(Uri, Dst)
 
       Dim Tempo As Integer
@@ -99,6 +104,7 @@ Public Class ObveZaDownload
       Else
         Return 2
       End If
+      End Using
     Catch Ex As Exception
       Return 3
     End Try

@@ -113,8 +113,10 @@ Public Class ObveZaUnzip
                         Dim sFileGz As String = fullString & ".gz"
 
                         If Not File.Exists(sFileGz) Then
-                            Dim messaggio As New Messaggio() With {.sLabel = Common.gsMsg_ErroreDecomprPinoP}
-                            messaggio.ShowDialog()
+                            Me.Invoke(New System.Windows.Forms.MethodInvoker(Sub()
+                                                                                  Dim messaggio As New Messaggio() With {.sLabel = Common.gsMsg_ErroreDecomprPinoP}
+                                                                                  messaggio.ShowDialog(Me)
+                                                                              End Sub))
                             Me.Invoke(updateUnZipCompleteSafe, True, nFile, nFileTotali)
                             Exit Sub
                         End If
@@ -131,8 +133,10 @@ Public Class ObveZaUnzip
                 Next
             End If
         Catch ex As Exception
-            Dim messaggio As New Messaggio() With {.sLabel = Common.gsMsg_ErroreDecomprPinoP}
-            messaggio.ShowDialog()
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(Sub()
+                                                                  Dim messaggio As New Messaggio() With {.sLabel = Common.gsMsg_ErroreDecomprPinoP}
+                                                                  messaggio.ShowDialog(Me)
+                                                              End Sub))
 
             Dim updateUnZipCompleteSafe As New UnZipCompleteSafe(AddressOf UnZipComplete)
             Me.Invoke(updateUnZipCompleteSafe, True, nFile, nErrorFilesCount)
@@ -142,11 +146,12 @@ Public Class ObveZaUnzip
 
     ''' <summary>
     ''' Does nothing unless the file ends in ".gz". Writes the output next to the source, replacing
-    ''' any file with that name. Exceptions are caught and not reported, so the caller moves on as
-    ''' if the file were done.
+    ''' any file with that name. On an exception the partial output is removed and the exception
+    ''' passes to the caller.
     ''' </summary>
     Public Sub Decompress(ByVal fi As FileInfo)
 
+        Dim origName As String = Nothing
         Try
 
             If fi.Extension.ToString <> ".gz" Then
@@ -155,16 +160,16 @@ Public Class ObveZaUnzip
 
 
             'Get the stream of the source file.
-            Dim inFile As FileStream = fi.OpenRead()
+            Using inFile As FileStream = fi.OpenRead()
 
             'Get original file name, for example "example.doc" from example.doc.gz.
             Dim curFile As String = fi.FullName
             ' Strips the extension, for example "dati.dat.gz" becomes "dati.dat".
-            Dim origName As String = curFile.Remove(curFile.Length - fi.Extension.Length)
+            origName = curFile.Remove(curFile.Length - fi.Extension.Length)
 
 
             'Create the decompressed file.
-            Dim outFile As FileStream = File.Create(origName)
+            Using outFile As FileStream = File.Create(origName)
 
             'Decompress the file to the original file.
             Dim gzStream As New GZipStream(inFile, CompressionMode.Decompress)
@@ -173,8 +178,13 @@ Public Class ObveZaUnzip
             'Close the streams.
             inFile.Close()
             outFile.Close()
+            End Using
+            End Using
         Catch ex As Exception
-
+            If origName IsNot Nothing AndAlso File.Exists(origName) Then
+                File.Delete(origName)
+            End If
+            Throw
         End Try
 
     End Sub

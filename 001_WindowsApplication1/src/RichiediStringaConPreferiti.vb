@@ -36,7 +36,7 @@ Public Class RichiediStringaConPreferiti
             ' This equals cursore - inizioRiga; with a 5-character label, numCR 7 gives cursore 6
             ' and caret 0.
             ComboBox1.SelectionStart() = numCR - inizioRiga - 1
-            ComboBox1.SelectedText = ""
+            ComboBox1.SelectionLength = 0
             Braille.BrailleOutString(stringa, Len(stringa), True, numCR - 1)
             Dim numCar As Integer = ComboBox1.SelectionStart
             If numCar > 0 And numCar < ComboBox1.Text.Length Then
@@ -65,10 +65,21 @@ Public Class RichiediStringaConPreferiti
 
         If cursore >= inizioRiga And cursore <= fineRiga Then
             ComboBox1.SelectionStart() = numCR - inizioRiga - 1
-            Dim numCar As Integer
-            Dim numWord As Integer
+            Dim testo As String = ComboBox1.Text
+            Dim numCar As Integer = ComboBox1.SelectionStart
+            Dim numWord As Integer = numCar
+            If numCar < testo.Length AndAlso Not Char.IsWhiteSpace(testo(numCar)) Then
+                Do While numCar > 0 AndAlso Not Char.IsWhiteSpace(testo(numCar - 1))
+                    numCar -= 1
+                Loop
+                Do While numWord < testo.Length - 1 AndAlso Not Char.IsWhiteSpace(testo(numWord + 1))
+                    numWord += 1
+                Loop
+            Else
+                numWord = numCar - 1
+            End If
             If numWord >= numCar Then
-                ComboBox1.SelectedText = ""
+                ComboBox1.SelectionLength = 0
                 ComboBox1.Select(numCar, numWord - numCar + 1)
 
                 Braille.BrailleOutString(stringa, Len(stringa), True, inizioRiga + numWord, inizioRiga + numCar, inizioRiga + numWord)
@@ -99,6 +110,7 @@ Public Class RichiediStringaConPreferiti
 
         ComboBox1.Text = ComboBox1.Text.Insert(nn, c)
         ComboBox1.SelectionStart = nn + 1
+        w = Label1.Text + " " + ComboBox1.Text
 
         nn = Len(Label1.Text) + ComboBox1.SelectionStart + 1
         Braille.BrailleOutString(w, Len(w), True, nn)
@@ -157,7 +169,7 @@ Public Class RichiediStringaConPreferiti
         Dim stringa As String = Label1.Text + " " + ComboBox1.Text
         Dim nn As Integer
         If gotoStartText = True Then
-            ComboBox1.SelectedText = ""
+            ComboBox1.Select(0, 0)
             System.Windows.Forms.SendKeys.SendWait("{HOME}")
             nn = 0
         Else

@@ -116,8 +116,7 @@ Public Class SelectFolder
     End Sub
 
     ''' <summary>
-    ''' Only ready drives are listed. Removable ones are shown by volume label, the others by root
-    ''' directory.
+    ''' Only ready drives are listed, each by root directory.
     ''' </summary>
     Private Sub LoadAllDrivesIntoTheList()
 
@@ -127,7 +126,7 @@ Public Class SelectFolder
         Dim d As IO.DriveInfo
         For Each d In IO.DriveInfo.GetDrives()
             If (d.IsReady AndAlso d.DriveType = IO.DriveType.Removable) Then
-                ListBox1.Items.Add(d.VolumeLabel).ToString()
+                ListBox1.Items.Add(d.RootDirectory).ToString()
             ElseIf ((d.IsReady) And Not (d.DriveType = IO.DriveType.Removable)) Then
                 ' The item is the DirectoryInfo itself. Its ToString gives the root path that
                 ' Enter tests.
@@ -168,13 +167,18 @@ Public Class SelectFolder
                     LoadAllDrivesIntoTheList()
                 End If
             ElseIf IO.Directory.Exists(sResult) Then
-                ' If a folder cannot be listed, the exception is swallowed and nothing is
-                ' announced.
+                ' If a folder cannot be listed, the previous listing is shown again and nothing
+                ' is announced.
                 Try
-                    sCurrentFolder = sResult
                     LoadAllFilesAndFolderIntoTheList(sResult)
+                    sCurrentFolder = sResult
                     ris = True
                 Catch ex As Exception
+                    If sCurrentFolder = "" Then
+                        LoadAllDrivesIntoTheList()
+                    Else
+                        LoadAllFilesAndFolderIntoTheList(sCurrentFolder)
+                    End If
                 End Try
             ElseIf IO.File.Exists(sResult) Then
                 ' sResult already holds the chosen file's full path.

@@ -38,7 +38,7 @@ Public Class SelezionaSintesiInLista
         ListBox1.Focus()
 
         ' An out-of-range iElemToSelect falls back to the first row.
-        If iElemToSelect >= 0 And iElemToSelect < numElementi Then
+        If iElemToSelect >= 0 And iElemToSelect < ListBox1.Items.Count Then
             ListBox1.SetSelected(iElemToSelect, True)
         Else
             ListBox1.SetSelected(0, True)

@@ -172,7 +172,9 @@ Public Class SelezionaStringaInLista
                 Dim bitmap As Bitmap
                 Try
                     Me.BackgroundImageLayout = ImageLayout.Center
-                    bitmap = New Bitmap(My.Resources.LogoLega)
+                    Using logoRes As Image = My.Resources.LogoLega
+                        bitmap = New Bitmap(logoRes)
+                    End Using
                     Me.BackgroundImage = bitmap
                 Catch ex As Exception
                     'Do nothing
@@ -195,7 +197,7 @@ Public Class SelezionaStringaInLista
                         End If
                     Next
                     Me.ListBox1.Focus()
-                    If Me.iElemToSelect >= 0 And Me.iElemToSelect < nStringhe Then
+                    If Me.iElemToSelect >= 0 And Me.iElemToSelect < Me.ListBox1.Items.Count Then
                         Me.ListBox1.SetSelected(Me.iElemToSelect, True)
                     Else
                         Me.ListBox1.SetSelected(0, True)

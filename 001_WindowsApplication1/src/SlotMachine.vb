@@ -73,6 +73,7 @@ Public Class SlotMachine
                     Me.Close()
                     Return
                 End If
+                bUscitaForzata = False
             End If
 
             If iCash <= 0 Then Return
@@ -93,6 +94,7 @@ Public Class SlotMachine
                     Me.Close()
                     Return
                 End If
+                Continue Do
             End If
 
             Dim dGam As Integer = CInt(rs.Value)
@@ -347,7 +349,7 @@ Public Class SlotMachine
             ' Pause so the result sound is heard before the outcome message opens.
             System.Threading.Thread.Sleep(1000)
         Catch ex As Exception
-
+            Me.iPunteggio = 1
         End Try
 
     End Sub

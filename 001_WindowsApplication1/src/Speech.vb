@@ -497,6 +497,7 @@ Module Speech
 
       ' The text and file name are stored in module fields first, because InitWaveCreator and
       ' CreaWaveDaTesto take no parameters and read them from there.
+      WaveError = False
       InitWaveCreator()
       If WaveError = True Then
          Return False
@@ -576,7 +577,7 @@ Module Speech
       Catch ex As Exception
          ex.Data.ToString()
          Dim msg As New Messaggio
-         msg.sLabel = gsMsg_ErroreCreazioneFileAudio & " " & ex.Data.ToString
+         msg.sLabel = gsMsg_ErroreCreazioneFileAudio & " " & ex.Message
          msg.ShowDialog()
          stream.Close()
 
@@ -685,7 +686,7 @@ Module Speech
                   speechError = False
                   useSpeech = True
                   nomeSintesi = tmpSintesi
-                  sintesi.Voice = sintesi.GetVoices().Item(indiceSelezionato)
+                  If indiceSelezionato <> -1 Then sintesi.Voice = sintesi.GetVoices().Item(indiceSelezionato)
                   SetVolume(tmpVolumeSintesi)
                   SetSpeechSpeed(tmpVelocitaSintesi)
                   Return False

@@ -194,6 +194,12 @@ Module SpeechRecognition
     Private Sub SetupSREngineMicrosoftSpeech(ByVal strCulture As String)
 
         If SpeechRecognitionEngine IsNot Nothing Then
+            RemoveHandler SpeechRecognitionEngine.SpeechDetected, AddressOf SpeechDetectedHandler
+            RemoveHandler SpeechRecognitionEngine.SpeechHypothesized, AddressOf SpeechHypothesizedHandler
+            RemoveHandler SpeechRecognitionEngine.SpeechRecognitionRejected, AddressOf SpeechRecognitionRejectedHandler
+            RemoveHandler SpeechRecognitionEngine.SpeechRecognized, AddressOf SpeechRecognizedHandler
+            RemoveHandler SpeechRecognitionEngine.RecognizeCompleted, AddressOf RecognizeCompletedHandler
+            SpeechRecognitionEngine.Dispose()
             SpeechRecognitionEngine = Nothing
         End If
         ' Create an instance of the speech recognition engine for the requested culture.

@@ -666,7 +666,7 @@ Module StampaInBraille
             End If
             ' Unlike the other raw writers, this one shows the error to the user before returning
             ' False.
-            MsgBox("Errore " & e.Data.ToString & " " & e.StackTrace.ToString())
+            MsgBox("Errore " & e.Message & " " & e.StackTrace.ToString())
             Return False
         End Try
     End Function
@@ -683,13 +683,13 @@ Module StampaInBraille
 
         Dim rr As String = s
         For Each sAbbreviazione As String In sAbbreviazioni
-            ' Matching is plain substring replacement, not whole words, and the list is applied in
+            ' Matching needs no letter right before the abbreviation, and the list is applied in
             ' order. An abbreviation that contains a shorter one must stay ahead of it: "c.a.p."
             ' is handled before "p.", otherwise "p. " would turn its tail into "p' " first.
-            rr = rr.Replace(sAbbreviazione & " ", sAbbreviazione.Replace(".", "'") & " ")
+            rr = SostituisciAbbreviazioneSeguitaDaSpazio(rr, sAbbreviazione)
             ' An abbreviation at the very end has no trailing space, so the first replacement
             ' misses it. This handles that case separately.
-            If rr.EndsWith(sAbbreviazione) Then
+            If rr.EndsWith(sAbbreviazione) AndAlso (rr.Length = sAbbreviazione.Length OrElse Not Char.IsLetter(rr(rr.Length - sAbbreviazione.Length - 1))) Then
                 rr = rr.Substring(0, rr.Length - sAbbreviazione.Length) & sAbbreviazione.Replace(".", "'")
             End If
         Next
@@ -706,6 +706,19 @@ Module StampaInBraille
         ' Turns the protected ESC placeholders back into real full stops.
         rr = rr.Replace(Chr(27), ".")
 
+        Return rr
+    End Function
+
+    Private Function SostituisciAbbreviazioneSeguitaDaSpazio(rr As String, sAbbreviazione As String) As String
+        Dim sCerca As String = sAbbreviazione & " "
+        Dim sNuova As String = sAbbreviazione.Replace(".", "'") & " "
+        Dim iPos As Integer = rr.IndexOf(sCerca, StringComparison.Ordinal)
+        While iPos >= 0
+            If iPos = 0 OrElse Not Char.IsLetter(rr(iPos - 1)) Then
+                rr = rr.Substring(0, iPos) & sNuova & rr.Substring(iPos + sCerca.Length)
+            End If
+            iPos = rr.IndexOf(sCerca, iPos + 1, StringComparison.Ordinal)
+        End While
         Return rr
     End Function
 
@@ -775,28 +788,31 @@ Module StampaInBraille
     Private Function ConvertStringToInkPatternNormal(testo As String) As Byte()
         Try
             Dim WIDTH As Integer = 1280
-            Dim bmp As Bitmap = New Bitmap(WIDTH, 24)
-            Dim g As Graphics = Graphics.FromImage(bmp)
+            Using bmp As Bitmap = New Bitmap(WIDTH, 24), g As Graphics = Graphics.FromImage(bmp)
 
-            ' A new Bitmap starts fully transparent. The 24-pixel pen strokes are centred on y=0
-            ' and y=24 and together cover rows 0–24, so the whole 1280×24 strip is painted white.
-            g.DrawRectangle(New Pen(Color.White, 24), 0, 0, WIDTH, 24)
+                ' A new Bitmap starts fully transparent. The 24-pixel pen strokes are centred on y=0
+                ' and y=24 and together cover rows 0–24, so the whole 1280×24 strip is painted white.
+                Using penSfondo As Pen = New Pen(Color.White, 24)
+                    g.DrawRectangle(penSfondo, 0, 0, WIDTH, 24)
+                End Using
 
-            Dim fontTesto As Font = New Font("Aerial", 26, FontStyle.Regular, GraphicsUnit.Pixel)
-            Dim brushTesto As Brush = New SolidBrush(Color.Black)
-            Dim sizeTesto As SizeF = g.MeasureString(testo, fontTesto)
-            ' The 26-pixel font drawn at y=-5 is clipped to the 24-pixel strip, which trims the
-            ' glyph box to one printable row.
-            g.DrawString(testo, fontTesto, brushTesto, 0, -5)
+                Dim sizeTesto As SizeF
+                Using fontTesto As Font = New Font("Aerial", 26, FontStyle.Regular, GraphicsUnit.Pixel), brushTesto As Brush = New SolidBrush(Color.Black)
+                    sizeTesto = g.MeasureString(testo, fontTesto)
+                    ' The 26-pixel font drawn at y=-5 is clipped to the 24-pixel strip, which trims the
+                    ' glyph box to one printable row.
+                    g.DrawString(testo, fontTesto, brushTesto, 0, -5)
 
-            fontTesto.Dispose()
-            brushTesto.Dispose()
-            g.Dispose()
+                    fontTesto.Dispose()
+                    brushTesto.Dispose()
+                End Using
+                g.Dispose()
 
-            ' The measured text width goes along with the bitmap. Text wider than 1280 pixels is
-            ' clipped. Any exception returns Nothing, and callers then write nothing for that row.
-            Dim bResult() As Byte = InkjetLib.GetInkjetData(bmp, sizeTesto.Width, True)
-            Return bResult
+                ' The measured text width goes along with the bitmap. Text wider than 1280 pixels is
+                ' clipped. Any exception returns Nothing, and callers then write nothing for that row.
+                Dim bResult() As Byte = InkjetLib.GetInkjetData(bmp, sizeTesto.Width, True)
+                Return bResult
+            End Using
         Catch e As Exception
             Return Nothing
         End Try
@@ -805,24 +821,27 @@ Module StampaInBraille
     Private Function ConvertStringToInkPatternDoubleSizeUP(testo As String) As Byte()
         Try
             Dim WIDTH As Integer = 1280
-            Dim bmp As Bitmap = New Bitmap(WIDTH, 24)
-            Dim g As Graphics = Graphics.FromImage(bmp)
+            Using bmp As Bitmap = New Bitmap(WIDTH, 24), g As Graphics = Graphics.FromImage(bmp)
 
-            g.DrawRectangle(New Pen(Color.White, 24), 0, 0, WIDTH, 24)
+                Using penSfondo As Pen = New Pen(Color.White, 24)
+                    g.DrawRectangle(penSfondo, 0, 0, WIDTH, 24)
+                End Using
 
-            Dim fontTesto As Font = New Font("Aerial", 48, FontStyle.Regular, GraphicsUnit.Pixel)
-            Dim brushTesto As Brush = New SolidBrush(Color.Black)
-            Dim sizeTesto As SizeF = g.MeasureString(testo, fontTesto)
-            ' The double-size font is 48 pixels, twice the strip height. Drawn at y=0, only the
-            ' upper 24 pixels land in this strip.
-            g.DrawString(testo, fontTesto, brushTesto, 0, 0)
+                Dim sizeTesto As SizeF
+                Using fontTesto As Font = New Font("Aerial", 48, FontStyle.Regular, GraphicsUnit.Pixel), brushTesto As Brush = New SolidBrush(Color.Black)
+                    sizeTesto = g.MeasureString(testo, fontTesto)
+                    ' The double-size font is 48 pixels, twice the strip height. Drawn at y=0, only the
+                    ' upper 24 pixels land in this strip.
+                    g.DrawString(testo, fontTesto, brushTesto, 0, 0)
 
-            fontTesto.Dispose()
-            brushTesto.Dispose()
-            g.Dispose()
+                    fontTesto.Dispose()
+                    brushTesto.Dispose()
+                End Using
+                g.Dispose()
 
-            Dim bResult() As Byte = InkjetLib.GetInkjetData(bmp, sizeTesto.Width, True)
-            Return bResult
+                Dim bResult() As Byte = InkjetLib.GetInkjetData(bmp, sizeTesto.Width, True)
+                Return bResult
+            End Using
         Catch e As Exception
             Return Nothing
         End Try
@@ -830,24 +849,27 @@ Module StampaInBraille
     Private Function ConvertStringToInkPatternDoubleSizeDOWN(testo As String) As Byte()
         Try
             Dim WIDTH As Integer = 1280
-            Dim bmp As Bitmap = New Bitmap(WIDTH, 24)
-            Dim g As Graphics = Graphics.FromImage(bmp)
+            Using bmp As Bitmap = New Bitmap(WIDTH, 24), g As Graphics = Graphics.FromImage(bmp)
 
-            g.DrawRectangle(New Pen(Color.White, 24), 0, 0, WIDTH, 24)
+                Using penSfondo As Pen = New Pen(Color.White, 24)
+                    g.DrawRectangle(penSfondo, 0, 0, WIDTH, 24)
+                End Using
 
-            Dim fontTesto As Font = New Font("Aerial", 48, FontStyle.Regular, GraphicsUnit.Pixel)
-            Dim brushTesto As Brush = New SolidBrush(Color.Black)
-            Dim sizeTesto As SizeF = g.MeasureString(testo, fontTesto)
-            ' The same 48-pixel text drawn at y=-24 puts glyph pixels 24–47 into the strip. This
-            ' half and the UP half together form one double-height line.
-            g.DrawString(testo, fontTesto, brushTesto, 0, -24)
+                Dim sizeTesto As SizeF
+                Using fontTesto As Font = New Font("Aerial", 48, FontStyle.Regular, GraphicsUnit.Pixel), brushTesto As Brush = New SolidBrush(Color.Black)
+                    sizeTesto = g.MeasureString(testo, fontTesto)
+                    ' The same 48-pixel text drawn at y=-24 puts glyph pixels 24–47 into the strip. This
+                    ' half and the UP half together form one double-height line.
+                    g.DrawString(testo, fontTesto, brushTesto, 0, -24)
 
-            fontTesto.Dispose()
-            brushTesto.Dispose()
-            g.Dispose()
+                    fontTesto.Dispose()
+                    brushTesto.Dispose()
+                End Using
+                g.Dispose()
 
-            Dim bResult() As Byte = InkjetLib.GetInkjetData(bmp, sizeTesto.Width, True)
-            Return bResult
+                Dim bResult() As Byte = InkjetLib.GetInkjetData(bmp, sizeTesto.Width, True)
+                Return bResult
+            End Using
         Catch e As Exception
             Return Nothing
         End Try
@@ -1396,6 +1418,8 @@ Module StampaInBraille
                     If CreaFileRawGENERIC(sNomeFileTmpBraille) = False Then
                         Return 1
                     End If
+                Case Else
+                    Return 1
             End Select
 
             RawPrinterHelper.SendFileToPrinter(gsNomeStampanteBraille, sNomeFileTmpBraille)
@@ -1584,7 +1608,7 @@ Module StampaInBraille
             ' separately.
             Return 0
         Else
-            Return Convert.ToSingle(elencoLarghezze(oSelezionaStringaInLista.iResult))
+            Return Convert.ToSingle(elencoLarghezze(oSelezionaStringaInLista.iResult).Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 

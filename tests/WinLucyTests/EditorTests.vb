@@ -291,6 +291,8 @@ Public Class EditorTests
         ' Index: numbers as the letters a-j, a kept full stop as 4, the capital sign as "."
         Dim index = FileBraille("Index", "Roma ha 3 ponti. Fine.", 8, 2)
         Assert.Equal(".roma ha" & vbCrLf & "#c pon- " & vbCrLf & ChrW(12) & "ti4 .fi-" & vbCrLf & "ne4     " & vbCrLf, Encoding.ASCII.GetString(index))
+        ' "g." is an abbreviation, the full stop after "kg" is not
+        Assert.Equal("#3 kg.  " & vbCrLf & "        " & vbCrLf, Encoding.ASCII.GetString(FileBraille("Generic", "3 kg.", 8, 2)))
     End Sub
 
     <Fact>

@@ -87,6 +87,21 @@ Module StampaInBrailleImpaginazione
                 bRigaCompletata = False
 
                 If sParolaAttuale.Length > ginCarPerRigaStampaBraille Then
+                    If sRigaAttuale <> "" Then
+                        If gbPageNumber AndAlso iNumRighe Mod ginRighePerPaginaStampaBraille = 0 Then
+                            Dim sNumeroPagina As String = "#" & iPagina
+                            sNumeroPagina = Space(ginCarPerRigaStampaBraille - sNumeroPagina.Length) & sNumeroPagina
+                            ReDim Preserve BraillePattern(iNumRighe)
+                            BraillePattern(iNumRighe) = sNumeroPagina
+                            iNumRighe += 1
+                            iPagina += 1
+                        End If
+                        ReDim Preserve BraillePattern(iNumRighe)
+                        BraillePattern(iNumRighe) = sRigaAttuale
+                        iNumRighe += 1
+                        sRigaAttuale = ""
+                        iNumCarRigaAttuale = 0
+                    End If
                     'caso particolare in cui la parola e' lunga quanto una riga
                     'intera o non sta neppure nell'ultima riga.
                     'occorre prima di tutto dividerla in frammenti e fare un ciclo

@@ -281,6 +281,9 @@ Public Class EditorTests
         Assert.Contains(WL.Common.BraillePattern, Function(r) r.TrimEnd().EndsWith("-"))
         Dim testo = String.Concat(WL.Common.BraillePattern.Where(Function(r, i) i Mod 3 <> 0)).Replace("-", "").Replace(" ", "")
         Assert.Equal("unoduetrequattrocinqueseisetteottonovedieciundicidodicitrediciquattordici", testo)
+        ' a word longer than a row keeps the row before it
+        Impagina("ciao precipitevolissimevolmente", 12, 3, False)
+        Assert.Equal("ciaoprecipitevolissimevolmente", String.Concat(WL.Common.BraillePattern).Replace("-", "").Replace(" ", ""))
     End Sub
 
     <Fact>

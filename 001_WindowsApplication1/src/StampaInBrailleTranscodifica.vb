@@ -190,7 +190,7 @@ Module StampaInBrailleTranscodifica
             d = New Date
 
             Try
-                If Date.TryParse(s, d) Then
+                If Date.TryParse(s, System.Globalization.CultureInfo.CurrentCulture, System.Globalization.DateTimeStyles.NoCurrentDateDefault, d) AndAlso d.Date <> Date.MinValue.Date Then
 
                     Dim sGiorno As String = d.Day.ToString
                     Dim sMese As String = d.Month.ToString

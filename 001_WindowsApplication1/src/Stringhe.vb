@@ -422,7 +422,7 @@ Module Stringhe
             End If
         Next
         If sSequenza <> "" Then
-            If sSequenza.Length >= 5 Then
+            If sSequenza.Length >= lunghezzaMinima Then
                 For j As Integer = 0 To sSequenza.Length - 1
                     sRet = sRet & sSequenza.Substring(j, 1)
                     If j = 1 Or j = 3 Or j = 5 Or j = 7 Or j = 9 Or j = 11 Or j = 13 Or j = 15 Then
@@ -519,7 +519,6 @@ Module Stringhe
             If c = "." Or _
                 c = "!" Or _
                 c = "?" Then
-                ris = ris & c
                 bTrovata = True
             End If
             ris = ris & c
@@ -714,17 +713,17 @@ Module Stringhe
 
         'reduce runs of vbcrlf chars to a double one
         sNew = "" & vbCrLf & vbCrLf
-        sReplace = "" & vbCrLf & vbCrLf & vbCrLf
+        sReplace = "" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf
         ' Each Replace works on the output of the one before it, so the order of these steps
         ' decides the final number of line breaks.
         s = s.Replace(sReplace, sNew)
-        sReplace = "" & vbCrLf & vbCrLf & vbCrLf & vbCrLf
+        sReplace = "" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf
         s = s.Replace(sReplace, sNew)
         sReplace = "" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf
         s = s.Replace(sReplace, sNew)
-        sReplace = "" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf
+        sReplace = "" & vbCrLf & vbCrLf & vbCrLf & vbCrLf
         s = s.Replace(sReplace, sNew)
-        sReplace = "" & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf & vbCrLf
+        sReplace = "" & vbCrLf & vbCrLf & vbCrLf
         s = s.Replace(sReplace, sNew)
 
         sReplace = vbLf & vbLf & vbLf

@@ -14,15 +14,17 @@ Module Tar
 
             If fi.Extension.ToString.ToLower <> ".gz" Then Return False
 
-            Dim fistream As IO.FileStream = fi.OpenRead()
-            Dim CurrentName As String = fi.FullName
-            Dim NewName As String = CurrentName.Remove(CurrentName.Length - fi.Extension.Length)
+            Using fistream As IO.FileStream = fi.OpenRead()
+                Dim CurrentName As String = fi.FullName
+                Dim NewName As String = CurrentName.Remove(CurrentName.Length - fi.Extension.Length)
 
-            Dim fstream As IO.FileStream = IO.File.Create(NewName)
-            Dim decompressStream As New GZipStream(fistream, CompressionMode.Decompress)
-            decompressStream.CopyTo(fstream)
-            fistream.Close()
-            fstream.Close()
+                Using fstream As IO.FileStream = IO.File.Create(NewName)
+                    Dim decompressStream As New GZipStream(fistream, CompressionMode.Decompress)
+                    decompressStream.CopyTo(fstream)
+                    fistream.Close()
+                    fstream.Close()
+                End Using
+            End Using
             Return True
 
         Catch ex As Exception
@@ -34,11 +36,10 @@ Module Tar
     'funzione che estrae dal file TAR senza l'uso della DLL 
     'un file nella memoria senza salvarlo in una cartella
     Public Function ExtractFileFromTarFileAsString(ByVal sTarFileNameCompleto As String, ByVal sFileName As String) As String
-
+        Dim tarFile As System.IO.FileStream = Nothing
         Try
 
             Dim ris As String = ""
-            Dim tarFile As System.IO.FileStream = Nothing
 
             Dim str As String
             Dim sByteLetti As Integer
@@ -99,7 +100,7 @@ Module Tar
                     Dim ss As String
                     Dim myascii As New System.Text.ASCIIEncoding()
                     ss = myascii.GetString(Mb)
-                    str = System.Text.Encoding.UTF7.GetString(Mb)
+                    str = System.Text.Encoding.GetEncoding(28591).GetString(Mb, 0, netto)
 
                     '------------------------
                     ris = str
@@ -119,6 +120,14 @@ Module Tar
             Return ris
 
         Catch ex As Exception
+            Try
+                'CHIUDO IL PTO DI LETTURA
+                If Not IsNothing(tarFile) Then
+                    tarFile.Close()
+                    tarFile.Dispose()
+                End If
+            Catch ex1 As Exception
+            End Try
             Return ""
         End Try
 
@@ -158,7 +167,8 @@ Module Tar
                 sFN = System.Text.Encoding.UTF8.GetString(mf)
 
                 'se è il file cercato
-                If sFN.ToLower.Contains(sFileName.ToLower) Then
+                Dim sNomeVoce As String = sFN.TrimEnd(Chr(0)).ToLower
+                If (sNomeVoce = sFileName.ToLower Or sNomeVoce.EndsWith("/" + sFileName.ToLower)) And IsPercorsoSicuro(sFN) Then
 
                     'segnalo che ho trovato il file e esco dal ciclo
                     finetof = True
@@ -242,13 +252,15 @@ Module Tar
                             If IO.File.Exists(sFileNameRelativo) = False Then
 
                                 fsin = New System.IO.FileStream(sFileNameRelativo, IO.FileMode.Create)
-                                fsin.Write(Mb, 0, viendimensione)
-
-                                'CHIUDO IL PTO DI SCRITTURA
-                                If Not IsNothing(fsin) Then
-                                    fsin.Close()
-                                    fsin.Dispose()
-                                End If
+                                Try
+                                    fsin.Write(Mb, 0, viendimensione)
+                                Finally
+                                    'CHIUDO IL PTO DI SCRITTURA
+                                    If Not IsNothing(fsin) Then
+                                        fsin.Close()
+                                        fsin.Dispose()
+                                    End If
+                                End Try
 
                             End If
                         End If
@@ -288,10 +300,9 @@ Module Tar
 
     'in questa funzione aggiungo l'estrazione dei files, restituisce il solito true or false
     Public Function ExtractALLFilesFromTarFile(ByVal sTarFileNameCompleto As String) As Boolean
-
+        Dim tarFile As System.IO.FileStream = Nothing
         Try
 
-            Dim tarFile As System.IO.FileStream
             Dim str As String
             Dim sByteLetti As Integer
             Dim dimensione As Integer
@@ -377,12 +388,12 @@ Module Tar
                 'ora ho il file esatto
                 sFileNameRelativoFile = sFileNameRelativoFile.Trim
 
-                If sFileNameRelativoFile <> "" Then
+                If sFileNameRelativoFile <> "" And IsPercorsoSicuro(sFileNameRelativoFile) Then
 
                     'trovo la dir
                     sFileNameRelativoFile = sFileNameRelativoFile.Replace("/", "\")
 
-                    Dim sFileNameRelativo = Trim(sPathSave + sFileNameRelativoFile)
+                    Dim sFileNameRelativo = Trim(sPathSave + "\" + sFileNameRelativoFile.TrimStart("\"c))
                     Dim lenfile As Integer = sFileNameRelativo.Length
 
                     Dim sDir As String = IO.Path.GetDirectoryName(sFileNameRelativo)
@@ -395,6 +406,9 @@ Module Tar
                             System.IO.Directory.CreateDirectory(sFileNameRelativo)
                         End If
                     Else
+                        If System.IO.Directory.Exists(sDir) = False Then
+                            System.IO.Directory.CreateDirectory(sDir)
+                        End If
 
                         If IO.File.Exists(sFileNameRelativo) = False Then
 
@@ -427,6 +441,16 @@ Module Tar
             Dim msg As New Messaggio
             msg.sLabel = gsMsg_ErroreSpazio & ex.Data.ToString
             msg.ShowDialog()
+
+            Try
+                'CHIUDO IL PTO DI LETTURA
+                If Not IsNothing(tarFile) Then
+                    tarFile.Close()
+                    tarFile.Dispose()
+                End If
+            Catch ex1 As Exception
+            End Try
+
             Return False
         End Try
 
@@ -473,7 +497,7 @@ Module Tar
                 sFN = System.Text.Encoding.UTF8.GetString(mf)
 
                 'se ho raggiunto la cartella e ho un XML
-                If sFN.ToLower.Contains("/" + sCartella.ToLower + "/") And sFN.ToLower.Contains(".xml") Then
+                If sFN.ToLower.Contains("/" + sCartella.ToLower + "/") And sFN.ToLower.Contains(".xml") And IsPercorsoSicuro(sFN) Then
 
                     Dim size As String = ""
                     For lpos = 123 To 134
@@ -598,6 +622,14 @@ Module Tar
             Return False
         End Try
 
+    End Function
+
+    'verifica che il percorso non contenga segmenti verso la cartella superiore
+    Private Function IsPercorsoSicuro(ByVal sPercorso As String) As Boolean
+        For Each sParte As String In sPercorso.TrimEnd(Chr(0)).Split("/"c, "\"c)
+            If sParte.Trim = ".." Then Return False
+        Next
+        Return True
     End Function
 
 

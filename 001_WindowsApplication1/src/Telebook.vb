@@ -474,30 +474,34 @@ Public Class Telebook
             sNomeFileOutput = IO.Path.ChangeExtension(sNomeFileOutput, ".rtf")
 
 
-            ' Now, open the output file for writing raw data.
-            Dim fout As New FileStream(sNomeFileOutput, FileMode.Create)
+            Dim fout As FileStream = Nothing
+            Dim bufPtr As System.IntPtr = IntPtr.Zero
+            Try
+                ' Now, open the output file for writing raw data.
+                fout = New FileStream(sNomeFileOutput, FileMode.Create)
 
-            ' Decompress the input file, byte-by-byte
-            Dim buffer(999) As Byte
-            Dim bufLen As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(buffer(0)) * buffer.Length
-            Dim bufPtr As System.IntPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(bufLen)
+                ' Decompress the input file, byte-by-byte
+                Dim buffer(999) As Byte
+                Dim bufLen As Int32 = System.Runtime.InteropServices.Marshal.SizeOf(buffer(0)) * buffer.Length
+                bufPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(bufLen)
 
-            bytesRead = TelebookHeaders.BZ2_bzread(bzin, bufPtr, bufLen)
-            System.Runtime.InteropServices.Marshal.Copy(bufPtr, buffer, 0, 1000)
-
-            Do While bytesRead > 0
-                fout.Write(buffer, 0, bytesRead)
                 bytesRead = TelebookHeaders.BZ2_bzread(bzin, bufPtr, bufLen)
                 System.Runtime.InteropServices.Marshal.Copy(bufPtr, buffer, 0, 1000)
-            Loop
 
-            ' Cleanup
-            System.Runtime.InteropServices.Marshal.FreeHGlobal(bufPtr)
-            TelebookHeaders.BZ2_bzclose(bzin)
+                Do While bytesRead > 0
+                    fout.Write(buffer, 0, bytesRead)
+                    bytesRead = TelebookHeaders.BZ2_bzread(bzin, bufPtr, bufLen)
+                    System.Runtime.InteropServices.Marshal.Copy(bufPtr, buffer, 0, 1000)
+                Loop
+            Finally
+                ' Cleanup
+                If bufPtr <> IntPtr.Zero Then System.Runtime.InteropServices.Marshal.FreeHGlobal(bufPtr)
+                TelebookHeaders.BZ2_bzclose(bzin)
 
-            Try
-                fout.Close()
-            Catch ex As Exception
+                Try
+                    If fout IsNot Nothing Then fout.Close()
+                Catch ex As Exception
+                End Try
             End Try
 
             Return True

@@ -3,7 +3,7 @@ Module TreccaniEstrazioneDati
     Private CARTELLA_TRECCANI_NO_PHONETIC = CARTELLA_DOCUMENTI_PERSONALI & "\Winlucy\Treccani_SENZA_FONETICA"
     Private CARTELLA_TRECCANI_FILE_UNICO = CARTELLA_DOCUMENTI_PERSONALI & "\Winlucy\Treccani_FILE_UNICO"
 
-    Dim sNomeFileVocabolarioUnico As String = IO.Path.Combine(CARTELLA_TRECCANI, "Treccani.txt")
+    Dim sNomeFileVocabolarioUnico As String = IO.Path.Combine(CARTELLA_TRECCANI_FILE_UNICO, "Treccani.txt")
     Dim PWD As String = "<ENCRYPTION_KEY>"
     Dim sNomeFileVocabolarioFinaleCriptato As String = IO.Path.Combine(CARTELLA_TRECCANI, "Treccani.wlc")
 
@@ -65,7 +65,7 @@ Module TreccaniEstrazioneDati
                                             ' For "<content>xy</content>", IniPos=1 and EndPos=12,
                                             ' giving Substring(9, 2) = "xy".
                                             sContent = TmpString.Substring(IniPos + 8, EndPos - IniPos - 9)
-                                            sContent = System.Text.RegularExpressions.Regex.Replace(sContent, "<[^>]*>", "")
+                                            sContent = System.Text.RegularExpressions.Regex.Replace(sContent, "<(?!!\[CDATA\[)[^>]*>", "")
                                             sContent = ConvertOldWords(sContent)
                                             If sContent.Contains("<![CDATA[") Then
                                                 sContent = sContent.Replace("<![CDATA[", "")

@@ -611,7 +611,7 @@ Public Class VisualizzaAvvisi
             If iEnd >= iStart Then
                 Testo.DeselectAll()
                 Testo.Select(iStart, iEnd - iStart + 1)
-                Braille.BrailleOutString(sTesto1Row, Len(sTesto1Row), True, iEnd, iStart - iColStart, iEnd - iColStart)
+                Braille.BrailleOutString(sTesto1Row, Len(sTesto1Row), True, iEnd - iColStart, iStart - iColStart, iEnd - iColStart)
                 sSelectedText = Testo.SelectedText.ToString
                 ' Speech happens only when the selected text differs from the last one spoken, so
                 ' double-clicking the same word again stays silent.
@@ -1062,7 +1062,7 @@ controllaRiga:
                         ' 0 the scan stops at 4 and selects "ciao". Any exception while
                         ' highlighting is swallowed so the reading goes on.
                         Dim i As Integer = iTestoConsiderato + 1
-                        Do While i < Testo.Text.Length - 1
+                        Do While i < Testo.Text.Length
                             If Char.IsWhiteSpace(Testo.Text.Substring(i, 1)) Then
                                 Exit Do
                             End If

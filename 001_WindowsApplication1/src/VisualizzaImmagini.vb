@@ -62,7 +62,9 @@ Public Class VisualizzaImmagini
     Private Sub LoadImage(ByVal sFileName As String)
         Try
 
+            Dim oldImage As Image = PictureBox1.Image
             PictureBox1.Image = Image.FromFile(sFileName)
+            If oldImage IsNot Nothing Then oldImage.Dispose()
             ' The name comes from files(indiceCorrente), not from sFileName, so callers must set
             ' the index first.
             Dim s As String = FileIO.FileSystem.GetName(files(indiceCorrente))
@@ -92,7 +94,13 @@ Public Class VisualizzaImmagini
             BrailleOutString(s, Len(s), False, 0, -1, -1)
             Label1.Text = s
         Catch ex As Exception
-
+            Dim staleImage As Image = PictureBox1.Image
+            PictureBox1.Image = Nothing
+            If staleImage IsNot Nothing Then staleImage.Dispose()
+            Dim sErr As String = IO.Path.GetFileName(sFileName) & ": " & ex.Message
+            SayString(sErr, 1)
+            BrailleOutString(sErr, Len(sErr), False, 0, -1, -1)
+            Label1.Text = sErr
         End Try
     End Sub
 

@@ -157,23 +157,30 @@ Public Class VisualizzaTesto
                                 ' Each RichTextBox turns one RTF resource into plain text. The
                                 ' parts are joined with vbNewLine, so the result is A, newline, B,
                                 ' newline, C, and all formatting is lost.
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1040_IT_20_Lettore_Audiolibri}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1040_IT_20_Lettore_Audiolibri}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1040_IT_23_CILP_Feltre
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Dim oRtbx1 As New RichTextBox() With {
                                     .Rtf = My.Resources._1040_IT_24_Libro_Parlato_UIC
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx1.Text
+                                oRtbx1.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_LibriDiTesto
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1040_IT_27_Libri_in_formato_elettronico}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1040_IT_27_Libri_in_formato_elettronico}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1040_IT_25_Telebook_Cavazza
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_AudioLibriLettoreAudiolibri
@@ -295,23 +302,30 @@ Public Class VisualizzaTesto
                                 Testo.Rtf = My.Resources._1033_EN_19_PrivacyFeltre
 
                             Case gsMenu_AudioLibri
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1033_EN_20_Daisybook_reader}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1033_EN_20_Daisybook_reader}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1033_EN_23_CILP_Feltre
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Dim oRtbx1 As New RichTextBox() With {
                                     .Rtf = My.Resources._1033_EN_24_Libro_Parlato_UIC
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx1.Text
+                                oRtbx1.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_LibriDiTesto
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1033_EN_27_Text_books}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1033_EN_27_Text_books}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1033_EN_25_Telebook_Cavazza
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_AudioLibriLettoreAudiolibri
@@ -419,23 +433,30 @@ Public Class VisualizzaTesto
                                 Testo.Rtf = My.Resources._1040_IT_19_PrivacyFeltre
 
                             Case gsMenu_AudioLibri
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1050_HR_20_Reproduktor_DAISY_knjiga}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1050_HR_20_Reproduktor_DAISY_knjiga}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1050_HR_23_CILP_Feltre
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Dim oRtbx1 As New RichTextBox() With {
                                     .Rtf = My.Resources._1050_HR_24_Libro_Parlato_UIC
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx1.Text
+                                oRtbx1.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_LibriDiTesto
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1050_HR_27_Text_books}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1050_HR_27_Text_books}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1050_HR_25_Telebook_Cavazza
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_AudioLibriLettoreAudiolibri
@@ -538,23 +559,30 @@ Public Class VisualizzaTesto
                                 Testo.Rtf = My.Resources._1034_ES_19_PrivacyFeltre
 
                             Case gsMenu_AudioLibri
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1034_ES_20_Lector_de_AudioLibros}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1034_ES_20_Lector_de_AudioLibros}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1034_ES_23_CILP_Feltre
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Dim oRtbx1 As New RichTextBox() With {
                                     .Rtf = My.Resources._1034_ES_24_Libro_Parlato_UIC
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx1.Text
+                                oRtbx1.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_LibriDiTesto
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1034_ES_27_Text_books}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1034_ES_27_Text_books}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1034_ES_25_Telebook_Cavazza
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_AudioLibriLettoreAudiolibri
@@ -657,23 +685,30 @@ Public Class VisualizzaTesto
                                 Testo.Rtf = My.Resources._1036_FR_19_Vie_privée_Feltre
 
                             Case gsMenu_AudioLibri
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1036_FR_20_Lecture_livres_audio}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1036_FR_20_Lecture_livres_audio}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1036_FR_23_CILP_Feltre
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Dim oRtbx1 As New RichTextBox() With {
                                     .Rtf = My.Resources._1036_FR_24_Libro_Parlato_UIC
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx1.Text
+                                oRtbx1.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_LibriDiTesto
-                                Dim sTesto As String = New RichTextBox With {.Rtf = My.Resources._1036_FR_27_Text_books}.Text
+                                Dim oRtbx0 As New RichTextBox() With {.Rtf = My.Resources._1036_FR_27_Text_books}
+                                Dim sTesto As String = oRtbx0.Text
+                                oRtbx0.Dispose()
                                 Dim oRtbx As New RichTextBox() With {
                                     .Rtf = My.Resources._1036_FR_25_Telebook_Cavazza
                                 }
                                 sTesto = sTesto & vbNewLine & oRtbx.Text
+                                oRtbx.Dispose()
                                 Testo.Text = sTesto
 
                             Case gsMenu_AudioLibriLettoreAudiolibri
@@ -816,7 +851,7 @@ Public Class VisualizzaTesto
                 ' characters.
                 Testo.Select(iStartCursorPosition, iEndCursorPosition - iStartCursorPosition + 1)
                 'Notearita avviene scrittura in modalit testo anche se non conviene
-                Braille.BrailleOutString(sLine, Len(sLine), True, iEndCursorPosition, iStartCursorPosition - index, iEndCursorPosition - index)
+                Braille.BrailleOutString(sLine, Len(sLine), True, iEndCursorPosition - index, iStartCursorPosition - index, iEndCursorPosition - index)
                 sSelectedText = Testo.SelectedText.ToString()
                 If sSelectedText <> sSelectedTextOld Then
                     sSelectedTextOld = sSelectedText
@@ -1286,7 +1321,7 @@ RigaCorrente:
                 If gbAutoReadModeKaraoke Then
                     Try
                         x = index + 1
-                        Do While x < Testo.Text.Length - 1
+                        Do While x < Testo.Text.Length
                             If Char.IsWhiteSpace(Testo.Text.Substring(x, 1)) Then
                                 Exit Do
                             End If

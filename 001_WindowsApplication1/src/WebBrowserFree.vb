@@ -2,7 +2,7 @@ Public Class WebBrowserFree
     Inherits WindowsApplication1.Winlucy.GUI.WinlucyForm
 
     ''' <summary>
-    ''' Set on an Insert key-down and cleared on every other key-down. PreviewKeyDown runs before
+    ''' Set on an Insert key-down and cleared on every other key-down except Left and Right. PreviewKeyDown runs before
     ''' KeyDown, so F5 and F7 still see it True when Insert was the key pressed just before them.
     ''' </summary>
     Dim bInsertPressed As Boolean = False
@@ -1012,7 +1012,7 @@ Public Class WebBrowserFree
                             'Gestiamo qui l'aggiunta delle etichette attraverso il campo IDs
                             If tipo Is Nothing OrElse tipo.ToUpper <> "HIDDEN" Then
                                 ' Submit inputs are collected in document order. A submit's
-                                ' position here is used as the form index when it is pressed.
+                                ' own form is looked up when it is pressed.
                                 If tipo.ToUpper = "SUBMIT" Then TestoEtichetta.Add(el)
                                 labelForInput = ""
                                 If Not htmlElColLabels Is Nothing Then
@@ -1212,16 +1212,18 @@ mostraElenco:
                                     Catch ex As Exception
                                     End Try
                                     WaitNavigation()
-                                ' Finds the pressed submit's position in TestoEtichetta and
-                                ' submits the form at that position. It then waits and leaves the
+                                ' Finds the form that contains the pressed submit and
+                                ' submits it. It then waits and leaves the
                                 ' list.
                                 Case "SUBMIT"
                                     Dim inputIndex As Integer = 0
                                     Dim j As Integer = 0
-                                    For Each e As HtmlElement In TestoEtichetta
-                                        If e Is el Then
-                                            inputIndex = j
-                                        End If
+                                    For Each e As HtmlElement In WebBrowser1.Document.Forms
+                                        For Each c As HtmlElement In e.All
+                                            If c = el Then
+                                                inputIndex = j
+                                            End If
+                                        Next
                                         j += 1
                                     Next
                                     Try
@@ -1270,7 +1272,7 @@ mostraElenco:
                                         Dim s As String = dlg2.sResult
                                         Dim iVoceSelezionata As Integer = dlg2.iResult
                                         'Modo deprecato COMPATIBILE CON NVDA!!!
-                                        el.Document.GetElementsByTagName("option")(iVoceSelezionata).SetAttribute("selected", "selected")
+                                        el.Children(iVoceSelezionata).SetAttribute("selected", "selected")
                                     End If
                                 Else
                                     Exit Sub
@@ -1333,9 +1335,10 @@ mostraElenco:
     End Sub
 
     Private Sub WebText_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles WebText.KeyDown
-        ' Cleared first for every key, so Insert acts as a prefix only for the next key's
-        ' PreviewKeyDown. Insert then F7 lists links, while F7 alone goes to the next sentence.
-        bInsertPressed = False
+        ' Cleared first for every key except Left and Right, so Insert acts as a prefix only for
+        ' the next key's PreviewKeyDown or an arrow's KeyUp. Insert then F7 lists links, while F7
+        ' alone goes to the next sentence.
+        If e.KeyCode <> Keys.Left AndAlso e.KeyCode <> Keys.Right Then bInsertPressed = False
         Select Case e.KeyCode
             Case Keys.Insert
                 bInsertPressed = True
@@ -1650,7 +1653,7 @@ mostraElenco:
         HTMLCode = HTMLCode.Replace("<li>", vbCrLf & "<li>")
 
         ''''Reinseriamo il titolo del sito all'inizio del testo estratto
-        HTMLCode = WebBrowser1.DocumentTitle & HTMLCode
+        If Not HTMLCode.StartsWith(WebBrowser1.DocumentTitle, StringComparison.Ordinal) Then HTMLCode = WebBrowser1.DocumentTitle & HTMLCode
 
         ' Last step: every remaining "<...>" is dropped, and the text between tags is kept.
         StrOutput = System.Text.RegularExpressions.Regex.Replace(HTMLCode.ToString(), "<[^>]*>", "")

@@ -66,7 +66,7 @@ Public Class WebGiornaliCorriere
                 WebText.DeselectAll()
                 ' iFineParola is inclusive, so a word from 40 to 44 is 5 characters long.
                 WebText.Select(iInizioParola, iFineParola - iInizioParola + 1)
-                BrailleOutString(sTestoRiga, Len(sTestoRiga), True, iFineParola, _
+                BrailleOutString(sTestoRiga, Len(sTestoRiga), True, iFineParola - iFirstCharIndexOfCurrentLine, _
                                  iInizioParola - iFirstCharIndexOfCurrentLine, iFineParola - iFirstCharIndexOfCurrentLine)
                 sSelectedText = WebText.SelectedText.ToString()
                 If (sSelectedText <> sSelectedTextOld) Then
@@ -133,6 +133,7 @@ Public Class WebGiornaliCorriere
     ''' Starts at -1 so the first progress value of any load is always announced.
     ''' </summary>
     Private oldPercent As Long = -1
+    Private fontAvanzamento As Font = Nothing
     Private sBody As String = ""
     Private indirizzoNavigazione As String = ""
     Private tipoDownload As Integer = 0
@@ -433,6 +434,7 @@ Public Class WebGiornaliCorriere
                             WebText.Focus()
                             Return
                         Case gsMenu_TornaAllaPrimaPagina
+                            If BackgroundWorker1.IsBusy Then Return
                             primaPagina = True
                             dentroArticolo = False
                             indirizzoNavigazione = indirizzoHomeCorriere
@@ -444,8 +446,7 @@ Public Class WebGiornaliCorriere
                             Me.Text = gsMenu_Corriere & " - " & indirizzoHomeCorriere
                             Return
                         Case gsMenu_LeggiArticolo
-                            primaPagina = False
-                            dentroArticolo = True
+                            If BackgroundWorker1.IsBusy Then Return
                             Dim articoli() As String = Nothing
                             j = 0
                             Dim scegliArticolo As SelezionaStringaInLista = New SelezionaStringaInLista
@@ -475,6 +476,8 @@ Public Class WebGiornaliCorriere
                                 If scegliArticolo.escape = True Then Exit While
                                 Dim ii As String = scegliArticolo.iResult
                                 If Not articoli Is Nothing Then
+                                    primaPagina = False
+                                    dentroArticolo = True
                                     Dim indirizzoArticolo As String = articoli(ii)
                                     indirizzoNavigazione = indirizzoArticolo
                                     tipoDownload = 1
@@ -484,6 +487,7 @@ Public Class WebGiornaliCorriere
                             End If
                             Exit While
                         Case gsMenu_Link
+                            If BackgroundWorker1.IsBusy Then Return
                             Dim links() As String = Nothing
                             Dim collection As HtmlElementCollection = WebBrowser1.Document.Links
                             Dim scegliLink As SelezionaStringaInLista = New SelezionaStringaInLista
@@ -764,7 +768,7 @@ Public Class WebGiornaliCorriere
                             k = "http://" & k
                         Else
                             If k.Length >= 7 Then
-                                If k.Substring(0, 7) <> "http://" Then
+                                If k.Substring(0, 7) <> "http://" AndAlso Not k.StartsWith("https://") Then
                                     k = indirizzoHomeCorriere & k
                                 End If
                             End If
@@ -914,7 +918,7 @@ Public Class WebGiornaliCorriere
         ' gsMsg_RigaVuota instead of silence.
         If iCurrentVideoLine <> iCurrentVideoLineOld Then
             iCurrentVideoLineOld = iCurrentVideoLine
-            If sTestoRiga = "" Or sTestoRiga = vbCr Or Trim(sTestoRiga) = " " Or sTestoRiga = vbLf Then
+            If sTestoRiga = "" Or sTestoRiga = vbCr Or Trim(sTestoRiga) = "" Or sTestoRiga = vbLf Then
                 SayString(gsMsg_RigaVuota, 1)
             Else
                 SayString(sTestoRiga, 1)
@@ -926,7 +930,7 @@ Public Class WebGiornaliCorriere
             ' Reset before Navigate. Otherwise the flag left over from the previous page would end
             ' the wait loop at once.
             caricamentoCompletato = False
-            WebBrowser1.Navigate(New Uri(indirizzoNavigazione))
+            Me.Invoke(New MethodInvoker(AddressOf Naviga))
             ' Spins until WebBrowser1_DocumentCompleted sets the flag, pumping messages on each
             ' pass. A pending CancelAsync, requested from WebText_KeyPress, ends the wait and
             ' reports the load as cancelled.
@@ -943,13 +947,21 @@ Public Class WebGiornaliCorriere
             Dim s2 As DownloadCompleteSafe = AddressOf DownloadComplete
             Me.Invoke(s2, False)
         Catch ex As Exception
-            Dim m As Messaggio = New Messaggio
-
-            m.sLabel = gsMsg_ErroreSpazio + ex.Message + gsMsg_PuntoSpazioPremiInvio
-            m.ShowDialog()
+            Dim m As MostraErroreSafe = AddressOf MostraErrore
+            Me.Invoke(m, gsMsg_ErroreSpazio + ex.Message + gsMsg_PuntoSpazioPremiInvio)
             Dim s As DownloadCompleteSafe = AddressOf DownloadComplete
             Me.Invoke(s, True)
         End Try
+    End Sub
+    Private Delegate Sub MostraErroreSafe(ByVal testo As String)
+    Private Sub MostraErrore(ByVal testo As String)
+        Dim m As Messaggio = New Messaggio
+
+        m.sLabel = testo
+        m.ShowDialog()
+    End Sub
+    Private Sub Naviga()
+        WebBrowser1.Navigate(New Uri(indirizzoNavigazione))
     End Sub
     ''' <summary>
     ''' Called through Invoke from the progress handler. It is ignored once the page has loaded, so
@@ -973,7 +985,10 @@ Public Class WebGiornaliCorriere
                 WebText.SelectAll()
                 WebText.ForeColor = giColoreTesto
                 WebText.BackColor = giColoreSfondo
-                WebText.Font = New Font("Lucida console", giCharSize, FontStyle.Regular)
+                If fontAvanzamento Is Nothing OrElse fontAvanzamento.Size <> giCharSize Then
+                    fontAvanzamento = New Font("Lucida console", giCharSize, FontStyle.Regular)
+                End If
+                WebText.Font = fontAvanzamento
                 WebText.RightMargin = giAvailableWndWidth
                 WebText.DeselectAll()
             End If
@@ -990,7 +1005,7 @@ Public Class WebGiornaliCorriere
             msg.sLabel = gsMsg_DownlAnnullato
             msg.ShowDialog()
             cancelDownloading = True
-            WebBrowser1 = wbsaved
+            If wbsaved IsNot Nothing Then WebBrowser1 = wbsaved
             WebText.Visible = True
             WebText.Focus()
             WebText.Text = sbodysaved

@@ -134,7 +134,7 @@ Public Class WebIlCorriereAdriatico
                 WebText.Select(iStartSel, iEndSel - iStartSel + 1)
                 ' Example: for a line starting at 120 and a word spanning 125 to 129, the braille
                 ' bounds are 5 and 9.
-                BrailleOutString(sTextRow, Len(sTextRow), True, iEndSel, iStartSel - iStartRow, iEndSel - iStartRow)
+                BrailleOutString(sTextRow, Len(sTextRow), True, iEndSel - iStartRow, iStartSel - iStartRow, iEndSel - iStartRow)
                 sSelectedText = WebText.SelectedText.ToString()
                 If sSelectedText <> sSelectedTextOld Then
                     sSelectedTextOld = sSelectedText
@@ -941,7 +941,7 @@ Public Class WebIlCorriereAdriatico
             Next
             Return True
         Catch ex As Exception
-            oMsg.sLabel = gsMsg_ErroreSpazio + ex.Data.ToString
+            oMsg.sLabel = gsMsg_ErroreSpazio + ex.Message
             oMsg.ShowDialog()
             Return False
         End Try
@@ -1409,7 +1409,7 @@ Public Class WebIlCorriereAdriatico
                 oMsg.ShowDialog()
             End If
         Catch ex As Exception
-            oMsg.sLabel = gsMsg_ErroreSpazio + ex.Data.ToString
+            oMsg.sLabel = gsMsg_ErroreSpazio + ex.Message
             oMsg.ShowDialog()
         End Try
     End Sub

@@ -184,7 +184,7 @@ Public Class WebIlMattino
 
                 ' The highlight offsets are relative to the start of the line, as the Braille line
                 ' holds only that line.
-                Call BrailleOutString(testoRigaCorrente, Len(testoRigaCorrente), True, iPosizioneFine, iPosizioneInizio - numCarPrimoRigo, iPosizioneFine - numCarPrimoRigo)
+                Call BrailleOutString(testoRigaCorrente, Len(testoRigaCorrente), True, iPosizioneFine - numCarPrimoRigo, iPosizioneInizio - numCarPrimoRigo, iPosizioneFine - numCarPrimoRigo)
 
                 sSelectedText = WebText.SelectedText.ToString
                 ' A selection is spoken only when it differs from the last one spoken, so
@@ -723,6 +723,7 @@ Public Class WebIlMattino
     Private Sub AddStringToArrayListIfNotPresent(ByVal s As String, ByRef stringArray As ArrayList)
         If stringArray Is Nothing Then
             stringArray = New ArrayList()
+            stringArray.Add(s)
             Exit Sub
         End If
         If Not stringArray.Contains(s) Then
@@ -972,7 +973,7 @@ Public Class WebIlMattino
 
             Return True
         Catch ex As Exception
-            oMsg.sLabel = gsMsg_ErroreSpazio & ex.Data.ToString
+            oMsg.sLabel = gsMsg_ErroreSpazio & ex.Message
             oMsg.ShowDialog()
             Return False
         End Try
@@ -1305,7 +1306,7 @@ Public Class WebIlMattino
                         Dim contaList As Integer = 0
                         Select Case sEdition.ToUpper()
                             Case "NAZIONALE"
-                                For Each oArt As ARTICOLO_GIORNALE_CGR In NAZIONALE_Articles
+                                For Each oArt As ARTICOLO_GIORNALE_CGR In If(NAZIONALE_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     ' The section name is compared ignoring case.
                                     If oArt.Sezione.ToLower() = sSection.ToLower() Then
                                         ReDim Preserve selectArticle.stringhe(conta)

@@ -168,7 +168,7 @@ Public Class WebIlMessaggero
             If iEndPosWord >= iStartPosWord Then
                 WebText.DeselectAll()
                 WebText.Select(iStartPosWord, iEndPosWord - iStartPosWord + 1)
-                Braille.BrailleOutString(sRiga, Len(sRiga), True, iEndPosWord, iStartPosWord - firstPos, iEndPosWord - firstPos)
+                Braille.BrailleOutString(sRiga, Len(sRiga), True, iEndPosWord - firstPos, iStartPosWord - firstPos, iEndPosWord - firstPos)
                 sSelectedText = WebText.SelectedText.ToString
 
                 ' The selection is spoken only when it differs from the last one spoken.
@@ -606,7 +606,7 @@ xxx:            Dim scegliMenu As New SelezionaStringaInLista
 LeggiRiga:
                 If iCurrentVideoLine <> iCurrentVideoLineOld Then
                     iCurrentVideoLineOld = iCurrentVideoLine
-                    If sRiga = "" Or sRiga = (CType(Chr(13), String)) Or Trim(sRiga) = " " Or sRiga = (CType(Chr(10), String)) Then
+                    If sRiga = "" Or sRiga = (CType(Chr(13), String)) Or Trim(sRiga) = "" Or sRiga = (CType(Chr(10), String)) Then
                         SayString(gsMsg_RigaVuota, 1)
                     Else
                         SayString(sRiga, 1)
@@ -858,11 +858,15 @@ LeggiRiga:
                     Dim sPaginePath As String = Path.Combine(Subdirectory, "titles.xml")
                     Dim fileRead As New FileStream(sPaginePath, FileMode.Open)
                     Dim xmlReader As XmlReader
-                    ' With XmlResolver set to Nothing, the reader does not fetch external entities
-                    ' or DTDs that the XML might refer to.
-                    xmlReader = New XmlTextReader(fileRead) With {.XmlResolver = Nothing}
-                    dsList.ReadXml(xmlReader)
-                    xmlReader.Close()
+                    Try
+                        ' With XmlResolver set to Nothing, the reader does not fetch external entities
+                        ' or DTDs that the XML might refer to.
+                        xmlReader = New XmlTextReader(fileRead) With {.XmlResolver = Nothing}
+                        dsList.ReadXml(xmlReader)
+                        xmlReader.Close()
+                    Finally
+                        fileRead.Close()
+                    End Try
                     If dsList.Tables.Contains("Page") Then
                         If dsList.Tables("Page").Rows.Count > 0 Then
                             If dsList.Tables("Page").Columns.Count > 0 Then
@@ -928,14 +932,16 @@ LeggiRiga:
                                                                                     Dim sLink As String = CType(dsList.Tables("Lista").Rows(i).Item("Link"), String)
                                                                                     Dim ds1 As New DataSet
                                                                                     ds1.DataSetName = "SECTIONS"
+                                                                                    Dim file1Read As FileStream = Nothing
                                                                                     Try
                                                                                         Dim sArticlePath As String = Path.Combine(Subdirectory, sLink)
-                                                                                        Dim file1Read As New FileStream(sArticlePath, FileMode.Open)
+                                                                                        file1Read = New FileStream(sArticlePath, FileMode.Open)
                                                                                         Dim xml1Reader As XmlReader
                                                                                         xml1Reader = New XmlTextReader(file1Read) With {.XmlResolver = Nothing}
                                                                                         ds1.ReadXml(xml1Reader)
                                                                                         xml1Reader.Close()
                                                                                     Catch herr As Exception
+                                                                                        If file1Read IsNot Nothing Then file1Read.Close()
                                                                                         ' An article file that cannot be opened or parsed
                                                                                         ' skips only this Lista row, and the remaining
                                                                                         ' articles are still read.
@@ -1277,7 +1283,11 @@ ReSelectEdizione:
 
                     ' This builds the page-to-section lists that GetArticlesFromEdizione later
                     ' uses to give each article its section.
-                    GetSectionsAndPagesFromPagineXMLFile(sWebsitesPagineXmlCompleteFileName)
+                    If GetSectionsAndPagesFromPagineXMLFile(sWebsitesPagineXmlCompleteFileName) = False AndAlso NAZIONALE_Sections Is Nothing Then
+                        myMsg.sLabel = gsErroreElaborazioneDati
+                        myMsg.ShowDialog()
+                        Exit Sub
+                    End If
                     Dim SEZIONE_DA_ELABORARE As String = ""
                     Dim scegliSezione As New SelezionaStringaInLista
                     scegliSezione.sLabel = gsSelezionaSezione
@@ -1417,7 +1427,7 @@ ReSelectSezione:
                                 ' articles 1 and 4 of six match, the list shows two titles with
                                 ' myIndexes = {1, 4}, and choosing the second entry opens article
                                 ' 4.
-                                For Each item As ARTICOLO_GIORNALE_CGR In NAZIONALE_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(NAZIONALE_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1429,7 +1439,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "02_VITERBO"
-                                For Each item As ARTICOLO_GIORNALE_CGR In VITERBO_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(VITERBO_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1441,7 +1451,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "03_RIETI"
-                                For Each item As ARTICOLO_GIORNALE_CGR In RIETI_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(RIETI_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1453,7 +1463,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "04_FROSINONE"
-                                For Each item As ARTICOLO_GIORNALE_CGR In FROSINONE_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(FROSINONE_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1465,7 +1475,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "05_LATINA"
-                                For Each item As ARTICOLO_GIORNALE_CGR In LATINA_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(LATINA_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1477,7 +1487,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "06_UMBRIA"
-                                For Each item As ARTICOLO_GIORNALE_CGR In UMBRIA_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(UMBRIA_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1489,7 +1499,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "08_ABRUZZO"
-                                For Each item As ARTICOLO_GIORNALE_CGR In ABRUZZO_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(ABRUZZO_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1501,7 +1511,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "10_CIV_VECCHIA"
-                                For Each item As ARTICOLO_GIORNALE_CGR In CIV_VECCHIA_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(CIV_VECCHIA_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1513,7 +1523,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "11_METROPOLIT"
-                                For Each item As ARTICOLO_GIORNALE_CGR In METROPOLIT_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(METROPOLIT_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1525,7 +1535,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "19_METOSTIA"
-                                For Each item As ARTICOLO_GIORNALE_CGR In METOSTIA_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(METOSTIA_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1537,7 +1547,7 @@ ReSelectSezione:
                                 Next
                                 Exit Select
                             Case "20_CITTA"
-                                For Each item As ARTICOLO_GIORNALE_CGR In CITTA_Articles
+                                For Each item As ARTICOLO_GIORNALE_CGR In If(CITTA_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If item.Sezione.ToLower = SEZIONE_DA_ELABORARE.ToLower Then
                                         ReDim Preserve sElencoObjTitle.stringhe(n)
                                         sElencoObjTitle.stringhe(n) = item.Titolo
@@ -1833,7 +1843,7 @@ ReSelectSezione:
 
 
         Dim ds As New DataSet
-        Dim fileRead As FileStream
+        Dim fileRead As FileStream = Nothing
         Dim xmlReader As XmlReader
         Dim sPageData As String = ""
         ds.DataSetName = "GIORNALINO"
@@ -1843,6 +1853,7 @@ ReSelectSezione:
             ds.ReadXml(xmlReader)
             xmlReader.Close()
         Catch ex As Exception
+            If fileRead IsNot Nothing Then fileRead.Close()
             Return False
         End Try
         ' The XML is read before the section lists are cleared. A pagine.xml that cannot be opened

@@ -144,7 +144,7 @@ Public Class Meteo
                 WebText.Select(inizioParola, fineParola - inizioParola + 1)
                 ' The highlight bounds are converted to offsets from the start of the line,
                 ' because the braille output receives only that line's text.
-                Braille.BrailleOutString(testoInformatoRigaCorrente, Len(testoInformatoRigaCorrente), True, fineParola, inizioParola - firstCharIndexOfCurrentLine, fineParola - firstCharIndexOfCurrentLine)
+                Braille.BrailleOutString(testoInformatoRigaCorrente, Len(testoInformatoRigaCorrente), True, fineParola - firstCharIndexOfCurrentLine, inizioParola - firstCharIndexOfCurrentLine, fineParola - firstCharIndexOfCurrentLine)
 
                 sSelectedText = WebText.SelectedText.ToString()
                 ' Speech fires only when the selected text changes, so a second double click on
@@ -1144,12 +1144,12 @@ Public Class Meteo
 
 
                                         Case gsMenu_LeggiDaInizioAlCursore
-                                            'Setto la modalità leggi dal cursore alla fine
+                                            'Leggo dall'inizio del testo fino al cursore
                                             Call StopAutoRead()
                                             System.Windows.Forms.Application.DoEvents()
 
                                             System.Windows.Forms.Application.DoEvents()
-                                            Call LeggiDalCursoreAllaFine(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                            Call LeggiDallInizioAlCursore(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                             System.Windows.Forms.Application.DoEvents()
 
                                             Exit Sub
@@ -1359,7 +1359,7 @@ LeggiRiga:
                             If iCurrentVideoLine <> iCurrentVideoLineOld Then
                                 iCurrentVideoLineOld = iCurrentVideoLine
 
-                                If testoInformatoRigaCorrente = "" Or testoInformatoRigaCorrente = vbCr Or Trim(testoInformatoRigaCorrente) = " " Or testoInformatoRigaCorrente = vbLf Then
+                                If testoInformatoRigaCorrente = "" Or testoInformatoRigaCorrente = vbCr Or Trim(testoInformatoRigaCorrente) = "" Or testoInformatoRigaCorrente = vbLf Then
                                     Speech.SayString(gsMsg_RigaVuota, 1)
                                     Exit Sub
                                 Else

@@ -100,7 +100,7 @@ Public Class WebLaStampa
                 WebText.Select(positionStartWord, positionEndWord - positionStartWord + 1)
                 ' The braille highlight bounds are offsets within the row, hence the subtraction
                 ' of startCurrentRow.
-                Braille.BrailleOutString(CurrentRow, Len(CurrentRow), True, positionEndWord, positionStartWord - startCurrentRow, positionEndWord - startCurrentRow)
+                Braille.BrailleOutString(CurrentRow, Len(CurrentRow), True, positionEndWord - startCurrentRow, positionStartWord - startCurrentRow, positionEndWord - startCurrentRow)
                 sSelectedText = WebText.SelectedText.ToString()
                 If sSelectedText <> sSelectedTextOld Then
                     sSelectedTextOld = sSelectedText
@@ -247,9 +247,9 @@ Public Class WebLaStampa
                                             WebText.DeselectAll()
                                             WebText.SelectionStart = 0
                                             If (Common.SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing)) Then
-                                                Me.Text = Common.gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString()
+                                                Me.Text = CStr(NOME_TESTATA_LA_STAMPA) & " - " & gsNomeFileCompleto.ToString()
                                             Else
-                                                Me.Text = Common.gsMenu_IlMeteo
+                                                Me.Text = CStr(NOME_TESTATA_LA_STAMPA)
                                             End If
                                             WebText.SelectAll()
                                             WebText.ForeColor = giColoreTesto
@@ -267,9 +267,9 @@ Public Class WebLaStampa
                                             WebText.DeselectAll()
                                             WebText.SelectionStart = 0
                                             If (Common.SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing)) Then
-                                                Me.Text = Common.gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString()
+                                                Me.Text = CStr(NOME_TESTATA_LA_STAMPA) & " - " & gsNomeFileCompleto.ToString()
                                             Else
-                                                Me.Text = Common.gsMenu_IlMeteo
+                                                Me.Text = CStr(NOME_TESTATA_LA_STAMPA)
                                             End If
                                             WebText.SelectAll()
                                             WebText.ForeColor = giColoreTesto
@@ -513,7 +513,7 @@ Public Class WebLaStampa
 
                 ' Empty rows and rows made only of a line break are announced with the empty-row
                 ' message instead of being spoken as text.
-                If CurrentRow = "" Or CurrentRow = Chr(13) Or Trim(CurrentRow) = " " Or CurrentRow = Chr(10) Then
+                If CurrentRow = "" Or CurrentRow = Chr(13) Or Trim(CurrentRow) = "" Or CurrentRow = Chr(10) Then
                     Speech.SayString(Common.gsMsg_RigaVuota, 1)
                 Else
                     Speech.SayString(CurrentRow, 1)

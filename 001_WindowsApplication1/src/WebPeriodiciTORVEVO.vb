@@ -115,7 +115,7 @@ Public Class WebPeriodiciTORVEVO
                 Me.WebText.DeselectAll()
                 Me.WebText.Select(selectionStart, selectionEnd - selectionStart + 1)
                 ' The braille marks are offsets from the start of the line, not document indexes.
-                BrailleOutString(sRiga, Len(sRiga), True, selectionEnd, selectionStart - firstCharIndex, selectionEnd - firstCharIndex)
+                BrailleOutString(sRiga, Len(sRiga), True, selectionEnd - firstCharIndex, selectionStart - firstCharIndex, selectionEnd - firstCharIndex)
 
                 sSelectedText = Me.WebText.SelectedText.ToString()
                 ' Speech happens only when the selection text changed, so repeating the same
@@ -512,7 +512,7 @@ Public Class WebPeriodiciTORVEVO
             ' that moved to another line without their own announcement, such as up and down.
             If iCurrentVideoLine <> iCurrentVideoLineOld Then
                 iCurrentVideoLineOld = iCurrentVideoLine
-                If sRiga = "" Or sRiga = vbCr Or Trim(sRiga) = " " Or sRiga = vbLf Then
+                If sRiga = "" Or sRiga = vbCr Or Trim(sRiga) = "" Or sRiga = vbLf Then
                     SayString(gsMsg_RigaVuota, 1)
                 Else
                     SayString(sRiga, 1)
@@ -576,7 +576,7 @@ Public Class WebPeriodiciTORVEVO
                         ' Karaoke mode highlights from the spoken position up to the next
                         ' whitespace character.
                         Dim i As Integer = iStartReadPosition + 1
-                        While (i < WebText.Text.Length - 1)
+                        While (i < WebText.Text.Length)
                             If Char.IsWhiteSpace(WebText.Text.Substring(i, 1)) Then
                                 Exit While
                             End If
@@ -662,11 +662,12 @@ Public Class WebPeriodiciTORVEVO
             Dim idArray As ArrayList = Nothing
             Dim textArray As ArrayList = Nothing
             Dim titles As Dictionary(Of String, String) = Nothing
-            ' If this throws, titles stays Nothing and its first use below raises an exception,
-            ' which the outer handler reports before the flow ends.
+            ' If this throws, the exception is passed on to the outer handler, which reports it
+            ' before the flow ends.
             Try
                 titles = cli.getAvailableTitles()
             Catch ex1 As Exception
+                Throw
             End Try
 
             If (provider = TORVEVOPapersClient.PAPER_PROVIDERS.ISSUU) Then
@@ -827,6 +828,7 @@ Public Class WebPeriodiciTORVEVO
                             s = File.ReadAllText(rtfFile)
                             rtbHelper.Rtf = s
                             strText = rtbHelper.Text
+                            rtbHelper.Dispose()
 
                         ElseIf (provider = TORVEVOPapersClient.PAPER_PROVIDERS.WEBSITE) Then
 
@@ -860,7 +862,7 @@ Public Class WebPeriodiciTORVEVO
 
         Catch e As Exception
             ' Any failure ends the whole flow after the message, and Shown then closes the form.
-            msg.sLabel = gsMsg_ErroreSpazio + e.Data.ToString
+            msg.sLabel = gsMsg_ErroreSpazio + e.Message
             msg.ShowDialog()
             Exit Sub
         End Try

@@ -13,7 +13,7 @@ Public Class WebService
 			'se il file esiste lo cancello
 			If My.Computer.FileSystem.FileExists(Dst) Then IO.File.Delete(Dst)
 
-			Dim WebClient As New System.Net.WebClient()
+			Using WebClient As New System.Net.WebClient()
 			Speech.SayString(Txt1, 1)
 			Braille.BrailleOutString(Txt1, Len(Txt1), False, 0, -1, -1)
 
@@ -47,6 +47,7 @@ Public Class WebService
 				Return 2
 
 			End If
+			End Using
 		Catch ex As Exception
 
 			Return 3
@@ -60,7 +61,7 @@ Public Class WebService
 
 	Public Shared Sub DownloadUpdate(ByVal Src As String, ByVal Dst As String)
 		Try
-			Dim Ms1 As New Messaggio
+			Using Ms1 As New Messaggio
 			Select Case DownloadAsync(New Uri(Src), Dst)
 				Case 0
 					Ms1.sLabel = "Download effettuato con successo"
@@ -75,6 +76,7 @@ Public Class WebService
 					Ms1.sLabel = "Download interrotto a causa di un problema di rete. Riprovare in un secondo momento."
 					Ms1.ShowDialog()
 			End Select
+			End Using
 		Catch ex As Exception
 			Console.WriteLine("Error: " + ex.Message)
 		End Try
@@ -83,8 +85,9 @@ Public Class WebService
 	Public Shared Function GetResponse(ByVal uri As String) As String
 		Dim str As String = ""
 		Try
-			Dim client As New WebClient()
-			str = client.DownloadString(uri)
+			Using client As New WebClient()
+				str = client.DownloadString(uri)
+			End Using
 		Catch ex As Exception
 			Console.WriteLine("Error: " + ex.Message)
 		End Try

@@ -66,7 +66,7 @@ Public Class WebTelevideo
         Dim iNextStart As Integer = WebText.GetFirstCharIndexFromLine(row + 1)
         ' GetFirstCharIndexFromLine returns -1 after the last line, so the end of the text is used
         ' instead.
-        If iNextStart = -1 Then iNextStart = WebText.TextLength
+        If iNextStart = -1 Then iNextStart = WebText.TextLength - 1
         If iNextStart >= 0 And iNextStart < WebText.TextLength And iFirstCharIndexFromLine >= 0 And iFirstCharIndexFromLine < WebText.TextLength And iFirstCharIndexFromLine <= iNextStart Then
             Debug.WriteLine(WebText.Text.Substring(iFirstCharIndexFromLine, (iNextStart - iFirstCharIndexFromLine + 1)))
             Speech.SayString(WebText.Text.Substring(iFirstCharIndexFromLine, (iNextStart - iFirstCharIndexFromLine + 1)), 1)
@@ -189,11 +189,12 @@ Public Class WebTelevideo
 
             Dim mess As New Messaggio
             If sStringa IsNot Nothing Then
-                ' IsNumeric accepts decimals, and CInt rounds them before the range check. For
+                ' IsNumeric accepts decimals, and they are rounded before the range check. For
                 ' example, "150.4" opens page 150 and "899.6" becomes 900, which is rejected.
                 If IsNumeric(sStringa) Then
-                    iNumeroPagina = CInt(sStringa)
-                    If iNumeroPagina >= 100 And iNumeroPagina <= 899 Then
+                    Dim dNumero As Double = Math.Round(CDbl(sStringa))
+                    If dNumero >= 100 And dNumero <= 899 Then
+                        iNumeroPagina = CInt(dNumero)
                         ' Only numbers from 100 to 899 are added to the favourites and loaded. The
                         ' loop keeps asking until a valid number is given or Escape is pressed.
                         Stringhe.AddStringToArrList(sStringa, Common.sListaPreferitiTelevideo)
@@ -238,6 +239,7 @@ Public Class WebTelevideo
             UpdateFirstRowOnBS()
             Application.DoEvents()
 
+            caricamentoCompletato = False
             WebBrowser1.Navigate(s)
 
             ' Both waits spin on DoEvents. Other key and menu handlers can run while a page is
@@ -782,7 +784,7 @@ G1:
                     ' lone line break is announced as an empty row.
                     If iCurrentVideoLine <> iCurrentVideoLineOld Then
                         iCurrentVideoLineOld = iCurrentVideoLine
-                        If strRow = "" Or Chr(13) = strRow Or Trim(strRow) = " " Or strRow = Chr(10) Then
+                        If strRow = "" Or Chr(13) = strRow Or Trim(strRow) = "" Or strRow = Chr(10) Then
                             Speech.SayString(Common.gsMsg_RigaVuota, 1)
                             Exit Sub
                         End If

@@ -72,7 +72,9 @@ Public Class InternetTests
     <Fact>
     Public Sub I2_APageNumberOutOfRangeIsAskedAgain()
         Dim u As New Utente(registrato:=True)
-        u.Usa("{ESC}", "@Internet", "@Televideo", "950{ENTER}", "Messaggio>{ENTER}", "{BS}{BS}{BS}{BS}102{ENTER}", "WebTelevideo>{ESC}",
+        ' and a number too long for a page is refused as well
+        u.Usa("{ESC}", "@Internet", "@Televideo", "950{ENTER}", "Messaggio>{ENTER}", "{BS}{BS}{BS}{BS}12345678901{ENTER}", "Messaggio>{ENTER}",
+              String.Concat(Enumerable.Repeat("{BS}", 12)) & "102{ENTER}", "WebTelevideo>{ESC}",
               "Form1>{ESC}", "@Esci", "@Esci senza spegnere")
         Dim parlato = u.Parlato()
         Assert.Contains("Numero errato. Minimo 100, massimo 899", parlato)

@@ -123,7 +123,7 @@ Public Class WebWikipedia
                 WebText.Select(giInizioSelezione, giFineSelezione - giInizioSelezione + 1)
                 ' Selection bounds are passed as offsets from the line start, as the braille line
                 ' expects.
-                BrailleOutString(gsTestoRiga, Len(gsTestoRiga), True, giFineSelezione,
+                BrailleOutString(gsTestoRiga, Len(gsTestoRiga), True, giFineSelezione - yStart,
                                 giInizioSelezione - yStart, giFineSelezione - yStart)
 
                 sSelectedText = WebText.SelectedText.ToString
@@ -172,12 +172,12 @@ Public Class WebWikipedia
     End Function
 
     ''' <summary>
-    ''' s is appended to the search URL as given; the result page is loaded and converted like any
+    ''' s is escaped and appended to the search URL; the result page is loaded and converted like any
     ''' other page.
     ''' </summary>
     Public Sub RicercaInWikipedia(ByVal s As String)
         Dim sUrl As String
-        sUrl = "http://it.wikipedia.org/w/index.php?title=Speciale%3ARicerca&search=" & s
+        sUrl = "http://it.wikipedia.org/w/index.php?title=Speciale%3ARicerca&search=" & Uri.EscapeDataString(s)
         NavigateToUrl(sUrl)
     End Sub
 
@@ -296,7 +296,7 @@ Public Class WebWikipedia
                 endPos = InStr(startPos + Len("<table id=""toc"""), testo, "</table>", CompareMethod.Text)
                 If endPos > 0 Then
                     endPos = endPos + Len("</table>")
-                    subStr = Mid(testo, 1, startPos) & Mid(testo, endPos)
+                    subStr = Mid(testo, 1, startPos - 1) & Mid(testo, endPos)
                     testo = subStr
 
                 End If
@@ -979,7 +979,7 @@ Public Class WebWikipedia
                     iCurrentVideoLineOld = iCurrentVideoLine
                     ' Empty, CR-only, LF-only and blank rows are announced with the empty-line
                     ' message instead of being spoken as text.
-                    If gsTestoRiga = "" Or gsTestoRiga = vbCr Or Trim(gsTestoRiga) = " " Or gsTestoRiga = vbLf Then
+                    If gsTestoRiga = "" Or gsTestoRiga = vbCr Or Trim(gsTestoRiga) = "" Or gsTestoRiga = vbLf Then
                         SayString(gsMsg_RigaVuota, 1)
                     Else
                         SayString(gsTestoRiga, 1)

@@ -99,7 +99,7 @@ Public Class ProdottiGarrovel
             If _endSel >= _startSel Then
                 WebText.DeselectAll()
                 WebText.Select(_startSel, _endSel - _startSel + 1)
-                Braille.BrailleOutString(currentLine, Len(currentLine), True, _endSel, _startSel - sx, _endSel - sx)
+                Braille.BrailleOutString(currentLine, Len(currentLine), True, _endSel - sx, _startSel - sx, _endSel - sx)
 
                 sSelectedText = WebText.SelectedText.ToString
 

@@ -130,7 +130,7 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
                 WebText.Select(iParolaStart, iParolaStop - iParolaStart + 1)
 
                 ' aggiorno il display braille
-                BrailleOutString(s, Len(s), True, iParolaStop, iParolaStart - iPos, iParolaStop - iPos)
+                BrailleOutString(s, Len(s), True, iParolaStop - iPos, iParolaStart - iPos, iParolaStop - iPos)
 
                 sSelectedText = WebText.SelectedText.ToString()
                 ' Speaks only when the selection differs from the last one spoken, so repeating

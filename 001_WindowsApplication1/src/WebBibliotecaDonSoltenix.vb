@@ -105,7 +105,7 @@ Public Class WebBibliotecaDonSoltenix
                 ' The word bounds are inclusive, hence the +1. A word from 10 to 14 selects 5
                 ' characters.
                 Testo.Select(inizioSelezione, fineSelezione - inizioSelezione + 1)
-                Braille.BrailleOutString(sTestoVideoRiga1, Len(sTestoVideoRiga1), True, fineSelezione, inizioSelezione - firstLineOffset, fineSelezione - firstLineOffset)
+                Braille.BrailleOutString(sTestoVideoRiga1, Len(sTestoVideoRiga1), True, fineSelezione - firstLineOffset, inizioSelezione - firstLineOffset, fineSelezione - firstLineOffset)
                 sSelectedText = Testo.SelectedText.ToString()
                 ' Speech is produced only when the selected text differs from the last one
                 ' announced, so repeated presses on the same word stay silent.

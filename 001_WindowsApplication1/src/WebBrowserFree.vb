@@ -118,7 +118,7 @@ Public Class WebBrowserFree
                 WebText.Select(iStartIndex, iEndIndex - iStartIndex + 1)
                 ' Selection bounds go to braille relative to the line start, so a word at 205 to
                 ' 209 on a line starting at 200 becomes 5 to 9.
-                BrailleOutString(sDaLeggere, Len(sDaLeggere), True, iEndIndex, iStartIndex - FirstCharOfCurrentLine, iEndIndex - FirstCharOfCurrentLine)
+                BrailleOutString(sDaLeggere, Len(sDaLeggere), True, iEndIndex - FirstCharOfCurrentLine, iStartIndex - FirstCharOfCurrentLine, iEndIndex - FirstCharOfCurrentLine)
                 sSelectedText = WebText.SelectedText.ToString
                 ' Speech happens only when the selected text differs from the last one spoken.
                 If sSelectedText <> sSelectedTextOld Then

@@ -160,7 +160,7 @@ Public Class WebIlGazzettino
             If iEnd >= iStart Then
                 WebText.DeselectAll()
                 WebText.Select(iStart, iEnd - iStart + 1)
-                BrailleOutString(currentCleanText, (Len(currentCleanText)), True, iEnd, iStart - iCurrentFirstCharIndexOfLine, iEnd - iCurrentFirstCharIndexOfLine)
+                BrailleOutString(currentCleanText, (Len(currentCleanText)), True, iEnd - iCurrentFirstCharIndexOfLine, iStart - iCurrentFirstCharIndexOfLine, iEnd - iCurrentFirstCharIndexOfLine)
                 sSelectedText = WebText.SelectedText.ToString
                 If sSelectedText <> sSelectedTextOld Then
                     sSelectedTextOld = sSelectedText

@@ -127,7 +127,7 @@ Public Class WebTelevideo
             If iEnd >= iStart Then
                 WebText.DeselectAll()
                 WebText.Select(iStart, iEnd - iStart + 1)
-                Braille.BrailleOutString(strRow, Len(strRow), True, iEnd, iStart - iFirstCharIndexOfCurrentLine, iEnd - iFirstCharIndexOfCurrentLine)
+                Braille.BrailleOutString(strRow, Len(strRow), True, iEnd - iFirstCharIndexOfCurrentLine, iStart - iFirstCharIndexOfCurrentLine, iEnd - iFirstCharIndexOfCurrentLine)
 
                 sSelectedText = WebText.SelectedText.ToString()
                 ' Speech happens only when the selected text changes, so routing twice onto the

@@ -322,7 +322,7 @@ Public Class ProdottiGarrovel
 
         If iCurrentVideoLine <> iCurrentVideoLineOld Then
             iCurrentVideoLineOld = iCurrentVideoLine
-            If (currentLine = "") Or (currentLine = vbCr) Or (Trim(currentLine) = " ") Or (currentLine = vbLf) Then
+            If (currentLine = "") Or (currentLine = vbCr) Or (Trim(currentLine) = "") Or (currentLine = vbLf) Then
                 Speech.SayString(Common.gsMsg_RigaVuota, 1)
             Else
                 Speech.SayString(currentLine, 1)

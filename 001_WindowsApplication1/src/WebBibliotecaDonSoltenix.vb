@@ -431,7 +431,7 @@ Public Class WebBibliotecaDonSoltenix
             ' only a CR, an LF or blanks are announced as empty.
             If iCurrentVideoLine <> iCurrentVideoLineOld Then
                 iCurrentVideoLineOld = iCurrentVideoLine
-                If sTestoVideoRiga1 = "" Or sTestoVideoRiga1 = vbCr Or Trim(sTestoVideoRiga1) = " " Or sTestoVideoRiga1 = vbLf Then
+                If sTestoVideoRiga1 = "" Or sTestoVideoRiga1 = vbCr Or Trim(sTestoVideoRiga1) = "" Or sTestoVideoRiga1 = vbLf Then
                     Speech.SayString(Common.gsMsg_RigaVuota, 1)
                 Else
                     Speech.SayString(sTestoVideoRiga1, 1)

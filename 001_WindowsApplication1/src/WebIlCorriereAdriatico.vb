@@ -437,7 +437,7 @@ Public Class WebIlCorriereAdriatico
     Private Sub LeggiRigaSeCambiata(ByVal sTextRow As String)
         If iCurrentVideoLine <> iCurrentVideoLineOld Then
             iCurrentVideoLineOld = iCurrentVideoLine
-            If sTextRow = "" Or sTextRow = vbCr Or Trim(sTextRow) = " " Or sTextRow = vbLf Then
+            If sTextRow = "" Or sTextRow = vbCr Or Trim(sTextRow) = "" Or sTextRow = vbLf Then
                 SayString(gsMsg_RigaVuota, 1)
             Else
                 SayString(sTextRow, 1)

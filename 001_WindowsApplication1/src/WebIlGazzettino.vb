@@ -605,7 +605,7 @@ EsciMenuIlGiornale:
                     iCurrentVideoLineOld = iCurrentVideoLine
                     ' An empty line, a lone CR or a lone LF is announced with gsMsg_RigaVuota
                     ' instead of being spoken as text.
-                    If currentCleanText = "" Or currentCleanText = Chr(&HD) Or Trim(currentCleanText) = " " Or currentCleanText = Chr(&HA) Then
+                    If currentCleanText = "" Or currentCleanText = Chr(&HD) Or Trim(currentCleanText) = "" Or currentCleanText = Chr(&HA) Then
                         SayString(gsMsg_RigaVuota, 1)
                     Else
                         SayString(currentCleanText, 1)

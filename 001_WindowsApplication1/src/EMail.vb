@@ -3042,7 +3042,7 @@ Public Class EMail
                         ' mondo bello", a position of 5 selects the 5 characters of "mondo".
                         Dim i As Integer = iGotoPosition + 1
                         While True
-                            If i >= ContenutoMessaggio.Text.Length - 1 Then
+                            If i >= ContenutoMessaggio.Text.Length Then
                                 Exit While
                             End If
                             If Char.IsWhiteSpace(ContenutoMessaggio.Text.Substring(i, 1)) Then

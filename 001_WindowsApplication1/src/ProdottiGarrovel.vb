@@ -371,7 +371,7 @@ Public Class ProdottiGarrovel
                     Try
                         Dim i As Integer = numPos + 1
 
-                        For i = numPos + 1 To WebText.Text.Length - 2
+                        For i = numPos + 1 To WebText.Text.Length - 1
                             If Char.IsWhiteSpace(WebText.Text.Substring(i, 1)) Then
                                 Exit For
                             End If

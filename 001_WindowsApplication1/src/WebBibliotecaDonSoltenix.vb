@@ -521,7 +521,7 @@ Public Class WebBibliotecaDonSoltenix
                     ' whitespace, so the current word is highlighted. In "ciao mondo bello" with
                     ' iNewpos 5, the scan stops at 10 and selects "mondo".
                     Dim iPos1 = iNewpos + 1
-                    While iPos1 < Testo.Text.Length - 1
+                    While iPos1 < Testo.Text.Length
                         If Char.IsWhiteSpace(Testo.Text.Substring(iPos1, 1)) Then
                             Exit While
                         End If

@@ -1676,7 +1676,7 @@ mostraElenco:
                         ' Karaoke mode highlights up to the next whitespace. With i at the "c" of
                         ' "casa rossa", 4 characters are selected.
                         Dim j As Integer = i + 1
-                        While j < WebText.Text.Length - 1
+                        While j < WebText.Text.Length
                             If Char.IsWhiteSpace(WebText.Text.Substring(j, 1)) Then Exit While
                             j += 1
                         End While

@@ -1146,8 +1146,8 @@ Public Class WebGiornaliCorriere
                     Try
                         Dim i As Integer
                         ' The karaoke selection runs from the caret up to the next whitespace. If
-                        ' none is found, it stops short of the last character of the text.
-                        For i = iOfs + 1 To WebText.Text.Length - 2
+                        ' none is found, it runs to the end of the text.
+                        For i = iOfs + 1 To WebText.Text.Length - 1
                             If Char.IsWhiteSpace(WebText.Text.Substring(i, 1)) Then
                                 Exit For
                             End If

@@ -609,9 +609,9 @@ Public Class WebIlCorriereAdriatico
                         iEndRealPos = iRealPos + 1
                         ' In karaoke mode the selection runs from the caret up to the next
                         ' whitespace; reading "casa mia" from offset 0 selects the four characters
-                        ' of "casa". The scan stops at Text.Length - 1, so the last character of
-                        ' the text is not included in a selection.
-                        While iEndRealPos < WebText.Text.Length - 1
+                        ' of "casa". With no whitespace after it, the selection runs to the end of
+                        ' the text.
+                        While iEndRealPos < WebText.Text.Length
                             If Char.IsWhiteSpace(WebText.Text.Substring(iEndRealPos, 1)) Then
                                 Exit While
                             Else

@@ -673,7 +673,7 @@ EsciMenuIlGiornale:
                 If gbAutoReadModeKaraoke Then
                     Try
                         Dim iCounter As Integer = iCurrentSelectionStart + 1
-                        Do While iCounter < (WebText.Text.Length - 1)
+                        Do While iCounter < WebText.Text.Length
                             If Char.IsWhiteSpace(WebText.Text.Substring(iCounter, 1)) Then
                                 Exit Do
                             End If

@@ -647,7 +647,7 @@ Public Class WebIlMattino
                         ' next white space. For "casa nuova" starting at 215, it selects 215 to
                         ' 218, four characters.
                         Dim endPos As Integer = newPosition + 1
-                        While endPos < (WebText.Text.Length - 1)
+                        While endPos < WebText.Text.Length
                             If Char.IsWhiteSpace(WebText.Text.Substring(endPos, 1)) Then
                                 Exit While
                             End If

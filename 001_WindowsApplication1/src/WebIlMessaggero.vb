@@ -673,7 +673,7 @@ LeggiRiga:
                         ' Karaoke mode extends the selection from the caret up to the next
                         ' whitespace, so the word being spoken stays highlighted. Any error is
                         ' swallowed so a highlighting problem never interrupts the reading.
-                        While i < WebText.Text.Length - 1
+                        While i < WebText.Text.Length
                             If Char.IsWhiteSpace(CChar(WebText.Text.Substring(i, 1))) = True Then
                                 Exit While
                             End If

@@ -1430,12 +1430,11 @@ LeggiRiga:
 
                     Try
 
-                        ' Karaoke mode selects from the caret up to the next whitespace. The scan
-                        ' stops before the last character, and any exception leaves the selection
-                        ' as it was.
+                        ' Karaoke mode selects from the caret up to the next whitespace, or to the
+                        ' end of the text, and any exception leaves the selection as it was.
                         Dim ii As Integer = absoluteCharIndex + 1
 
-                        While ii < WebText.Text.Length - 1
+                        While ii < WebText.Text.Length
 
                             If Char.IsWhiteSpace(WebText.Text.Substring(ii, 1)) Then
                                 Exit While

@@ -566,7 +566,7 @@ Public Class WebLaStampa
                     Try
                         'seleziona la prossima parola (per dare il movimento al testo illuminato)
                         Dim nextChar As Integer = pos + 1
-                        While nextChar < WebText.Text.Length - 1
+                        While nextChar < WebText.Text.Length
                             If Char.IsWhiteSpace(WebText.Text.Substring(nextChar, 1)) Then
                                 Exit While
                             End If

@@ -869,7 +869,7 @@ G1:
             If Common.gbAutoReadModeKaraoke = True Then
                 Try
                     Dim j As Integer = tmpI + 1
-                    Do While j < WebText.Text.Length - 1
+                    Do While j < WebText.Text.Length
                         If Char.IsWhiteSpace(WebText.Text.Substring(j, 1)) Then
                             Exit Do
                         End If

@@ -1052,7 +1052,7 @@ Public Class WebWikipedia
                         ' whitespace, which is not included; any index error is ignored and the
                         ' highlight is skipped.
                         Dim iii As Integer = iNewPos + 1
-                        While (iii < WebText.Text.Length - 1)
+                        While (iii < WebText.Text.Length)
                             If Char.IsWhiteSpace(WebText.Text.Substring(iii, 1)) Then
                                 Exit While
                             End If

@@ -269,9 +269,9 @@ Public Class WebIlCorriereAdriatico
                                     WebText.DeselectAll()
                                     WebText.SelectionStart = 0
                                     If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                        Me.Text = gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString
+                                        Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
                                     Else
-                                        Me.Text = gsMenu_IlMeteo
+                                        Me.Text = CStr(NOME_TESTATA)
                                     End If
                                     WebText.SelectAll()
                                     WebText.ForeColor = giColoreTesto
@@ -289,9 +289,9 @@ Public Class WebIlCorriereAdriatico
                                     WebText.DeselectAll()
                                     WebText.SelectionStart = 0
                                     If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                        Me.Text = gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString
+                                        Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
                                     Else
-                                        Me.Text = gsMenu_IlMeteo
+                                        Me.Text = CStr(NOME_TESTATA)
                                     End If
                                     WebText.SelectAll()
                                     WebText.ForeColor = giColoreTesto

@@ -312,9 +312,9 @@ MenuIlGiornale:
                                         WebText.DeselectAll()
                                         WebText.SelectionStart = 0
                                         If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
-                                            Me.Text = gsMenu_IlMeteo + " - " + gsNomeFileCompleto.ToString
+                                            Me.Text = CStr(NOME_TESTATA_GAZZETTINO) + " - " + gsNomeFileCompleto.ToString
                                         Else
-                                            Me.Text = gsMenu_IlMeteo
+                                            Me.Text = CStr(NOME_TESTATA_GAZZETTINO)
                                         End If
                                         WebText.SelectAll()
                                         WebText.ForeColor = giColoreTesto
@@ -332,9 +332,9 @@ MenuIlGiornale:
                                         WebText.DeselectAll()
                                         WebText.SelectionStart = 0
                                         If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
-                                            Me.Text = gsMenu_IlMeteo + " - " + gsNomeFileCompleto.ToString
+                                            Me.Text = CStr(NOME_TESTATA_GAZZETTINO) + " - " + gsNomeFileCompleto.ToString
                                         Else
-                                            Me.Text = gsMenu_IlMeteo
+                                            Me.Text = CStr(NOME_TESTATA_GAZZETTINO)
                                         End If
                                         WebText.SelectAll()
                                         WebText.ForeColor = giColoreTesto

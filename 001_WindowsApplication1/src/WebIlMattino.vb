@@ -334,9 +334,9 @@ Public Class WebIlMattino
                                         Call WebText.DeselectAll()
                                         WebText.SelectionStart = 0
                                         If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                            Me.Text = gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString
+                                            Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
                                         Else
-                                            Me.Text = gsMenu_IlMeteo
+                                            Me.Text = CStr(NOME_TESTATA)
                                         End If
                                         Call WebText.SelectAll()
                                         WebText.ForeColor = giColoreTesto
@@ -354,9 +354,9 @@ Public Class WebIlMattino
                                         Call WebText.DeselectAll()
                                         WebText.SelectionStart = 0
                                         If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                            Me.Text = gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString
+                                            Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
                                         Else
-                                            Me.Text = gsMenu_IlMeteo
+                                            Me.Text = CStr(NOME_TESTATA)
                                         End If
                                         Call WebText.SelectAll()
                                         WebText.ForeColor = giColoreTesto

@@ -315,9 +315,9 @@ xxx:            Dim scegliMenu As New SelezionaStringaInLista
                                 WebText.DeselectAll()
                                 WebText.SelectionStart = 0
                                 If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                    Me.Text = gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString
+                                    Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
                                 Else
-                                    Me.Text = gsMenu_IlMeteo
+                                    Me.Text = CStr(NOME_TESTATA)
                                 End If
                                 WebText.SelectAll()
                                 WebText.ForeColor = giColoreTesto
@@ -335,9 +335,9 @@ xxx:            Dim scegliMenu As New SelezionaStringaInLista
                                 WebText.DeselectAll()
                                 WebText.SelectionStart = 0
                                 If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                    Me.Text = gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString
+                                    Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
                                 Else
-                                    Me.Text = gsMenu_IlMeteo
+                                    Me.Text = CStr(NOME_TESTATA)
                                 End If
                                 WebText.SelectAll()
                                 WebText.ForeColor = giColoreTesto

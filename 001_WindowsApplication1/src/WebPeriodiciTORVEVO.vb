@@ -254,9 +254,9 @@ Public Class WebPeriodiciTORVEVO
                                         WebText.DeselectAll()
                                         WebText.SelectionStart = 0
                                         If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                            Me.Text = gsMenu_IlMeteo + " - " + gsNomeFileCompleto.ToString
+                                            Me.Text = "Edizioni Biblioteca Aurora" + " - " + gsNomeFileCompleto.ToString
                                         Else
-                                            Me.Text = gsMenu_IlMeteo
+                                            Me.Text = "Edizioni Biblioteca Aurora"
                                         End If
                                         WebText.SelectAll()
                                         WebText.ForeColor = giColoreTesto
@@ -274,9 +274,9 @@ Public Class WebPeriodiciTORVEVO
                                         WebText.DeselectAll()
                                         WebText.SelectionStart = 0
                                         If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                            Me.Text = gsMenu_IlMeteo + " - " + gsNomeFileCompleto.ToString
+                                            Me.Text = "Edizioni Biblioteca Aurora" + " - " + gsNomeFileCompleto.ToString
                                         Else
-                                            Me.Text = gsMenu_IlMeteo
+                                            Me.Text = "Edizioni Biblioteca Aurora"
                                         End If
                                         WebText.SelectAll()
                                         WebText.ForeColor = giColoreTesto

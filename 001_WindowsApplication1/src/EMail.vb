@@ -1751,7 +1751,7 @@ Public Class EMail
                                             Application.DoEvents()
                                             Application.DoEvents()
 
-                                            Common.LeggiDalCursoreAllaFine(Me, ContenutoMessaggio, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                            Common.LeggiDallInizioAlCursore(Me, ContenutoMessaggio, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                             Application.DoEvents()
                                             Exit While
                                         Case Common.gsMenu_LeggiDaCursoreAllaFine

@@ -391,7 +391,7 @@ Public Class EditorCorpoMessaggio
                                     stopAutoRead()
                                     System.Windows.Forms.Application.DoEvents()
                                     System.Windows.Forms.Application.DoEvents()
-                                    LeggiDalCursoreAllaFine(Me, TextEditor, 0, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                    LeggiDallInizioAlCursore(Me, TextEditor, 0, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                     System.Windows.Forms.Application.DoEvents()
                                     Exit Sub
                                 Case gsMenu_LeggiDaCursoreAllaFine

@@ -789,13 +789,13 @@ inizio:
                         Select Case risultatoLeggi
                             Case gsMenu_LeggiTestoSel
                                 Common.LeggiIlTestoSelezionato(Testo)
-                            ' Both reading entries make the same call with the same arguments as
-                            ' F5.
+                            ' Both reading entries take the same arguments as F5. The first reads
+                            ' from the start up to the caret, the second from the caret to the end.
                             Case gsMenu_LeggiDaInizioAlCursore
                                 StopAutoRead()
                                 Application.DoEvents()
                                 Application.DoEvents()
-                                Common.LeggiDalCursoreAllaFine(Me, Testo, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                Common.LeggiDallInizioAlCursore(Me, Testo, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                 Application.DoEvents()
                                 Exit Sub
                             Case gsMenu_LeggiDaCursoreAllaFine

@@ -1050,7 +1050,7 @@ Public Class VisualizzaTesto
                                     StopAutoRead()
                                     Application.DoEvents()
                                     Application.DoEvents()
-                                    LeggiDalCursoreAllaFine(Me, Testo, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                    LeggiDallInizioAlCursore(Me, Testo, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                     Application.DoEvents()
                                     Exit Sub
                                 Case gsMenu_LeggiDaCursoreAllaFine

@@ -284,7 +284,7 @@ Public Class WebBibliotecaDonSoltenix
                                         StopAutoRead()
                                         Application.DoEvents()
                                         Application.DoEvents()
-                                        Common.LeggiDalCursoreAllaFine(Me, Testo, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                        Common.LeggiDallInizioAlCursore(Me, Testo, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                         Application.DoEvents()
                                         Exit Sub
                                     Case Common.gsMenu_LeggiDaCursoreAllaFine

@@ -687,7 +687,7 @@ Public Class WebBrowserFree
                                         StopAutoRead()
                                         System.Windows.Forms.Application.DoEvents()
                                         System.Windows.Forms.Application.DoEvents()
-                                        LeggiDalCursoreAllaFine(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                        LeggiDallInizioAlCursore(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                         System.Windows.Forms.Application.DoEvents()
                                         Exit Sub
                                     Case gsMenu_LeggiDaCursoreAllaFine

@@ -675,7 +675,7 @@ Public Class WebGiornaliCorriere
                                     StopAutoRead()
                                     System.Windows.Forms.Application.DoEvents()
                                     System.Windows.Forms.Application.DoEvents()
-                                    Common.LeggiDalCursoreAllaFine(Me, WebText, 1, Me.autoReadMode, Me.autoReadStartPosition, Me.autoReadEndPosition)
+                                    Common.LeggiDallInizioAlCursore(Me, WebText, 1, Me.autoReadMode, Me.autoReadStartPosition, Me.autoReadEndPosition)
                                     System.Windows.Forms.Application.DoEvents()
                                     Return
                                 Case gsMenu_LeggiDaCursoreAllaFine

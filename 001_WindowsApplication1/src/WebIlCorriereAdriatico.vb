@@ -401,7 +401,7 @@ Public Class WebIlCorriereAdriatico
                                     StopAutoRead()
                                     Application.DoEvents()
                                     Application.DoEvents()
-                                    LeggiDalCursoreAllaFine(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                    LeggiDallInizioAlCursore(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                     Application.DoEvents()
                                     Exit Sub
                                 Case gsMenu_LeggiDaCursoreAllaFine

@@ -471,7 +471,7 @@ Public Class WebIlMattino
                                         Call StopAutoRead()
                                         System.Windows.Forms.Application.DoEvents()
                                         System.Windows.Forms.Application.DoEvents()
-                                        Call LeggiDalCursoreAllaFine(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                        Call LeggiDallInizioAlCursore(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                         System.Windows.Forms.Application.DoEvents()
                                         Exit While
                                     Case gsMenu_LeggiDaCursoreAllaFine

@@ -444,7 +444,7 @@ xxx:            Dim scegliMenu As New SelezionaStringaInLista
                                 StopAutoRead()
                                 Application.DoEvents()
                                 Application.DoEvents()
-                                LeggiDalCursoreAllaFine(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                LeggiDallInizioAlCursore(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                 Application.DoEvents()
                             Case gsMenu_LeggiDaCursoreAllaFine
                                 StopAutoRead()

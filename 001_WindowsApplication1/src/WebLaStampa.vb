@@ -381,7 +381,7 @@ Public Class WebLaStampa
                                             StopAutoRead()
                                             Application.DoEvents()
                                             Application.DoEvents()
-                                            Common.LeggiDalCursoreAllaFine(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                            Common.LeggiDallInizioAlCursore(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                             Application.DoEvents()
                                             Exit Do
                                         Case Common.gsMenu_LeggiDaCursoreAllaFine

@@ -384,7 +384,7 @@ Public Class WebPeriodiciTORVEVO
                                         StopAutoRead()
                                         Application.DoEvents()
                                         Application.DoEvents()
-                                        LeggiDalCursoreAllaFine(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                        LeggiDallInizioAlCursore(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                         Application.DoEvents()
                                         Return
                                     Case gsMenu_LeggiDaCursoreAllaFine

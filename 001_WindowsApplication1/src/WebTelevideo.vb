@@ -625,7 +625,7 @@ GestisciMenuPrincipale:
                                 StopAutoRead()
                                 Application.DoEvents()
                                 Application.DoEvents()
-                                Common.LeggiDalCursoreAllaFine(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
+                                Common.LeggiDallInizioAlCursore(Me, WebText, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
                                 Application.DoEvents()
                                 Exit Sub
                             End If

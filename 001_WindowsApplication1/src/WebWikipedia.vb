@@ -774,7 +774,7 @@ Public Class WebWikipedia
                                     Application.DoEvents()
                                     Application.DoEvents()
 
-                                    LeggiDalCursoreAllaFine(Me, WebText, 1,
+                                    LeggiDallInizioAlCursore(Me, WebText, 1,
                                                             autoReadMode, autoReadStartPosition,
                                                             autoReadEndPosition)
 

@@ -248,7 +248,7 @@ Public Class EMail
             NumMessaggi = 0
             indiceMessaggioSelezionatoInLista = -1
         Catch ex As Exception
-            me1.sLabel = Common.gsMsg_ErroreSpazio & ex.Data.ToString
+            me1.sLabel = Common.gsMsg_ErroreSpazio & ex.Message
             me1.ShowDialog()
         End Try
     End Sub
@@ -861,7 +861,7 @@ Public Class EMail
                         End If
                     Catch ex As Exception
                         Dim me1 As New Messaggio
-                        me1.sLabel = Common.gsMsg_ErroreSpazio & ex.Data.ToString
+                        me1.sLabel = Common.gsMsg_ErroreSpazio & ex.Message
                         me1.ShowDialog()
                     End Try
                 End If
@@ -2174,7 +2174,7 @@ Public Class EMail
             End Select
         Catch ex As Exception
             Dim me1 As New Messaggio
-            me1.sLabel = Common.gsMsg_ErroreSpazio & ex.Data.ToString
+            me1.sLabel = Common.gsMsg_ErroreSpazio & ex.Message
             me1.ShowDialog()
         End Try
     End Sub
@@ -3274,7 +3274,7 @@ Public Class EMail
             End If
 
         Catch ex As Exception
-            me1.sLabel = Common.gsMsg_ErroreSpazio & ex.Data.ToString
+            me1.sLabel = Common.gsMsg_ErroreSpazio & ex.Message
             me1.ShowDialog()
         End Try
     End Sub
@@ -3588,7 +3588,7 @@ Public Class EMail
             End Select
         Catch ex As Exception
             Dim me2 As New Messaggio
-            me2.sLabel = Common.gsMsg_ErroreSpazio & ex.Data.ToString
+            me2.sLabel = Common.gsMsg_ErroreSpazio & ex.Message
             me2.ShowDialog()
         End Try
     End Sub

@@ -1348,7 +1348,7 @@ saltaControlloPDF:
             Return False
         Catch ex As Exception
             Dim mess As New Messaggio
-            mess.sLabel = gsMsg_ErroreSpazio & ex.Data.ToString
+            mess.sLabel = gsMsg_ErroreSpazio & ex.Message
             mess.ShowDialog()
             Return False
         End Try

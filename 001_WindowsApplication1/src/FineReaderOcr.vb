@@ -348,7 +348,7 @@ Module FineReaderOcr
             Next
             Return stringarray
         Catch ex As Exception
-            MsgBox("Error " & ex.Data.ToString & " " & ex.StackTrace.ToString)
+            MsgBox("Error " & ex.Message & " " & ex.StackTrace.ToString)
             Return Nothing
         End Try
 

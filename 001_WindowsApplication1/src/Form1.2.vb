@@ -413,7 +413,7 @@ Partial Public Class Form1 : Inherits WinlucyForm
             End If
 
         Catch ex As Exception
-            Common.Log("Error" & ex.Data.ToString & " " & ex.StackTrace.ToString)
+            Common.Log("Error" & ex.Message & " " & ex.StackTrace.ToString)
         End Try
 
     End Sub

@@ -584,7 +584,7 @@ Partial Public Class Form1
                 msg.ShowDialog()
                 Me.EsciDaApp()
             Catch ex As Exception
-                msg.sLabel = Common.gsMsg_ErroreRich & ex.Data.ToString
+                msg.sLabel = Common.gsMsg_ErroreRich & ex.Message
                 msg.ShowDialog()
                 Me.EsciDaApp()
             End Try
@@ -613,7 +613,7 @@ Partial Public Class Form1
                 msg.ShowDialog()
                 Me.EsciDaApp()
             Catch ex As Exception
-                msg.sLabel = Common.gsMsg_ErroreRich & ex.Data.ToString
+                msg.sLabel = Common.gsMsg_ErroreRich & ex.Message
                 msg.ShowDialog()
                 Me.EsciDaApp()
             End Try
@@ -642,7 +642,7 @@ Partial Public Class Form1
                 msg.ShowDialog()
                 Me.EsciDaApp()
             Catch ex As Exception
-                msg.sLabel = Common.gsMsg_ErroreRich & ex.Data.ToString
+                msg.sLabel = Common.gsMsg_ErroreRich & ex.Message
                 msg.ShowDialog()
                 Me.EsciDaApp()
             End Try

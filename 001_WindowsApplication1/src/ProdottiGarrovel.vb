@@ -1178,7 +1178,7 @@ Public Class ProdottiGarrovel
 
         Catch ex As Exception
 
-            m.sLabel = Common.gsMsg_ErroreRich + ex.Data.ToString
+            m.sLabel = Common.gsMsg_ErroreRich + ex.Message
             m.ShowDialog()
             Return False
 

@@ -89,7 +89,7 @@ Public Class SelezionaStringaInLista
             CurrentControlTB = Nothing
             CurrentMe = Nothing
         Catch ex As Exception
-            Log("Error" + ex.Data.ToString + " " + ex.StackTrace.ToString)
+            Log("Error" + ex.Message + " " + ex.StackTrace.ToString)
         End Try
 
     End Sub
@@ -213,7 +213,7 @@ Public Class SelezionaStringaInLista
                 End If
             End If
         Catch ex As Exception
-            Log("Error" + ex.Data.ToString + " " + ex.StackTrace.ToString)
+            Log("Error" + ex.Message + " " + ex.StackTrace.ToString)
         End Try
     End Sub
 

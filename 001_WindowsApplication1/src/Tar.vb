@@ -439,7 +439,7 @@ Module Tar
 
         Catch ex As Exception
             Dim msg As New Messaggio
-            msg.sLabel = gsMsg_ErroreSpazio & ex.Data.ToString
+            msg.sLabel = gsMsg_ErroreSpazio & ex.Message
             msg.ShowDialog()
 
             Try
@@ -478,7 +478,7 @@ Module Tar
             Try
                 tarFile = New System.IO.FileStream(sTarFileNameCompleto, IO.FileMode.Open)
             Catch ex As Exception
-                Common.Log(ex.Data.ToString + " " + ex.StackTrace.ToString)
+                Common.Log(ex.Message + " " + ex.StackTrace.ToString)
             End Try
 
             '-----------------------------------------------------------
@@ -606,7 +606,7 @@ Module Tar
 
         Catch ex As Exception
             Dim msg As New Messaggio
-            msg.sLabel = gsMsg_ErroreSpazio & ex.Data.ToString & " " & ex.StackTrace.ToString
+            msg.sLabel = gsMsg_ErroreSpazio & ex.Message & " " & ex.StackTrace.ToString
             msg.ShowDialog()
 
             Try

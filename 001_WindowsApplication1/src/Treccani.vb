@@ -274,7 +274,7 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
             Return sSignificato
         Catch ex As Exception
             Dim m As New Messaggio
-            m.sLabel = "Errore: " & ex.Data.ToString
+            m.sLabel = "Errore: " & ex.Message
             m.ShowDialog()
             Return Nothing
         End Try
@@ -342,7 +342,7 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
             Return listaSignificati
         Catch ex As Exception
             Dim m As New Messaggio
-            m.sLabel = "Errore: " & ex.Data.ToString
+            m.sLabel = "Errore: " & ex.Message
             m.ShowDialog()
             Return Nothing
         End Try
@@ -397,7 +397,7 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
             Return listaParoleSignificati
         Catch ex As Exception
             Dim m As New Messaggio
-            m.sLabel = "Errore: " & ex.Data.ToString
+            m.sLabel = "Errore: " & ex.Message
             m.ShowDialog()
             Return Nothing
         End Try
@@ -463,7 +463,7 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
             Return listaParoleSignificati
         Catch ex As Exception
             Dim m As New Messaggio
-            m.sLabel = "Errore: " & ex.Data.ToString
+            m.sLabel = "Errore: " & ex.Message
             m.ShowDialog()
             Return Nothing
         End Try
@@ -516,7 +516,7 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
 
         Catch ex As Exception
             Dim m As New Messaggio
-            m.sLabel = "Errore: " & ex.Data.ToString
+            m.sLabel = "Errore: " & ex.Message
             m.ShowDialog()
         End Try
 
@@ -646,14 +646,14 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
 
             Catch ex As Exception
                 Dim m As New Messaggio
-                m.sLabel = "Errore: " & ex.Data.ToString
+                m.sLabel = "Errore: " & ex.Message
                 m.ShowDialog()
                 Return Nothing
             End Try
 
         Catch ex As Exception
             Dim m As New Messaggio
-            m.sLabel = "Errore: " & ex.Data.ToString
+            m.sLabel = "Errore: " & ex.Message
             m.ShowDialog()
         End Try
         Return Nothing

@@ -962,7 +962,7 @@ EsciMenuIlGiornale:
                                                                                                             ' loading continues with the next entry.
                                                                                                             AddArticolo(NOME_TESTATA_GAZZETTINO, sDataInformatica, sEdizione, sGazzettinoSezione, sOcchiello, sTitolo, sSottotitolo, sTesto)
                                                                                                         Catch exAdd As Exception
-                                                                                                            oMsg.sLabel = gsMsg_ErroreSpazio + exAdd.Data.ToString
+                                                                                                            oMsg.sLabel = gsMsg_ErroreSpazio + exAdd.Message
                                                                                                             oMsg.ShowDialog()
                                                                                                         End Try
                                                                                                     End If
@@ -993,7 +993,7 @@ EsciMenuIlGiornale:
                                                                                                         Try
                                                                                                             AddArticolo(NOME_TESTATA_GAZZETTINO, sDataInformatica, sEdizione, sGazzettinoSezione, sAppOcchiello, sTitolo, sSottotitolo, sAppTesto)
                                                                                                         Catch exAdd As Exception
-                                                                                                            oMsg.sLabel = gsMsg_ErroreSpazio + exAdd.Data.ToString
+                                                                                                            oMsg.sLabel = gsMsg_ErroreSpazio + exAdd.Message
                                                                                                             oMsg.ShowDialog()
                                                                                                         End Try
                                                                                                     End If
@@ -1022,7 +1022,7 @@ EsciMenuIlGiornale:
             ' True is returned even if no page yielded an article.
             Return True
         Catch ex As Exception
-            oMsg.sLabel = gsMsg_ErroreSpazio + ex.Data.ToString
+            oMsg.sLabel = gsMsg_ErroreSpazio + ex.Message
             oMsg.ShowDialog()
             Return False
         End Try
@@ -1547,7 +1547,7 @@ SelSezione:
                 Loop
             End If
         Catch ex As Exception
-            oMsg.sLabel = gsMsg_ErroreSpazio + ex.Data.ToString
+            oMsg.sLabel = gsMsg_ErroreSpazio + ex.Message
             oMsg.ShowDialog()
         End Try
     End Sub

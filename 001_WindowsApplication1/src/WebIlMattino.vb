@@ -1459,7 +1459,7 @@ Public Class WebIlMattino
                 End While
             End While
         Catch ex As Exception
-            oMsg.sLabel = gsMsg_ErroreSpazio & ex.Data.ToString
+            oMsg.sLabel = gsMsg_ErroreSpazio & ex.Message
             oMsg.ShowDialog()
         End Try
     End Sub

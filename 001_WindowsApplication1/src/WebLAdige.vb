@@ -383,7 +383,7 @@ Public Class WebLAdige
       Loop
 
     Catch ex As Exception
-      mMessaggio.sLabel = gsMsg_ErroreSpazio & ex.Data.ToString
+      mMessaggio.sLabel = gsMsg_ErroreSpazio & ex.Message
       mMessaggio.ShowDialog()
     End Try
   End Sub

@@ -58,7 +58,7 @@ Partial Public Class Form1
                 ' This shares the NOMEFILE_PRIMO_ACCESSO_INTERNET marker with trains, weather,
                 ' stocks and white pages, so opening any of them sets it for all.
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_INTERNET) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -83,7 +83,7 @@ Partial Public Class Form1
 
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_INTERNET) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -108,7 +108,7 @@ Partial Public Class Form1
 
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_INTERNET) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -130,7 +130,7 @@ Partial Public Class Form1
         Else
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_INTERNET) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_INTERNET).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -150,7 +150,7 @@ Partial Public Class Form1
         Else
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_GAZZETTINO) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_GAZZETTINO)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_GAZZETTINO).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -174,7 +174,7 @@ Partial Public Class Form1
         Else
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_MESSAGGERO) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_MESSAGGERO)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_MESSAGGERO).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -195,7 +195,7 @@ Partial Public Class Form1
         Else
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_MATTINO) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_MATTINO)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_MATTINO).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -218,7 +218,7 @@ Partial Public Class Form1
 
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_CORRIERE_ADRIATICO) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_CORRIERE_ADRIATICO)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_CORRIERE_ADRIATICO).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -241,7 +241,7 @@ Partial Public Class Form1
 
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_LADIGE) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LADIGE)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LADIGE).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -269,7 +269,7 @@ Partial Public Class Form1
                 ' This uses the La Stampa marker and cleanup, which are shared with Lega Filo,
                 ' Biblioteca Don Soltenix and La Stampa itself.
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_LASTAMPA) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LASTAMPA)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LASTAMPA).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -294,7 +294,7 @@ Partial Public Class Form1
 
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_LASTAMPA) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LASTAMPA)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LASTAMPA).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -319,7 +319,7 @@ Partial Public Class Form1
 
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_LASTAMPA) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LASTAMPA)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LASTAMPA).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -359,7 +359,7 @@ Partial Public Class Form1
 
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_CALCOLOPERCORSO) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_CALCOLOPERCORSO)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_CALCOLOPERCORSO).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -402,7 +402,7 @@ Partial Public Class Form1
             ' There is no connection check here. The marker and the intro text come first, and
             ' Escape on the intro skips Treccani but still calls EsciDaApp.
             If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_TRECCANI) Then
-                System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_TRECCANI)
+                System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_TRECCANI).Close()
             End If
         Catch ex As Exception
         End Try
@@ -432,7 +432,7 @@ Partial Public Class Form1
 
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_LASTAMPA) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LASTAMPA)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LASTAMPA).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -629,7 +629,7 @@ Partial Public Class Form1
         If Not (MAESTRO_PLUS Or MAESTRO3) Then
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_LABIBBIA) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LABIBBIA)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LABIBBIA).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -693,7 +693,7 @@ Partial Public Class Form1
         If Not (MAESTRO_PLUS Or MAESTRO3) Then
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_BRISCOLA) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_BRISCOLA)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_BRISCOLA).Close()
                 End If
             Catch ex As Exception
             End Try
@@ -723,7 +723,7 @@ Partial Public Class Form1
         If Not (MAESTRO_PLUS Or MAESTRO3) Then
             Try
                 If Not System.IO.File.Exists(NOMEFILE_PRIMO_ACCESSO_LABIRINTO) Then
-                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LABIRINTO)
+                    System.IO.File.Create(NOMEFILE_PRIMO_ACCESSO_LABIRINTO).Close()
                 End If
             Catch ex As Exception
             End Try

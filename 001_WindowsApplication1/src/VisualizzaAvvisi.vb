@@ -152,6 +152,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbAudiolibriUIC As New RichTextBox
                             rctbAudiolibriUIC.Rtf = My.Resources._1040_IT_24_Libro_Parlato_UIC
                             sAudiolibri = sAudiolibri & vbCr & vbLf & rctbAudiolibriUIC.Text
+                            rctbAudiolibriIniziale.Dispose() : rctbAudiolibriCilp.Dispose() : rctbAudiolibriUIC.Dispose()
                             Testo.Text = sAudiolibri
 
                         Case gsMenu_LibriDiTesto
@@ -161,6 +162,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbLibriDiTestoCAV As New RichTextBox
                             rctbLibriDiTestoCAV.Rtf = My.Resources._1040_IT_25_Telebook_Cavazza
                             sLibriDiTesto = sLibriDiTesto & vbCr & vbLf & rctbLibriDiTestoCAV.Text
+                            rctbLibriDiTestoIniziale.Dispose() : rctbLibriDiTestoCAV.Dispose()
                             Testo.Text = sLibriDiTesto
 
                         Case gsMenu_AudioLibriLettoreAudiolibri
@@ -244,6 +246,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbAudiolibriUIC As New RichTextBox
                             rctbAudiolibriUIC.Rtf = My.Resources._1033_EN_24_Libro_Parlato_UIC
                             sAudiolibri = sAudiolibri & vbCr & vbLf & rctbAudiolibriUIC.Text
+                            rctbAudiolibriIniziale.Dispose() : rctbAudiolibriCilp.Dispose() : rctbAudiolibriUIC.Dispose()
                             Testo.Text = sAudiolibri
                         Case gsMenu_LibriDiTesto
                             Dim rctbLibriDiTestoIniziale As RichTextBox = New System.Windows.Forms.RichTextBox
@@ -252,6 +255,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbLibriDiTestoCAV As New RichTextBox
                             rctbLibriDiTestoCAV.Rtf = My.Resources._1033_EN_25_Telebook_Cavazza
                             sLibriDiTesto = sLibriDiTesto & vbCr & vbLf & rctbLibriDiTestoCAV.Text
+                            rctbLibriDiTestoIniziale.Dispose() : rctbLibriDiTestoCAV.Dispose()
                             Testo.Text = sLibriDiTesto
 
                         Case gsMenu_AudioLibriLettoreAudiolibri
@@ -333,6 +337,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbAudiolibriUIC As New RichTextBox
                             rctbAudiolibriUIC.Rtf = My.Resources._1050_HR_24_Libro_Parlato_UIC
                             sAudiolibri = sAudiolibri & vbCr & vbLf & rctbAudiolibriUIC.Text
+                            rctbAudiolibriIniziale.Dispose() : rctbAudiolibriCilp.Dispose() : rctbAudiolibriUIC.Dispose()
                             Testo.Text = sAudiolibri
                         Case gsMenu_LibriDiTesto
                             Dim rctbLibriDiTestoIniziale As RichTextBox = New System.Windows.Forms.RichTextBox
@@ -341,6 +346,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbLibriDiTestoCAV As New RichTextBox
                             rctbLibriDiTestoCAV.Rtf = My.Resources._1050_HR_25_Telebook_Cavazza
                             sLibriDiTesto = sLibriDiTesto & vbCr & vbLf & rctbLibriDiTestoCAV.Text
+                            rctbLibriDiTestoIniziale.Dispose() : rctbLibriDiTestoCAV.Dispose()
                             Testo.Text = sLibriDiTesto
 
                         Case gsMenu_AudioLibriLettoreAudiolibri
@@ -422,6 +428,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbAudiolibriUIC As New RichTextBox
                             rctbAudiolibriUIC.Rtf = My.Resources._1034_ES_24_Libro_Parlato_UIC
                             sAudiolibri = sAudiolibri & vbCr & vbLf & rctbAudiolibriUIC.Text
+                            rctbAudiolibriIniziale.Dispose() : rctbAudiolibriCilp.Dispose() : rctbAudiolibriUIC.Dispose()
                             Testo.Text = sAudiolibri
 
                         Case gsMenu_LibriDiTesto
@@ -431,6 +438,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbLibriDiTestoCAV As New RichTextBox
                             rctbLibriDiTestoCAV.Rtf = My.Resources._1034_ES_25_Telebook_Cavazza
                             sLibriDiTesto = sLibriDiTesto & vbCr & vbLf & rctbLibriDiTestoCAV.Text
+                            rctbLibriDiTestoIniziale.Dispose() : rctbLibriDiTestoCAV.Dispose()
                             Testo.Text = sLibriDiTesto
 
                         Case gsMenu_AudioLibriLettoreAudiolibri
@@ -512,6 +520,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbAudiolibriUIC As New RichTextBox
                             rctbAudiolibriUIC.Rtf = My.Resources._1036_FR_24_Libro_Parlato_UIC
                             sAudiolibri = sAudiolibri & vbCr & vbLf & rctbAudiolibriUIC.Text
+                            rctbAudiolibriIniziale.Dispose() : rctbAudiolibriCilp.Dispose() : rctbAudiolibriUIC.Dispose()
                             Testo.Text = sAudiolibri
                         Case gsMenu_LibriDiTesto
                             Dim rctbLibriDiTestoIniziale As RichTextBox = New System.Windows.Forms.RichTextBox
@@ -520,6 +529,7 @@ Public Class VisualizzaAvvisi
                             Dim rctbLibriDiTestoCAV As New RichTextBox
                             rctbLibriDiTestoCAV.Rtf = My.Resources._1036_FR_25_Telebook_Cavazza
                             sLibriDiTesto = sLibriDiTesto & vbCr & vbLf & rctbLibriDiTestoCAV.Text
+                            rctbLibriDiTestoIniziale.Dispose() : rctbLibriDiTestoCAV.Dispose()
                             Testo.Text = sLibriDiTesto
                         Case gsMenu_AudioLibriLettoreAudiolibri
                             Testo.Rtf = My.Resources._1036_FR_20_Lecture_livres_audio

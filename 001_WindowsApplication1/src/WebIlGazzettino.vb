@@ -1376,7 +1376,7 @@ SelSezione:
                                             Select Case sEdizioneGiornale.ToLower
                                                 Case "pg-ve"
                                                     Dim a As ARTICOLO_GIORNALE_CGR
-                                                    For Each a In PG_VE_Articles
+                                                    For Each a In If(PG_VE_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                                         If a.Sezione.ToLower = sSezioneGiornale.ToLower Then
                                                             ReDim Preserve SelManager5.stringhe(iIndice2)
                                                             SelManager5.stringhe(iIndice2) = a.Titolo
@@ -1388,7 +1388,7 @@ SelSezione:
                                                     Next
                                                 Case "pg-ud"
                                                     Dim a As ARTICOLO_GIORNALE_CGR
-                                                    For Each a In PG_UD_Articles
+                                                    For Each a In If(PG_UD_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                                         If a.Sezione.ToLower = sSezioneGiornale.ToLower Then
                                                             ReDim Preserve SelManager5.stringhe(iIndice2)
                                                             SelManager5.stringhe(iIndice2) = a.Titolo
@@ -1400,7 +1400,7 @@ SelSezione:
                                                     Next
                                                 Case "belluno"
                                                     Dim a As ARTICOLO_GIORNALE_CGR
-                                                    For Each a In BELLUNO_Articles
+                                                    For Each a In If(BELLUNO_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                                         If a.Sezione.ToLower = sSezioneGiornale.ToLower Then
                                                             ReDim Preserve SelManager5.stringhe(iIndice2)
                                                             SelManager5.stringhe(iIndice2) = a.Titolo
@@ -1412,7 +1412,7 @@ SelSezione:
                                                     Next
                                                 Case "padova"
                                                     Dim a As ARTICOLO_GIORNALE_CGR
-                                                    For Each a In PADOVA_Articles
+                                                    For Each a In If(PADOVA_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                                         If a.Sezione.ToLower = sSezioneGiornale.ToLower Then
                                                             ReDim Preserve SelManager5.stringhe(iIndice2)
                                                             SelManager5.stringhe(iIndice2) = a.Titolo
@@ -1424,7 +1424,7 @@ SelSezione:
                                                     Next
                                                 Case "pordenone"
                                                     Dim a As ARTICOLO_GIORNALE_CGR
-                                                    For Each a In PORDENONE_Articles
+                                                    For Each a In If(PORDENONE_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                                         If a.Sezione.ToLower = sSezioneGiornale.ToLower Then
                                                             ReDim Preserve SelManager5.stringhe(iIndice2)
                                                             SelManager5.stringhe(iIndice2) = a.Titolo
@@ -1436,7 +1436,7 @@ SelSezione:
                                                     Next
                                                 Case "rovigo"
                                                     Dim a As ARTICOLO_GIORNALE_CGR
-                                                    For Each a In ROVIGO_Articles
+                                                    For Each a In If(ROVIGO_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                                         If a.Sezione.ToLower = sSezioneGiornale.ToLower Then
                                                             ReDim Preserve SelManager5.stringhe(iIndice2)
                                                             SelManager5.stringhe(iIndice2) = a.Titolo
@@ -1448,7 +1448,7 @@ SelSezione:
                                                     Next
                                                 Case "treviso"
                                                     Dim a As ARTICOLO_GIORNALE_CGR
-                                                    For Each a In TREVISO_Articles
+                                                    For Each a In If(TREVISO_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                                         If a.Sezione.ToLower = sSezioneGiornale.ToLower Then
                                                             ReDim Preserve SelManager5.stringhe(iIndice2)
                                                             SelManager5.stringhe(iIndice2) = a.Titolo
@@ -1460,7 +1460,7 @@ SelSezione:
                                                     Next
                                                 Case "venezia"
                                                     Dim a As ARTICOLO_GIORNALE_CGR
-                                                    For Each a In VENEZIA_Articles
+                                                    For Each a In If(VENEZIA_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                                         If a.Sezione.ToLower = sSezioneGiornale.ToLower Then
                                                             ReDim Preserve SelManager5.stringhe(iIndice2)
                                                             SelManager5.stringhe(iIndice2) = a.Titolo

@@ -1318,7 +1318,7 @@ Public Class WebIlMattino
                                     contaList = contaList + 1
                                 Next
                             Case "AVELLINO"
-                                For Each oArt As ARTICOLO_GIORNALE_CGR In AVELLINO_Articles
+                                For Each oArt As ARTICOLO_GIORNALE_CGR In If(AVELLINO_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If oArt.Sezione.ToLower() = sSection.ToLower() Then
                                         ReDim Preserve selectArticle.stringhe(conta)
                                         selectArticle.stringhe(conta) = oArt.Titolo
@@ -1329,7 +1329,7 @@ Public Class WebIlMattino
                                     contaList = contaList + 1
                                 Next
                             Case "BENEVENTO"
-                                For Each oArt As ARTICOLO_GIORNALE_CGR In BENEVENTO_Articles
+                                For Each oArt As ARTICOLO_GIORNALE_CGR In If(BENEVENTO_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If oArt.Sezione.ToLower() = sSection.ToLower() Then
                                         ReDim Preserve selectArticle.stringhe(conta)
                                         selectArticle.stringhe(conta) = oArt.Titolo
@@ -1340,7 +1340,7 @@ Public Class WebIlMattino
                                     contaList = contaList + 1
                                 Next
                             Case "CASERTA"
-                                For Each oArt As ARTICOLO_GIORNALE_CGR In CASERTA_Articles
+                                For Each oArt As ARTICOLO_GIORNALE_CGR In If(CASERTA_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If oArt.Sezione.ToLower() = sSection.ToLower() Then
                                         ReDim Preserve selectArticle.stringhe(conta)
                                         selectArticle.stringhe(conta) = oArt.Titolo
@@ -1351,7 +1351,7 @@ Public Class WebIlMattino
                                     contaList = contaList + 1
                                 Next
                             Case "CIRC_NORD"
-                                For Each oArt As ARTICOLO_GIORNALE_CGR In CIRC_NORD_Articles
+                                For Each oArt As ARTICOLO_GIORNALE_CGR In If(CIRC_NORD_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If oArt.Sezione.ToLower() = sSection.ToLower() Then
                                         ReDim Preserve selectArticle.stringhe(conta)
                                         selectArticle.stringhe(conta) = oArt.Titolo
@@ -1362,7 +1362,7 @@ Public Class WebIlMattino
                                     contaList = contaList + 1
                                 Next
                             Case "CIRC_SU2"
-                                For Each oArt As ARTICOLO_GIORNALE_CGR In CIRC_SU2_Articles
+                                For Each oArt As ARTICOLO_GIORNALE_CGR In If(CIRC_SU2_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If oArt.Sezione.ToLower() = sSection.ToLower() Then
                                         ReDim Preserve selectArticle.stringhe(conta)
                                         selectArticle.stringhe(conta) = oArt.Titolo
@@ -1373,7 +1373,7 @@ Public Class WebIlMattino
                                     contaList = contaList + 1
                                 Next
                             Case "CITY"
-                                For Each oArt As ARTICOLO_GIORNALE_CGR In CITY_Articles
+                                For Each oArt As ARTICOLO_GIORNALE_CGR In If(CITY_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If oArt.Sezione.ToLower() = sSection.ToLower() Then
                                         ReDim Preserve selectArticle.stringhe(conta)
                                         selectArticle.stringhe(conta) = oArt.Titolo
@@ -1384,7 +1384,7 @@ Public Class WebIlMattino
                                     contaList = contaList + 1
                                 Next
                             Case "SALERNO"
-                                For Each oArt As ARTICOLO_GIORNALE_CGR In SALERNO_Articles
+                                For Each oArt As ARTICOLO_GIORNALE_CGR In If(SALERNO_Articles, New ARTICOLO_GIORNALE_CGR() {})
                                     If oArt.Sezione.ToLower() = sSection.ToLower() Then
                                         ReDim Preserve selectArticle.stringhe(conta)
                                         selectArticle.stringhe(conta) = oArt.Titolo

@@ -91,10 +91,11 @@ Public Class RadioPlayer
         Dim msgErrore As New Messaggio : With msgErrore
             .sLabel = "Errore nel Media Player. Premi Invio."
         End With
+        msgErrore.ShowDialog()
         Me.Close()
     End Sub
 
-    Private Sub MediaPlayer_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown
+    Private Sub MediaPlayer_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown, TextBox4.PreviewKeyDown
         Select Case e.KeyCode
             Case Keys.N
                 VolumeDown()

@@ -124,10 +124,11 @@ Public Class MediaTests
     Public Sub D2_UnaStazioneSpentaChiudeIlLettore_ESiTornaAiRisultati()
         Dim u As New Utente(registrato:=True)
         Dim audio = Registro(u)
-        ' the player closes by itself: the next Esc goes to the results list
-        u.Usa({"{ESC}", "@Media", "@Radio web", "@Ricerca generica", "silenzio{ENTER}", "@Radio Silenzio",
+        ' the player says so and closes: the next Esc goes to the results list
+        u.Usa({"{ESC}", "@Media", "@Radio web", "@Ricerca generica", "silenzio{ENTER}", "@Radio Silenzio", "Messaggio>{ENTER}",
                "SelezionaStringaInLista>{ESC}", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
         Assert.Equal({"http://radiosilenzio.example:8000/live"}, Aperti(audio))
+        Assert.Contains("Errore nel Media Player", u.Parlato())
     End Sub
 
     <Fact>

@@ -539,9 +539,9 @@ Partial Public Class Editor
 
         n.ShowDialog()
 
-        ' Nothing happens on Cancel. A number with no marker shows the "Pagina non trovata."
-        ' message and leaves the caret where it was.
-        If n.DialogResult <> System.Windows.Forms.DialogResult.Cancel Then
+        ' Nothing happens on Cancel or an empty answer. A number with no marker shows the
+        ' "Pagina non trovata." message and leaves the caret where it was.
+        If n.DialogResult <> System.Windows.Forms.DialogResult.Cancel AndAlso n.Value <> "" Then
             Dim index As Integer = CInt(SetCarretToPage(CInt(n.Value)))
             If index = -1 Then
                 m.ShowDialog()

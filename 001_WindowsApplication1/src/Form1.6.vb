@@ -193,7 +193,7 @@ Partial Public Class Form1
             EsciDaApp()
             Exit Sub
         End If
-        contoRovescia.StartMinuti = CInt(infMin.Value)
+        contoRovescia.StartMinuti = CInt(Val(infMin.Value))
         Dim InfoSec As New Winlucy.Dialogs.WinlucyRichiediStringa(Common.gsMsg_InserisciSecondi, 0, Winlucy.Dialogs.WinlucyRichiediStringa.InputType.Numeri)
         InfoSec.MinLength = 0
         InfoSec.MaxLength = 60
@@ -203,7 +203,7 @@ Partial Public Class Form1
             EsciDaApp()
             Exit Sub
         End If
-        contoRovescia.StartSecondi = CInt(InfoSec.Value)
+        contoRovescia.StartSecondi = CInt(Val(InfoSec.Value))
         contoRovescia.ShowDialog()
         EsciDaApp()
 

@@ -96,6 +96,7 @@ Public Class SlotMachine
                 End If
                 Continue Do
             End If
+            If rs.Value = "" Then Continue Do
 
             Dim dGam As Integer = CInt(rs.Value)
             ' Must be True before GiocaAllaSlot so that Escape is ignored during the spin.

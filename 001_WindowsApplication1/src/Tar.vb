@@ -233,7 +233,7 @@ Module Tar
                         'se non ho il file, devo creare le dir
                         sFileNameRelativoFile = sFileNameRelativoFile.Replace("/", "\")
 
-                        Dim sFileNameRelativo = Trim(sPathSave + sFileNameRelativoFile)
+                        Dim sFileNameRelativo = Trim(sPathSave + "\" + sFileNameRelativoFile.TrimStart("\"c))
                         Dim lenfile As Integer = sFileNameRelativo.Length
 
                         Dim sDir As String = IO.Path.GetDirectoryName(sFileNameRelativo)
@@ -560,7 +560,7 @@ Module Tar
                         'se non ho il file, devo creare le dir
                         sFileNameRelativoFile = sFileNameRelativoFile.Replace("/", "\")
 
-                        Dim sFileNameRelativo = Trim(sPathSave + sFileNameRelativoFile)
+                        Dim sFileNameRelativo = Trim(sPathSave + "\" + sFileNameRelativoFile.TrimStart("\"c))
                         Dim lenfile As Integer = sFileNameRelativo.Length
 
                         Dim sDir As String = IO.Path.GetDirectoryName(sFileNameRelativo)
@@ -580,13 +580,15 @@ Module Tar
                             If IO.File.Exists(sFileNameRelativo) = False Then
 
                                 fsin = New System.IO.FileStream(sFileNameRelativo, IO.FileMode.Create)
-                                fsin.Write(Mb, 0, viendimensione)
-
-                                'CHIUDO IL PTO DI SCRITTURA
-                                If Not IsNothing(fsin) Then
-                                    fsin.Close()
-                                    fsin.Dispose()
-                                End If
+                                Try
+                                    fsin.Write(Mb, 0, viendimensione)
+                                Finally
+                                    'CHIUDO IL PTO DI SCRITTURA
+                                    If Not IsNothing(fsin) Then
+                                        fsin.Close()
+                                        fsin.Dispose()
+                                    End If
+                                End Try
 
                             End If
                         End If

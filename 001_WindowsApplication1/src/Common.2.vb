@@ -246,8 +246,8 @@ Partial Module Common
                     indUltimCar = rtb.GetFirstCharIndexFromLine(indRiga + 1)
                     If indUltimCar = -1 Then indUltimCar = rtb.TextLength
 
-                    If indUltimCar >= 0 And indUltimCar < rtb.TextLength And indPrimoCar >= 0 And indPrimoCar < rtb.TextLength And indUltimCar >= indPrimoCar Then
-                        Dim nuovaRiga As String = rtb.Text.Substring(indPrimoCar, indUltimCar - indPrimoCar + 1)
+                    If indUltimCar >= 0 And indUltimCar <= rtb.TextLength And indPrimoCar >= 0 And indPrimoCar < rtb.TextLength And indUltimCar >= indPrimoCar Then
+                        Dim nuovaRiga As String = rtb.Text.Substring(indPrimoCar, indUltimCar - indPrimoCar)
                         Speech.SayString((nuovaRiga), 1)
                     End If
                 Else
@@ -282,7 +282,7 @@ Partial Module Common
                     indUltimCar = rtb.GetFirstCharIndexFromLine(indRiga + 1)
                     If indUltimCar = -1 Then indUltimCar = rtb.TextLength
 
-                    If indUltimCar >= 0 And indUltimCar < rtb.TextLength And indPrimoCar >= 0 And indPrimoCar < rtb.TextLength And indUltimCar >= indPrimoCar Then
+                    If indUltimCar >= 0 And indUltimCar <= rtb.TextLength And indPrimoCar >= 0 And indPrimoCar < rtb.TextLength And indUltimCar >= indPrimoCar Then
                         Dim nuovaRiga As String = rtb.Text.Substring(indPrimoCar, indUltimCar - indPrimoCar)
                         Speech.SayString((nuovaRiga), 1)
                     End If

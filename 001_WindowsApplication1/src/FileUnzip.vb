@@ -129,9 +129,11 @@ Public Class FileUnzip
             errore = 0
         Catch ex As Exception
             errore = 1
-            Dim msg1 As New Messaggio
-            msg1.sLabel = Common.gsMsg_ErroreDecomprPinoP
-            msg1.ShowDialog()
+            Me.Invoke(New MethodInvoker(Sub()
+                                            Dim msg1 As New Messaggio
+                                            msg1.sLabel = Common.gsMsg_ErroreDecomprPinoP
+                                            msg1.ShowDialog(Me)
+                                        End Sub))
             Me.Invoke(unZipComplete, New Object() {True, nFile, nFileTotali})
             If zip IsNot Nothing Then zip.Close()
             Return

@@ -107,7 +107,7 @@ Partial Public Class Editor
             Invoke(New MethodInvoker(Sub() MessaggioRapido.Visible = False))
         Catch ex As Exception
             dlgErrore.sLabel = gsMsg_ErroreCreazioneFileAudio
-            dlgErrore.ShowDialog()
+            Invoke(New MethodInvoker(Sub() dlgErrore.ShowDialog()))
             Dim cmcc As New Mp3CreationCompleteSafe(AddressOf Mp3CreationComplete)
             Invoke(cmcc, True)
         End Try

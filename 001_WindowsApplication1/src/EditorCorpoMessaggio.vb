@@ -599,7 +599,7 @@ Public Class EditorCorpoMessaggio
         Else
             Select Case (e.KeyCode)
                 Case Keys.Delete
-                    If currentCar <> "" Then
+                    If currentCar <> ControlChars.NullChar Then
                         SayCar(currentCar)
                         Exit Sub
                     End If
@@ -718,15 +718,15 @@ Public Class EditorCorpoMessaggio
         End If
     End Sub
     ''' <summary>
-    ''' Types c at the caret, replacing any selection. The selection is removed with Cut, so it also
-    ''' lands on the clipboard. Text goes through CurrentControlRTB, which this editor sets on Enter
-    ''' and GotFocus and clears on Leave and LostFocus. Any exception is swallowed.
+    ''' Types c at the caret, replacing any selection. Text goes through CurrentControlRTB, which
+    ''' this editor sets on Enter and GotFocus and clears on Leave and LostFocus. Any exception is
+    ''' swallowed.
     ''' </summary>
     Public Sub OnScriviCarattere(ByVal c As String)
         Try
             StopAutoRead()
             If TextEditor.SelectedText <> "" Then
-                TextEditor.Cut()
+                TextEditor.SelectedText = ""
             End If
             Dim iStart As Integer = TextEditor.GetFirstCharIndexOfCurrentLine()
             iCurrentVideoLine = TextEditor.GetLineFromCharIndex(iStart)

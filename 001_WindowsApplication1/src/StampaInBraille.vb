@@ -1575,9 +1575,8 @@ Module StampaInBraille
     End Function
 
     Function SelezionaLarghezzaFoglioStampaBraille() As Single
-        ' Convert.ToSingle uses the current culture. "3,5" is read as 3.5 only where the comma is
-        ' the decimal separator. Under a culture with point decimals, the comma is taken as a
-        ' group separator and gives 35.
+        ' The entries are written with a decimal comma. They are read with the comma turned into a
+        ' point under the invariant culture, so "3,5" is 3.5 whatever the machine's culture.
         Dim elencoLarghezze As String() = {"3,0", "3,5", "4,0", "4,5",
                                              "5,0", "5,5", "6,0", "6,5",
                                              "7,0", "7,5", "8,0", "8,5",
@@ -1593,7 +1592,7 @@ Module StampaInBraille
 
             ' Both sides are whole or half values, so the exact Single comparison is reliable. No
             ' match leaves the first entry selected.
-            If Convert.ToSingle(ss) = giLarghezzaFoglioStampaBrailleInPollici Then
+            If Convert.ToSingle(ss.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture) = giLarghezzaFoglioStampaBrailleInPollici Then
                 iSel = cc
             End If
 
@@ -1632,7 +1631,7 @@ Module StampaInBraille
             ReDim Preserve oSelezionaStringaInLista.stringhe(cc)
             oSelezionaStringaInLista.stringhe(cc) = ss
 
-            If Convert.ToSingle(ss) = giLunghezzaFoglioStampaBrailleInPollici Then
+            If Convert.ToSingle(ss.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture) = giLunghezzaFoglioStampaBrailleInPollici Then
                 iSel = cc
             End If
 
@@ -1646,7 +1645,7 @@ Module StampaInBraille
             ' Cancel returns -1.
             Return -1
         Else
-            Return Convert.ToSingle(elencoLunghezze(oSelezionaStringaInLista.iResult))
+            Return Convert.ToSingle(elencoLunghezze(oSelezionaStringaInLista.iResult).Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
         End If
     End Function
 

@@ -789,6 +789,9 @@ Module Braille
                     Common.nomeRigaBraille = "TouchMe 80"
                     Common.tipoRigaBraille = "TouchMe"
                     trd = New Threading.Thread(AddressOf ThreadTaskTouchMeBraille)
+                Else
+                    BrailleClose()
+                    Return False
                 End If
                 Try
                     trd.IsBackground = True

@@ -46,8 +46,7 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Becomes True when the language strings fail to load, or when registration is missing and
-    ''' is not completed at start. Form1_Load
-    ''' then skips all initialisation.
+    ''' is not completed at start. Form1_Load then skips all initialisation.
     ''' </summary>
     Dim winlucyExit As Boolean = False
 

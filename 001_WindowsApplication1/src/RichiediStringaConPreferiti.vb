@@ -79,7 +79,6 @@ Public Class RichiediStringaConPreferiti
                 numWord = numCar - 1
             End If
             If numWord >= numCar Then
-                ComboBox1.SelectionLength = 0
                 ComboBox1.Select(numCar, numWord - numCar + 1)
 
                 Braille.BrailleOutString(stringa, Len(stringa), True, inizioRiga + numWord, inizioRiga + numCar, inizioRiga + numWord)

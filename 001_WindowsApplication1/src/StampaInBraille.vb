@@ -681,18 +681,16 @@ Module StampaInBraille
     Function ConvertiPuntiNONFermiInApostrofi(s As String) As String
         Dim sAbbreviazioni As String() = {"a.c.", "ad es.", "all.", "arch.", "avv.", "bcc.", "c.a.", "c.a.p.", "c/c banc.", "c/c post.", "c.c.p.", "c.m.", "c.p.", "corr.", "c.s.", "c.v.", "dott.", "dr.", "ecc.", "egr.", "e.p.c.", "fatt.", "geom.", "gg.", "g.", "id.", "ing.", "int.", "lett.", "mons.", "n.b.", "n.", "ogg.", "on.", "p.", "pag.", "pp.", "p.c.", "p.c.c.", "p.es.", "p.f.", "p.r.", "p.s.", "p.v.", "p.t.", "prof.", "r.", "racc.", "rag.", "rev.", "ric.", "rif.", "rp.", "rsvp.", "s.a.", "s.b.f.", "seg.", "sgg.", "ss.", "sig.", "sigg.", "s.n.c.", "s.p.a.", "spett.", "s.p.m.", "s.r.l.", "tel.", "u.s.", "v.", "v.p.", "v.r.", "v.s.", "cav.", "l.", "cc.", "soc.", "s.a.s", "art.", "es."}
 
-        Dim rr As String = s
+        ' The space added at the end lets an abbreviation at the very end match like one followed
+        ' by a space; it is taken off again after the loop.
+        Dim rr As String = s & " "
         For Each sAbbreviazione As String In sAbbreviazioni
             ' Matching needs no letter right before the abbreviation, and the list is applied in
             ' order. An abbreviation that contains a shorter one must stay ahead of it: "c.a.p."
             ' is handled before "p.", otherwise "p. " would turn its tail into "p' " first.
             rr = SostituisciAbbreviazioneSeguitaDaSpazio(rr, sAbbreviazione)
-            ' An abbreviation at the very end has no trailing space, so the first replacement
-            ' misses it. This handles that case separately.
-            If rr.EndsWith(sAbbreviazione) AndAlso (rr.Length = sAbbreviazione.Length OrElse Not Char.IsLetter(rr(rr.Length - sAbbreviazione.Length - 1))) Then
-                rr = rr.Substring(0, rr.Length - sAbbreviazione.Length) & sAbbreviazione.Replace(".", "'")
-            End If
         Next
+        rr = rr.Substring(0, rr.Length - 1)
 
         ' Chr(27) temporarily protects the sentence-ending dots from the blanket dot-to-apostrophe
         ' step on the next lines. Any ESC already in the input would also come out as ".".
@@ -802,9 +800,6 @@ Module StampaInBraille
                     ' The 26-pixel font drawn at y=-5 is clipped to the 24-pixel strip, which trims the
                     ' glyph box to one printable row.
                     g.DrawString(testo, fontTesto, brushTesto, 0, -5)
-
-                    fontTesto.Dispose()
-                    brushTesto.Dispose()
                 End Using
                 g.Dispose()
 
@@ -833,9 +828,6 @@ Module StampaInBraille
                     ' The double-size font is 48 pixels, twice the strip height. Drawn at y=0, only the
                     ' upper 24 pixels land in this strip.
                     g.DrawString(testo, fontTesto, brushTesto, 0, 0)
-
-                    fontTesto.Dispose()
-                    brushTesto.Dispose()
                 End Using
                 g.Dispose()
 
@@ -861,9 +853,6 @@ Module StampaInBraille
                     ' The same 48-pixel text drawn at y=-24 puts glyph pixels 24–47 into the strip. This
                     ' half and the UP half together form one double-height line.
                     g.DrawString(testo, fontTesto, brushTesto, 0, -24)
-
-                    fontTesto.Dispose()
-                    brushTesto.Dispose()
                 End Using
                 g.Dispose()
 

@@ -137,10 +137,10 @@ Public Class WebYouTube
                             Log("SelectNameAmongResults ok")
                             If dUrdDest <> "" Then
                                 Me.caricamentoCompletato = False
+                                wmPlayer.Ctlcontrols.stop()
                                 Me.playVideo(dUrdDest)
                                 Me.caricamentoCompletato = True
                                 Me.panBrowser.Visible = True
-                                wmPlayer.Ctlcontrols.play()
                             End If
                         Case gsMenu_Esci
                             Me.Close()
@@ -336,10 +336,12 @@ Public Class WebYouTube
             If IsNothing(youtubelist) Then
                 bIsNothing = True
             End If
-            Me.elencoNomi = (From t In youtubelist Select t.Title).ToArray
-            Me.elencoNomiUrlDest = (From t In youtubelist Select t.Id).ToArray
+            If Not bIsNothing Then
+                Me.elencoNomi = (From t In youtubelist Select t.Title).ToArray
+                Me.elencoNomiUrlDest = (From t In youtubelist Select t.Id).ToArray
+            End If
             caricamentoCompletato = True
-            If elencoNomi.Length = 0 Or bIsNothing Then
+            If bIsNothing OrElse elencoNomi.Length = 0 Then
                 Dim dRicerca As New Messaggio
                 dRicerca.sLabel = sCosa & " " & gsMsg_NonTrovato
                 dRicerca.ShowDialog()
@@ -356,10 +358,10 @@ Public Class WebYouTube
                 Speech.SayString(sMsgCaricare, 1)
                 Braille.BrailleOutString(sMsgCaricare, Len(sMsgCaricare), False, 0, -1, -1)
                 caricamentoCompletato = False
+                wmPlayer.Ctlcontrols.stop()
                 Me.playVideo(dUrdDest)
                 caricamentoCompletato = True
                 Me.panBrowser.Visible = True
-                wmPlayer.Ctlcontrols.play()
                 Return True
             End If
             ' Reached when the result list was escaped. The caller then asks for a new search.
@@ -398,6 +400,7 @@ Public Class WebYouTube
                     ' An empty destUrl means nothing to play. This happens on escape, on an empty
                     ' list or when ids are missing.
                     destUrl = ""
+                    dSeleziona.Dispose()
                     Exit Sub
                 End If
                 Dim stringaScelta = dSeleziona.sResult
@@ -408,6 +411,7 @@ Public Class WebYouTube
                 Else
                     destUrl = ""
                 End If
+                dSeleziona.Dispose()
             Else
                 destUrl = ""
             End If
@@ -450,18 +454,22 @@ Public Class WebYouTube
         Dim last = wmPlayer.currentPlaylist.Item(lastIndex)
         ' A further page is fetched only when the current item is the last loaded one and a
         ' next-page token exists. A Nothing token means there are no more pages.
-        If wmPlayer.currentMedia.isIdentical(last) And playlistToken IsNot Nothing Then
-            Dim videoListPage As PlayListPageResult = YouTubeService.getPlaylistVideos(sPlaylistUrl, Me.playlistToken)
-            playlistStart += 5
-            Me.playlistToken = videoListPage.nexttoken
-            sList = (From t In videoListPage.pageVideos Select t.Id)
-        End If
-        If sList IsNot Nothing Then
-            For Each s As String In sList
-                Dim realurl = Await YouTubeService.getVideoinfos(s)
-                playlist.appendItem(wmPlayer.newMedia(realurl))
-            Next
-        End If
+        Try
+            If wmPlayer.currentMedia.isIdentical(last) And playlistToken IsNot Nothing Then
+                Dim videoListPage As PlayListPageResult = YouTubeService.getPlaylistVideos(sPlaylistUrl, Me.playlistToken)
+                playlistStart += 5
+                Me.playlistToken = videoListPage.nexttoken
+                sList = (From t In videoListPage.pageVideos Select t.Id)
+            End If
+            If sList IsNot Nothing Then
+                For Each s As String In sList
+                    Dim realurl = Await YouTubeService.getVideoinfos(s)
+                    playlist.appendItem(wmPlayer.newMedia(realurl))
+                Next
+            End If
+        Catch ex As Exception
+            Log(ex.StackTrace.ToString)
+        End Try
     End Sub
 
     ''' <summary>
@@ -473,20 +481,27 @@ Public Class WebYouTube
         ' A "playlist|" prefix marks a playlist id. Only the first page of videos is loaded here;
         ' later pages are appended by populatePlaylist.
         If sUrlDest.Contains("playlist|") Then
-            Dim videoListPage As PlayListPageResult = YouTubeService.getPlaylistVideos(sUrlDest.Replace("playlist|", ""), "")
-            Dim sList As IEnumerable(Of String)
-            sUrlDest = sUrlDest.Replace("playlist|", "")
-            playlistStart = 1
-            Me.playlistToken = videoListPage.nexttoken
-            Me.sPlaylistUrl = sUrlDest.Clone()
-            sList = (From t In videoListPage.pageVideos Select t.Id)
-            Dim playlist = wmPlayer.playlistCollection.newPlaylist("temp")
-            For Each s As String In sList
-                Dim realurl = Await YouTubeService.getVideoinfos(s)
-                playlist.appendItem(wmPlayer.newMedia(realurl))
-            Next
-            wmPlayer.currentPlaylist = (playlist)
-            inPlayList = True
+            Try
+                Dim videoListPage As PlayListPageResult = YouTubeService.getPlaylistVideos(sUrlDest.Replace("playlist|", ""), "")
+                Dim sList As IEnumerable(Of String)
+                sUrlDest = sUrlDest.Replace("playlist|", "")
+                playlistStart = 1
+                Me.playlistToken = videoListPage.nexttoken
+                Me.sPlaylistUrl = sUrlDest.Clone()
+                sList = (From t In videoListPage.pageVideos Select t.Id)
+                Dim playlist = wmPlayer.playlistCollection.newPlaylist("temp")
+                For Each s As String In sList
+                    Dim realurl = Await YouTubeService.getVideoinfos(s)
+                    playlist.appendItem(wmPlayer.newMedia(realurl))
+                Next
+                wmPlayer.currentPlaylist = (playlist)
+                inPlayList = True
+            Catch ex As Exception
+                Log(ex.StackTrace.ToString)
+                Dim dMsg As New Messaggio
+                dMsg.sLabel = ex.Message & ex.StackTrace.ToString
+                dMsg.ShowDialog()
+            End Try
         Else
             Me.playlistToken = Nothing
             Dim url As Object = Nothing

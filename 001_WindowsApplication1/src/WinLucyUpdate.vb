@@ -25,6 +25,9 @@ Public Class WinLucyUpdate
 			End If
 		Catch ex As Exception
 			Console.WriteLine("Errore:  " & versAddress & " - " & ex.Message)
+			Dim comunicazione As New Messaggio
+			comunicazione.sLabel = "Impossibile verificare la presenza di aggiornamenti. Riprovare in un secondo momento."
+			comunicazione.ShowDialog()
 		End Try
 	End Sub
 	Private Function CheckVersion()
@@ -106,12 +109,20 @@ Public Class WinLucyUpdate
 				File.Delete(Dst)
 			End If
 			Dim base As New WebClient
+			Dim completato As Boolean = False
+			Dim annullato As Boolean = False
+			Dim errore As Exception = Nothing
+			AddHandler base.DownloadFileCompleted, Sub(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs)
+													   errore = e.Error
+													   annullato = e.Cancelled
+													   completato = True
+												   End Sub
 			Speech.SayString(Txt1, Common.TipoStringa.StringaStatoAttivita)
 			Braille.BrailleOutString(Txt1, Len(Txt1))
 			base.DownloadFileAsync(Src, Dst)
 			' The while loop will continue until the DownloadFileAsynch operation has completed, so the funtion returns a value after the download.
 			Dim s As Integer
-			While base.IsBusy
+			While base.IsBusy OrElse Not completato
 				' Let's pump windows message here to avoid the form to become unresponsive (cannot move back to desktop or other appplications)
 				Application.DoEvents()
 				' We do not unnecesarily slow down the operating system
@@ -125,6 +136,9 @@ Public Class WinLucyUpdate
 					Speech.SayString("Attendere", Common.TipoStringa.StringaStatoAttivita)
 				End If
 			End While
+			If errore IsNot Nothing OrElse annullato Then
+				Return 2 'download non riuscito
+			End If
 			If My.Computer.FileSystem.FileExists(Dst) Then
 				'sta cercando l'installer..
 				Return 0

@@ -262,6 +262,15 @@ Public Class ToolsGamesTests
     End Sub
 
     <Fact>
+    Public Sub T1_AggiornaWinLucySaysSoWhenTheSiteCannotBeReached()
+        Dim u As New Utente(registrato:=True)
+        ' nothing listens on the proxy's port: the site's versions file can't be had
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & Utente.PortaLibera())
+        u.Usa(Menu("Strumenti", "Aggiorna WinLucy", "Messaggio>{ENTER}"))
+        Assert.Contains("Impossibile verificare la presenza di aggiornamenti", u.Parlato())
+    End Sub
+
+    <Fact>
     Public Sub T2_VersioneTellsTheVersion()
         Dim u As New Utente(registrato:=True)
         u.Usa(Menu("Strumenti", "Versione di WinLucy", "{ENTER}"))

@@ -159,6 +159,13 @@ Public Class Audioteca
             End If
         Next d
 
+        If pos = 0 Then
+            Dim m As New Messaggio
+            m.sLabel = "Nessun libro trovato. Previ invio."
+            m.ShowDialog()
+            Exit Sub
+        End If
+
         ' mostra lista audiolibri trovati
         s.ShowDialog()
 

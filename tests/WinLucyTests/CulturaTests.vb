@@ -92,10 +92,13 @@ Public Class CulturaTests
         Dim u As New Utente(registrato:=True)
         Usa(u, "@Libro Parlato UICI", "@Cerca per autore", "anna.rossi{ENTER}", "sbagliata{ENTER}", "Messaggio>{ENTER}",
             "{ENTER}", "Uici2024{ENTER}", "calvino{ENTER}", "@Calvino Italo - Le città invisibili", "@Sì", "Messaggio>{ENTER}",
-            "DaisyPlayer>{DOWN}{DOWN}", "{ESC}", "{ESC}", "{ESC}")
+            "DaisyPlayer>{DOWN}{DOWN}", "{TAB}", "{TAB}", "{TAB}", "{TAB}", "{TAB}", "{TAB}", "{TAB}", "{TAB}", "{ESC}", "{ESC}", "{ESC}")
         Assert.Contains("Nome utente o password errati.", u.Parlato())
         ' the player's summary of the book it read from ncc.html and the SMIL files
         Assert.Contains("Capitoli: 2", u.Parlato())
+        ' its chapter list, come back to with Tab, follows the play into the second chapter, which
+        ' starts 3 s into the same mp3
+        Assert.Contains("Le città e il desiderio 2di2", u.Parlato())
         Assert.True(File.Exists(Path.Combine(u.Dati, "Audiolibri", "calvino italo - le città invisibili", "ncc.html")))
     End Sub
 

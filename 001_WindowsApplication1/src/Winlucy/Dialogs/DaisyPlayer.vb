@@ -30,12 +30,12 @@ Partial Public Class DaisyPlayer
             b.Titolo = "-|-"
         End If
         Me.book = b
+        path = daisy.DaisyPath
         Try
             Me.player = New WindowsMediaPlayer()
             ' With autoStart off, setting URL does not start playback, so the start position can
             ' be set before play().
             Me.player.settings.autoStart = False
-            path = daisy.DaisyPath
         Catch
             ' With no player, the form still lists books. Player calls below sit in Try blocks.
             player = Nothing
@@ -64,7 +64,7 @@ Partial Public Class DaisyPlayer
         Next dri
         Me.ListBox1.EndUpdate()
         Me.ListBox1.Focus()
-        Me.ListBox1.SetSelected(0, True)
+        If Me.ListBox1.Items.Count > 0 Then Me.ListBox1.SetSelected(0, True)
 
         Me.ListBox2.Items.Clear()
         Me.ListBox2.Enabled = False
@@ -427,6 +427,7 @@ Partial Public Class DaisyPlayer
             Me.daisy.GetDaisyPosition(p, i, j)
             If i <> Me.chapterIndex Then
                 Me.chapterIndex = i
+                Me.SetListIndex2(i)
             End If
         End If
         Me.UpdateCurrentInfos()

@@ -208,11 +208,10 @@ Public Class OrarioFerroviario
         }
 
         ' The three spellings cover a plain apostrophe, an accented letter and the HTML entity for
-        ' the apostrophe. On a match the whole text shrinks to that marker alone.
+        ' the apostrophe. On a match the search reports that no departure was found.
         For Each marker In noSolutionMarkers
             If testo.IndexOf(marker, StringComparison.OrdinalIgnoreCase) >= 0 Then
-                testo = marker & "."
-                Exit For
+                Return False
             End If
         Next
 

@@ -37,7 +37,7 @@ Partial Class WinlucyForm
 
         ZoomBox1.AutoSize = False
         ZoomBox1.Font = New System.Drawing.Font("Arial", Common.giCharSize, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
-        ZoomBox1.Location = New System.Drawing.Point(0, iH + topOffset - (iZH + 10))
+        ZoomBox1.Location = New System.Drawing.Point(0, iH - topOffset - (iZH + 10))
         ZoomBox1.Size = New System.Drawing.Size(iW, iZH)
         ZoomBox1.BorderStyle = BorderStyle.FixedSingle
 

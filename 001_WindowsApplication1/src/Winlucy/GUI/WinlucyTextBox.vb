@@ -122,7 +122,8 @@ Public Class WinlucyTextbox : Inherits TextBox
         If SelectionLength > 0 Then
             Dim bstart As Integer = SelectionStart
             Dim bend As Integer = SelectionStart + SelectionLength
-            Braille.BrailleOutString(s, Len(s), True, bcurs, bstart + Len(iLabel.Text) + 1, bend + Len(iLabel.Text) + 1)
+            Dim lblLen As Integer = If(iLabel Is Nothing, 0, Len(iLabel.Text))
+            Braille.BrailleOutString(s, Len(s), True, bcurs, bstart + lblLen + 1, bend + lblLen + 1)
         Else
             Braille.BrailleOutString(s, Len(s), True, bcurs, -1, -1)
         End If

@@ -132,6 +132,8 @@ Public Class WinlucyRegistrazione
 
 		Catch
 			p.bSent = False
+		Finally
+			webclient.Dispose()
 		End Try
 
 		Return p.bSent

@@ -81,6 +81,12 @@ Public Class WinlucyVoiceAssistant
 
     Private Sub SetupSREngineMicrosoftSpeech(ByVal strCulture As String)
         If SpeechRecognitionEngine IsNot Nothing Then
+            RemoveHandler SpeechRecognitionEngine.SpeechDetected, AddressOf SpeechDetectedHandler
+            RemoveHandler SpeechRecognitionEngine.SpeechHypothesized, AddressOf SpeechHypothesizedHandler
+            RemoveHandler SpeechRecognitionEngine.SpeechRecognitionRejected, AddressOf SpeechRecognitionRejectedHandler
+            RemoveHandler SpeechRecognitionEngine.SpeechRecognized, AddressOf SpeechRecognizedHandler
+            RemoveHandler SpeechRecognitionEngine.RecognizeCompleted, AddressOf RecognizeCompletedHandler
+            SpeechRecognitionEngine.Dispose()
             SpeechRecognitionEngine = Nothing
         End If
         Try
@@ -88,7 +94,7 @@ Public Class WinlucyVoiceAssistant
         Catch ex As Exception
 
             Console.WriteLine("Error nella new: " + ex.Message + ex.StackTrace)
-            Exit Sub  ' no Istalled Language Pack ?
+            Throw  ' no Istalled Language Pack ?
         End Try
 
         Dim objChoices As New Microsoft.Speech.Recognition.Choices

@@ -7,13 +7,14 @@ Module Xml
 	Public Function SaveDataSet2XmlFile(ByVal thisDataSet As DataSet, ByVal filename As String) As Boolean
 		If thisDataSet Is Nothing Then Return False
 		Try
-			Dim thisWriter As New FileStream(filename, FileMode.Create)
-			Dim xmlTextWriter As New XmlTextWriter(thisWriter, Encoding.Unicode) 'System.Text.Encoding.Unicode )
-			xmlTextWriter.WriteStartDocument(True)
-			xmlTextWriter.Formatting = Formatting.Indented
-			xmlTextWriter.Indentation = 2
-			thisDataSet.WriteXml(xmlTextWriter)
-			xmlTextWriter.Close()
+			Using thisWriter As New FileStream(filename, FileMode.Create)
+				Dim xmlTextWriter As New XmlTextWriter(thisWriter, Encoding.Unicode) 'System.Text.Encoding.Unicode )
+				xmlTextWriter.WriteStartDocument(True)
+				xmlTextWriter.Formatting = Formatting.Indented
+				xmlTextWriter.Indentation = 2
+				thisDataSet.WriteXml(xmlTextWriter)
+				xmlTextWriter.Close()
+			End Using
 		Catch
 			Return False
 		End Try
@@ -78,7 +79,7 @@ Module Xml
 			End Try
 		End If
 		Try
-			SaveDataSet2XmlFile(currentDataset, sNomeFileXml)
+			If Not SaveDataSet2XmlFile(currentDataset, sNomeFileXml) Then Throw New IOException(sNomeFileXml)
 		Catch ex As Exception
 			msg.sLabel = "Errore in salvataggio segnalibri. Premi invio."
 			msg.ShowDialog()

@@ -394,6 +394,7 @@ RipetiAnno:
             Return False    'esce
         Else
             Dim sTmp As String = oListBoxAnno.sResult
+            If oListBoxAnno.iResult <> iIndexAAOld Then iIndexMMOld = 0 : iIndexGGOld = 0
             iIndexAAOld = oListBoxAnno.iResult
             Dim iAA As Integer = CInt(sTmp)
 

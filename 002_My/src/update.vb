@@ -93,7 +93,7 @@ Module update
             cloneDirectory(destWinLucy, ParentDir)
 
         Catch ex As Exception
-
+            Console.WriteLine("Errore: " + ex.Message)
         End Try
 
         ' In its own Try, so the application is started again even when extraction or copying

@@ -165,8 +165,8 @@ Module SpeechRecognition
             LoadDictionary()
             SetupSREngineMicrosoftSpeech(_CI.Name)
 
-            ' Returning 0 only means the culture name was valid. Failures to create the engine are
-            ' caught inside SetupSREngineMicrosoftSpeech and do not reach this method.
+            ' Returning 0 means the engine was created. A failure to create it reaches the Catch
+            ' below and returns 1.
             Return 0
 
         Catch ex As Exception
@@ -206,10 +206,10 @@ Module SpeechRecognition
 
         Try
             ' If this throws, for example when no recognizer is installed for the culture, the
-            ' engine stays Nothing. Later calls on it then fail inside their own Try blocks.
+            ' engine stays Nothing and the error goes on to LoadSpeechRecognitionEngine.
             SpeechRecognitionEngine = New Microsoft.Speech.Recognition.SpeechRecognitionEngine(New CultureInfo(strCulture))
         Catch ex As Exception
-            Exit Sub
+            Throw
         End Try
 
         Dim strChoices As New Choices

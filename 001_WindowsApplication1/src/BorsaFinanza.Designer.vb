@@ -70,7 +70,7 @@ Partial Class BorsaFinanza
 
         ZoomBox1.AutoSize = False
         ZoomBox1.Font = New System.Drawing.Font("Arial", Common.giCharSize, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
-        ZoomBox1.Location = New System.Drawing.Point(0, CInt(WorkingAreaHieght + _Top - (lngLabelHeight + 10)))
+        ZoomBox1.Location = New System.Drawing.Point(0, CInt(WorkingAreaHieght - _Top - (lngLabelHeight + 10)))
         ZoomBox1.Size = New System.Drawing.Size(WorkingAreaWidth, CInt(lngLabelHeight))
         ZoomBox1.BorderStyle = BorderStyle.FixedSingle
         ZoomBox1.TabIndex = 99

@@ -204,13 +204,9 @@ Module SpeechRecognition
         End If
         ' Create an instance of the speech recognition engine for the requested culture.
 
-        Try
-            ' If this throws, for example when no recognizer is installed for the culture, the
-            ' engine stays Nothing and the error goes on to LoadSpeechRecognitionEngine.
-            SpeechRecognitionEngine = New Microsoft.Speech.Recognition.SpeechRecognitionEngine(New CultureInfo(strCulture))
-        Catch ex As Exception
-            Throw
-        End Try
+        ' If this throws, for example when no recognizer is installed for the culture, the engine
+        ' stays Nothing and the error goes on to LoadSpeechRecognitionEngine.
+        SpeechRecognitionEngine = New Microsoft.Speech.Recognition.SpeechRecognitionEngine(New CultureInfo(strCulture))
 
         Dim strChoices As New Choices
 

@@ -4,7 +4,7 @@ Imports System.Security.Permissions
 Imports System.IO.Compression
 
 Module update
-    Dim Par As String
+    Dim UpdateFile As String
 
 
     <DllImport("user32.dll", EntryPoint:="FindWindow", SetLastError:=True)> _
@@ -15,11 +15,11 @@ Module update
     Private Sub executeInstaller()
         Try
             ' chiamo installer silente
-            Dim proc1 As New Process()
-            proc1.StartInfo.FileName = Par
-            proc1.StartInfo.Arguments = "/verysilent"
+            Dim installer As New Process()
+            installer.StartInfo.FileName = UpdateFile
+            installer.StartInfo.Arguments = "/verysilent"
 
-            proc1.Start()
+            installer.Start()
 
         Catch ex As Exception
             Console.WriteLine(ex.Message)
@@ -28,8 +28,8 @@ Module update
 
     Private Sub UnZipWinlucy()
         Dim folderExe As String = System.AppDomain.CurrentDomain.BaseDirectory
-        Dim InstallDir As New System.IO.DirectoryInfo(folderExe)
-        Dim ParentDir As String = InstallDir.Parent.FullName
+        Dim UpdaterDir As New System.IO.DirectoryInfo(folderExe)
+        Dim WinLucyDir As String = UpdaterDir.Parent.FullName
 
         Try
 
@@ -38,10 +38,10 @@ Module update
             Console.WriteLine(ex.Message)
         End Try
         Try
-            Dim proc2 As New Process()
-            proc2.StartInfo.FileName = ParentDir + "\Winlucy.exe"
+            Dim winLucyProcess As New Process()
+            winLucyProcess.StartInfo.FileName = WinLucyDir + "\Winlucy.exe"
 
-            proc2.Start()
+            winLucyProcess.Start()
         Catch ex As Exception
             Console.WriteLine("Errore: " + ex.Message)
         End Try
@@ -72,25 +72,25 @@ Module update
     Private Sub UnZip()
 
         Dim folderExe As String = System.AppDomain.CurrentDomain.BaseDirectory
-        Dim destWinLucy As String = folderExe + "WinlucyTemp"
+        Dim ExtractDir As String = folderExe + "WinlucyTemp"
 
 
-        Dim InstallDir As New System.IO.DirectoryInfo(folderExe)
-        Dim ParentDir As String = InstallDir.Parent.Parent.FullName
+        Dim UpdaterDir As New System.IO.DirectoryInfo(folderExe)
+        Dim WinLucyDir As String = UpdaterDir.Parent.Parent.FullName
 
         Try
 
-            If (Directory.Exists(destWinLucy)) Then
+            If (Directory.Exists(ExtractDir)) Then
 
                 ' ZipFile.ExtractToDirectory throws if a file it would write already exists, so
                 ' leftovers from an earlier run are removed first.
-                Directory.Delete(destWinLucy, True)
+                Directory.Delete(ExtractDir, True)
 
             End If
-            ZipFile.ExtractToDirectory(Par, destWinLucy)
+            ZipFile.ExtractToDirectory(UpdateFile, ExtractDir)
             ' Files in the destination that are not in the archive are left in place; matching
             ' names are overwritten.
-            cloneDirectory(destWinLucy, ParentDir)
+            cloneDirectory(ExtractDir, WinLucyDir)
 
         Catch ex As Exception
             Console.WriteLine("Errore: " + ex.Message)
@@ -100,10 +100,10 @@ Module update
         ' failed.
         Try
 
-            Dim proc2 As New Process()
-            proc2.StartInfo.FileName = Path.Combine(ParentDir, "WinLucy.exe")
+            Dim winLucyProcess As New Process()
+            winLucyProcess.StartInfo.FileName = Path.Combine(WinLucyDir, "WinLucy.exe")
 
-            proc2.Start()
+            winLucyProcess.Start()
 
         Catch ex As Exception
 
@@ -113,12 +113,10 @@ Module update
     End Sub
     Private Sub CheckExtension()
 
-        Dim fi As New FileInfo(Par)
-
-        Dim Ext As String = fi.Extension
+        Dim fi As New FileInfo(UpdateFile)
 
         ' Lowercased so ".ZIP" and ".Exe" match; any other extension installs nothing.
-        Select Case Ext.ToLower
+        Select Case fi.Extension.ToLower
 
             Case ".exe"
                 executeInstaller()
@@ -133,19 +131,19 @@ Module update
 
     Public Sub Main(ByVal args() As String)
 
-        ' Any argument count other than one leaves Par empty, so the updater does nothing.
+        ' Any argument count other than one leaves UpdateFile empty, so the updater does nothing.
         If args.Count = 1 Then
-            Par = args(0)
-        Else : Par = ""
+            UpdateFile = args(0)
+        Else : UpdateFile = ""
         End If
 
-        If Not String.IsNullOrEmpty(Par) Then
+        If Not String.IsNullOrEmpty(UpdateFile) Then
 
-            Dim Mins As Integer = 1
+            Dim Poll As Integer = 1
 
             ' Polls once a second, at most 20 times; if a window titled exactly "WinLucy" is still
             ' open after the last poll, nothing is installed.
-            For Mins = 1 To 20 Step 1
+            For Poll = 1 To 20 Step 1
 
                 System.Threading.Thread.Sleep(1000)
 

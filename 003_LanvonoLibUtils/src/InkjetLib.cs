@@ -143,10 +143,10 @@ namespace Lanvono.Lib.Utils
                 // The length counts the data plus CRLF but not itself, is written in host byte
                 // order, little-endian on x86, and wraps above 65535; 300 dot bytes give 302,
                 // written as 0x2E, 0x01.
-                byte[] count = BitConverter.GetBytes((UInt16)data.Count);
+                byte[] length = BitConverter.GetBytes((UInt16)data.Count);
 
                 List<byte> returnData = new List<byte>();
-                returnData.AddRange(count);
+                returnData.AddRange(length);
                 returnData.AddRange(data);
 
                 return returnData.ToArray();

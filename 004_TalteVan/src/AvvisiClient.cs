@@ -8,8 +8,7 @@ namespace TalteVan
         static public string downloadAvvisiAll()
         {
             ShortClient wb = new ShortClient();
-            string data = wb.DownloadString(AVVISI_ALL_URL);
-            return data;
+            return wb.DownloadString(AVVISI_ALL_URL);
         }
 
 

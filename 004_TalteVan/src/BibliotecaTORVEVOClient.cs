@@ -54,14 +54,14 @@ namespace TalteVan
         private static String buildAuthorizationToken()
         {
             var timeString = getTime();
-            var ha = SHA1.Create();
-            byte[] sh = ha.ComputeHash(System.Text.Encoding.ASCII.GetBytes(SYM_SECRET + timeString));
-            var stringbuider = new StringBuilder();
-            for (int i = 0; i < sh.Length; i++)
+            var sha = SHA1.Create();
+            byte[] hashBytes = sha.ComputeHash(System.Text.Encoding.ASCII.GetBytes(SYM_SECRET + timeString));
+            var hash = new StringBuilder();
+            for (int i = 0; i < hashBytes.Length; i++)
             {
-                stringbuider.Append(sh[i].ToString("X2").ToLower());
+                hash.Append(hashBytes[i].ToString("X2").ToLower());
             }
-            var tokenStr = stringbuider.ToString() + "|#|" + timeString;
+            var tokenStr = hash.ToString() + "|#|" + timeString;
             return Convert.ToBase64String(System.Text.Encoding.ASCII.GetBytes(tokenStr));
         }
 
@@ -103,9 +103,7 @@ namespace TalteVan
             }
 
            
-            object Book = JArray.Parse(response.Content).ToObject<List<Book>>();
-
-            return (Book as List<Book>);
+            return JArray.Parse(response.Content).ToObject<List<Book>>();
         }
 
         public static List<KeyValuePair<string, string>> getGenres()

@@ -22,8 +22,8 @@ namespace TalteVan
         public static string getInfoString(IntPtr hwnd)
         {
             bool take = false;
-            string toSearch1 = "Il Tuo ID";
-            string toSearch2 = "Password";
+            string idLabel = "Il Tuo ID";
+            string passwordLabel = "Password";
 
             AutomationElement rootElement = AutomationElement.FromHandle(hwnd);
 
@@ -38,14 +38,14 @@ namespace TalteVan
 
                 if (take)
                 {
-                    returnString += (objAutomationElement.Current.Name.Replace(" ", "").Aggregate(string.Empty, (string c, char i) => c + i.ToString() + " ")) + "\n"; ;
+                    returnString += (objAutomationElement.Current.Name.Replace(" ", "").Aggregate(string.Empty, (string spaced, char ch) => spaced + ch.ToString() + " ")) + "\n"; ;
                     
                     take = false;
 
                 }
 
-                if (objAutomationElement.Current.Name.Equals(toSearch2)) { take = true; returnString += objAutomationElement.Current.Name + ": "; continue; }
-                if (objAutomationElement.Current.Name.Equals(toSearch1)) { take = true; returnString += objAutomationElement.Current.Name + ": "; }
+                if (objAutomationElement.Current.Name.Equals(passwordLabel)) { take = true; returnString += objAutomationElement.Current.Name + ": "; continue; }
+                if (objAutomationElement.Current.Name.Equals(idLabel)) { take = true; returnString += objAutomationElement.Current.Name + ": "; }
 
             }
             return returnString;
@@ -57,7 +57,7 @@ namespace TalteVan
             Process.GetProcessesByName("teamviewer").ToList().ForEach(x => x.Kill()); ;
         }
 
-        public static IntPtr startTeamViewer(IntPtr winHanle)
+        public static IntPtr startTeamViewer(IntPtr winHandle)
         {
          
             Process.GetProcessesByName("teamviewer").ToList().ForEach(x => x.Kill()); ;
@@ -89,7 +89,7 @@ namespace TalteVan
                 // by name: Mono reads a listed process's name only when asked, and throws for one that has ended meanwhile
                 if (Process.GetProcessesByName("teamviewer").Where(x => x.Id == pid).ToList().Count > 0)
                 {
-                    SetForegroundWindow(winHanle);
+                    SetForegroundWindow(winHandle);
                     i = 0;
                 }
 

@@ -84,8 +84,8 @@ namespace TalteVan.Newspapers.GEDIClient
 
             if (allEntries.Count() == 1)
             {
-                var newPaper = allEntries[0].Descendants().Where(e => e.Name.LocalName == "link").Where(e => e.Attributes().Any(a => a.Name == "rel" && a.Value == "alternate")).First().Attribute("href").Value;
-                var fileToOpen = File.OpenRead(Path.Combine(basepath, newPaper));
+                var linkedFeed = allEntries[0].Descendants().Where(e => e.Name.LocalName == "link").Where(e => e.Attributes().Any(a => a.Name == "rel" && a.Value == "alternate")).First().Attribute("href").Value;
+                var fileToOpen = File.OpenRead(Path.Combine(basepath, linkedFeed));
                 var doc2 = XDocument.Load(fileToOpen);
                 fileToOpen.Close();
                 return processEP(doc2, basepath);
@@ -191,13 +191,13 @@ namespace TalteVan.Newspapers.GEDIClient
             content = Regex.Replace(content, "\n[\n]+", "\n", RegexOptions.Singleline);
             content = Regex.Replace(content, "^\n", "");
 
-            var spl = content.Split(new[] { '\n' }, 2);
+            var parts = content.Split(new[] { '\n' }, 2);
 
             // If the second part starts with the first line, that first line is dropped, as it
             // repeats what follows.
-            if (spl.Length > 1 && spl[1].StartsWith(spl[0]))
+            if (parts.Length > 1 && parts[1].StartsWith(parts[0]))
             {
-                content = spl[1];
+                content = parts[1];
             }
 
             // Decoded twice so double-escaped entities, such as "&amp;amp;", become plain

@@ -53,8 +53,7 @@ namespace TalteVan.Newspapers.GEDIClient
                 hash.Append(hashBytes[i].ToString("X2").ToLower());
             }
             var hashString = hash.ToString() + "|#|" + time;
-            var base64 = System.Convert.ToBase64String(System.Text.Encoding.ASCII.GetBytes(hashString));
-            return base64;
+            return System.Convert.ToBase64String(System.Text.Encoding.ASCII.GetBytes(hashString));
         }
         /// <summary>
         /// Expects a JSON object with a "values" string array; a body without it makes the dynamic
@@ -168,9 +167,7 @@ namespace TalteVan.Newspapers.GEDIClient
 
             // A second request with the same token; the bytes written come from this call, not
             // from the checked response.
-            byte[] r = client.DownloadData(request);
-
-            System.IO.File.WriteAllBytes(filename, r);
+            System.IO.File.WriteAllBytes(filename, client.DownloadData(request));
 
 
         }

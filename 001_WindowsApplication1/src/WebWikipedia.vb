@@ -52,79 +52,79 @@ Public Class WebWikipedia
 
     Public Sub OnCRMoveCursorRtbReadOnly(ByVal numCR As Integer)
         Dim yStart As Integer
-        Dim gsTestoRiga As String
-        Dim giPosizioneCursore As Integer
-        Dim giPosizioneCursorePrimoCarattere As Integer
+        Dim sTestoRiga As String
+        Dim iPosizioneCursore As Integer
+        Dim iColonnaCursore As Integer
         Dim yEndFormatLine As Integer
-        Dim giPosizioneCursoreUltimoCarattereFormatLine As Integer
+        Dim iUltimoCarattereRiga As Integer
 
         'Recupero informazioni al cursore dello schermo
         yStart = WebText.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = WebText.GetLineFromCharIndex(yStart)
         ' numCR is 1-based: numCR 1 is the first character of the caret line. Example: line
         ' starting at 200, numCR 5 gives 204.
-        giPosizioneCursore = yStart + numCR - 1 'offset
+        iPosizioneCursore = yStart + numCR - 1 'offset
 
         'recupero la riga dove è posizionato il cursore
-        gsTestoRiga = ""
-        giPosizioneCursorePrimoCarattere = 0
-        getCurrentTesto1RowAtScreen(WebText, yStart, iCurrentVideoLine, gsTestoRiga, giPosizioneCursorePrimoCarattere,
+        sTestoRiga = ""
+        iColonnaCursore = 0
+        getCurrentTesto1RowAtScreen(WebText, yStart, iCurrentVideoLine, sTestoRiga, iColonnaCursore,
                                     -1, -1)
 
         'Posizione del cursore dell'ultimo carattere della riga
-        yEndFormatLine = yStart + gsTestoRiga.Length - 1
-        giPosizioneCursoreUltimoCarattereFormatLine = yEndFormatLine
+        yEndFormatLine = yStart + sTestoRiga.Length - 1
+        iUltimoCarattereRiga = yEndFormatLine
 
         'verifico che il cursore della riga passata sia nella riga dove è posizionato il cursore,
         'altrimenti sposto la riga
-        If giPosizioneCursore >= yStart And giPosizioneCursore <= giPosizioneCursoreUltimoCarattereFormatLine Then
+        If iPosizioneCursore >= yStart And iPosizioneCursore <= iUltimoCarattereRiga Then
             WebText.SelectionStart = yStart + numCR - 1  'sposto il cursore a inizio riga
             WebText.DeselectAll()
-            BrailleOutString(gsTestoRiga, Len(gsTestoRiga), True, numCR - 1, -1, -1)
+            BrailleOutString(sTestoRiga, Len(sTestoRiga), True, numCR - 1, -1, -1)
             SayCar(WebText.Text.Substring(WebText.SelectionStart))
         End If
     End Sub
 
     Public Sub OnCRDoubleClickRtbReadOnly(ByVal numCR As Integer)
         Dim yStart As Integer
-        Dim gsTestoRiga As String
-        Dim giPosizioneCursore As Integer
-        Dim giPosizioneCursorePrimoCarattere As Integer
+        Dim sTestoRiga As String
+        Dim iPosizioneCursore As Integer
+        Dim iColonnaCursore As Integer
         Dim yEndFormatLine As Integer
-        Dim giPosizioneCursoreUltimoCarattereFormatLine As Integer
-        Dim giInizioSelezione As Integer
-        Dim giFineSelezione As Integer
+        Dim iUltimoCarattereRiga As Integer
+        Dim iInizioSelezione As Integer
+        Dim iFineSelezione As Integer
 
         'Recupero informazioni al cursore dello schermo
         yStart = WebText.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = WebText.GetLineFromCharIndex(yStart)
-        giPosizioneCursore = yStart + numCR - 1 'offset
+        iPosizioneCursore = yStart + numCR - 1 'offset
 
         'recupero la riga dove è posizionato il cursore
-        gsTestoRiga = ""
-        giPosizioneCursorePrimoCarattere = 0
-        getCurrentTesto1RowAtScreen(WebText, yStart, iCurrentVideoLine, gsTestoRiga, giPosizioneCursorePrimoCarattere,
+        sTestoRiga = ""
+        iColonnaCursore = 0
+        getCurrentTesto1RowAtScreen(WebText, yStart, iCurrentVideoLine, sTestoRiga, iColonnaCursore,
                                     -1, -1)
 
         'Posizione del cursore dell'ultimo carattere della riga
-        yEndFormatLine = yStart + gsTestoRiga.Length - 1
-        giPosizioneCursoreUltimoCarattereFormatLine = yEndFormatLine
+        yEndFormatLine = yStart + sTestoRiga.Length - 1
+        iUltimoCarattereRiga = yEndFormatLine
 
         'verifico che il cursore della riga passata sia nella riga dove è posizionato il cursore,
         'altrimenti sposto la riga
-        If giPosizioneCursore >= yStart And giPosizioneCursore <= giPosizioneCursoreUltimoCarattereFormatLine Then
+        If iPosizioneCursore >= yStart And iPosizioneCursore <= iUltimoCarattereRiga Then
             WebText.SelectionStart = yStart + numCR - 1  'sposto il cursore a inizio riga
-            Dim gsParolaCorrente As String = ""
-            GetParolaAlCursoreFromRTB(WebText, gsParolaCorrente, giInizioSelezione, giFineSelezione)
+            Dim sParolaCorrente As String = ""
+            GetParolaAlCursoreFromRTB(WebText, sParolaCorrente, iInizioSelezione, iFineSelezione)
             ' The word range is inclusive at both ends. Example: 10 to 14 selects 5 characters. An
             ' end before the start means no word, so nothing changes.
-            If giFineSelezione >= giInizioSelezione Then
+            If iFineSelezione >= iInizioSelezione Then
                 WebText.DeselectAll()
-                WebText.Select(giInizioSelezione, giFineSelezione - giInizioSelezione + 1)
+                WebText.Select(iInizioSelezione, iFineSelezione - iInizioSelezione + 1)
                 ' Selection bounds are passed as offsets from the line start, as the braille line
                 ' expects.
-                BrailleOutString(gsTestoRiga, Len(gsTestoRiga), True, giFineSelezione - yStart,
-                                giInizioSelezione - yStart, giFineSelezione - yStart)
+                BrailleOutString(sTestoRiga, Len(sTestoRiga), True, iFineSelezione - yStart,
+                                iInizioSelezione - yStart, iFineSelezione - yStart)
 
                 sSelectedText = WebText.SelectedText.ToString
                 ' Speech happens only when the selected text changes, so repeated double clicks on
@@ -260,21 +260,21 @@ Public Class WebWikipedia
         xStart = WebText.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = WebText.GetLineFromCharIndex(xStart)
 
-        Dim gsTestoRiga As String = ""
-        Dim giPosizioneCursorePrimoCarattere As Integer = 0
-        Dim giPosizioneCursoreUltimoCarattere As Integer = -1
-        Dim giPosInizioSelezione As Integer = -1
+        Dim sTestoRiga As String = ""
+        Dim iColonnaCursore As Integer = 0
+        Dim iInizioSelezione As Integer = -1
+        Dim iFineSelezione As Integer = -1
 
-        getCurrentTesto1RowAtScreen(WebText, xStart, iCurrentVideoLine, gsTestoRiga,
-                                        giPosizioneCursorePrimoCarattere,
-                                        giPosizioneCursoreUltimoCarattere, giPosInizioSelezione)
+        getCurrentTesto1RowAtScreen(WebText, xStart, iCurrentVideoLine, sTestoRiga,
+                                        iColonnaCursore,
+                                        iInizioSelezione, iFineSelezione)
 
         ' Cursor and selection indexes are absolute in the text; subtracting the line start turns
         ' them into offsets within the line. Example: line at 120, index 125 gives 5.
-        BrailleOutString(gsTestoRiga, Len(gsTestoRiga), True,
-                         giPosizioneCursorePrimoCarattere,
-                         giPosizioneCursoreUltimoCarattere - xStart, giPosInizioSelezione - xStart)
-        SayString(gsTestoRiga, 1)
+        BrailleOutString(sTestoRiga, Len(sTestoRiga), True,
+                         iColonnaCursore,
+                         iInizioSelezione - xStart, iFineSelezione - xStart)
+        SayString(sTestoRiga, 1)
     End Sub
 
     Public Function ExtractBodyFromWikipediaPage(ByVal page As String) As String
@@ -813,28 +813,28 @@ Public Class WebWikipedia
 
     Private Sub TextEditor_KeyUp(sender As Object, e As KeyEventArgs) Handles WebText.KeyUp
         Dim yStart As Integer
-        Dim gsTestoRiga As String
-        Dim giPosizioneCursorePrimoCarattere As Integer
-        Dim giPosizioneCursoreUltimoCarattere As Integer
-        Dim giPosInizioSelezione As Integer
+        Dim sTestoRiga As String
+        Dim iColonnaCursore As Integer
+        Dim iInizioSelezione As Integer
+        Dim iFineSelezione As Integer
         Dim bLeggiRiga As Boolean = False
 
         'Recupero informazioni al cursore dello schermo
         yStart = WebText.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = WebText.GetLineFromCharIndex(yStart)
-        giPosizioneCursoreUltimoCarattere = -1
-        giPosInizioSelezione = -1
+        iInizioSelezione = -1
+        iFineSelezione = -1
 
         'recupero la riga dove è posizionato il cursore
-        gsTestoRiga = ""
-        giPosizioneCursorePrimoCarattere = 0
-        getCurrentTesto1RowAtScreen(WebText, yStart, iCurrentVideoLine, gsTestoRiga,
-                                        giPosizioneCursorePrimoCarattere,
-                                        giPosizioneCursoreUltimoCarattere, giPosInizioSelezione)
+        sTestoRiga = ""
+        iColonnaCursore = 0
+        getCurrentTesto1RowAtScreen(WebText, yStart, iCurrentVideoLine, sTestoRiga,
+                                        iColonnaCursore,
+                                        iInizioSelezione, iFineSelezione)
 
-        BrailleOutString(gsTestoRiga, Len(gsTestoRiga), True,
-                         giPosizioneCursorePrimoCarattere,
-                         giPosizioneCursoreUltimoCarattere - yStart, giPosInizioSelezione - yStart)
+        BrailleOutString(sTestoRiga, Len(sTestoRiga), True,
+                         iColonnaCursore,
+                         iInizioSelezione - yStart, iFineSelezione - yStart)
 
 
         ' A change of selection is announced first; the per-key feedback below runs only when the
@@ -917,7 +917,7 @@ Public Class WebWikipedia
 
 
                 Case Keys.Left, Keys.Right
-                    Dim gsParolaCorrente As String
+                    Dim sParolaCorrente As String
 
                     ' Ctrl+arrow speaks the word at the caret and falls back to reading the line
                     ' when there is none. A plain arrow speaks the character at the caret, or
@@ -926,8 +926,8 @@ Public Class WebWikipedia
                         If (Control.ModifierKeys And Keys.Shift) Then
                             bLeggiRiga = True
                         Else
-                            gsParolaCorrente = GetParolaCorrente(WebText)
-                            Dim txt As String = gsParolaCorrente
+                            sParolaCorrente = GetParolaCorrente(WebText)
+                            Dim txt As String = sParolaCorrente
                             Select Case txt
                                 Case ""
 
@@ -979,10 +979,10 @@ Public Class WebWikipedia
                     iCurrentVideoLineOld = iCurrentVideoLine
                     ' Empty, CR-only, LF-only and blank rows are announced with the empty-line
                     ' message instead of being spoken as text.
-                    If gsTestoRiga = "" Or gsTestoRiga = vbCr Or Trim(gsTestoRiga) = "" Or gsTestoRiga = vbLf Then
+                    If sTestoRiga = "" Or sTestoRiga = vbCr Or Trim(sTestoRiga) = "" Or sTestoRiga = vbLf Then
                         SayString(gsMsg_RigaVuota, 1)
                     Else
-                        SayString(gsTestoRiga, 1)
+                        SayString(sTestoRiga, 1)
                     End If
                 Else
                     'NOP
@@ -1033,10 +1033,10 @@ Public Class WebWikipedia
     End Sub
 
     Public Sub UpdatePositionDuringAutoRead(ByVal iPos As Long, ByVal iLenght As Long)
-        Dim gsTestoRiga As String
-        Dim giPosizioneCursorePrimoCarattere As Integer
-        Dim giPosizioneCursoreUltimoCarattere As Integer
-        Dim giPosInizioSelezione As Integer
+        Dim sTestoRiga As String
+        Dim iColonnaCursore As Integer
+        Dim iInizioSelezione As Integer
+        Dim iFineSelezione As Integer
         Dim yStartFormatLine As Integer
 
         If autoReadMode Then
@@ -1075,18 +1075,18 @@ Public Class WebWikipedia
                     If useBraille Then
                         yStartFormatLine = WebText.GetFirstCharIndexOfCurrentLine()
                         'recupero la riga dove è posizionato il cursore
-                        gsTestoRiga = ""
-                        giPosizioneCursorePrimoCarattere = 0
-                        giPosizioneCursoreUltimoCarattere = -1
-                        giPosInizioSelezione = -1
-                        getCurrentTesto1RowAtScreen(WebText, yStartFormatLine, iCurrentVideoLine, gsTestoRiga,
-                                               giPosizioneCursorePrimoCarattere, giPosizioneCursoreUltimoCarattere, giPosInizioSelezione)
+                        sTestoRiga = ""
+                        iColonnaCursore = 0
+                        iInizioSelezione = -1
+                        iFineSelezione = -1
+                        getCurrentTesto1RowAtScreen(WebText, yStartFormatLine, iCurrentVideoLine, sTestoRiga,
+                                               iColonnaCursore, iInizioSelezione, iFineSelezione)
 
                         'Invio risultato sul display braille
                         Application.DoEvents()
 
-                        BrailleOutString(gsTestoRiga, Len(gsTestoRiga), True,
-                             giPosizioneCursorePrimoCarattere, giPosizioneCursoreUltimoCarattere - yStartFormatLine, giPosInizioSelezione - yStartFormatLine)
+                        BrailleOutString(sTestoRiga, Len(sTestoRiga), True,
+                             iColonnaCursore, iInizioSelezione - yStartFormatLine, iFineSelezione - yStartFormatLine)
 
                     End If
 

@@ -3,8 +3,7 @@ Imports System.IO
 Module Speech
 
    ''' <summary>
-   ''' Speed limits for the synthesis. The rate methods and SelectSpeechRate write -8 and 8 as
-   ''' literals, so changing these constants alone does not move the range they enforce.
+   ''' Speed limits for the synthesis, enforced by the rate methods and SelectSpeechRate.
    ''' </summary>
    Public Const MIN_VEL_SINTESI As Integer = -8
    Public Const MAX_VEL_SINTESI As Integer = 8
@@ -21,7 +20,7 @@ Module Speech
     Private WaveError As Boolean = False
     Private creazioneWaveCompletata As Boolean = False
 
-    Private Sub sintesiWave_Word(ByVal StreamNumber As Long, ByVal StreamPosition As Object) Handles sintesiWave.EndStream
+    Private Sub sintesiWave_EndStream(ByVal StreamNumber As Long, ByVal StreamPosition As Object) Handles sintesiWave.EndStream
         Dim lunghezza As Integer = lenTesto
     End Sub
 
@@ -46,7 +45,7 @@ Module Speech
 
 
             Dim vc As ISpeechObjectTokens = sintesi.GetVoices()
-            Dim nomeTrovato As Integer = -1
+            Dim iVoceTrovata As Integer = -1
 
             ' With no voices installed at all, there is nothing to select.
             If vc.Count > 0 Then
@@ -59,37 +58,37 @@ Module Speech
                      Case "IT"
                         If Enumerable.Contains(gsLanguagesIT, nomeLin) Then
                            If name = nome Then
-                              nomeTrovato = i
+                              iVoceTrovata = i
                            End If
                         End If
                      Case "EN"
                         If Enumerable.Contains(gsLanguagesEN, nomeLin) Then
                            If name = nome Then
-                              nomeTrovato = i
+                              iVoceTrovata = i
                            End If
                         End If
                      Case "HR"
                         If Enumerable.Contains(gsLanguagesHR, nomeLin) Then
                            If name = nome Then
-                              nomeTrovato = i
+                              iVoceTrovata = i
                            End If
                         End If
                      Case "ES"
                         If Enumerable.Contains(gsLanguagesES, nomeLin) Then
                            If name = nome Then
-                              nomeTrovato = i
+                              iVoceTrovata = i
                            End If
                         End If
                      Case "FR"
                         If Enumerable.Contains(gsLanguagesFR, nomeLin) Then
                            If name = nome Then
-                              nomeTrovato = i
+                              iVoceTrovata = i
                            End If
                         End If
                      Case "AL"
                         If Enumerable.Contains(gsLanguagesAL, nomeLin) Then
                            If name = nome Then
-                              nomeTrovato = i
+                              iVoceTrovata = i
                            End If
                         End If
 
@@ -103,12 +102,12 @@ Module Speech
             End If
 
 
-            If nomeTrovato <> -1 Then
+            If iVoceTrovata <> -1 Then
                useSpeech = True
                ' GetVoices is called again and the same index is used, which assumes the list
                ' order has not changed since the loop.
-               sintesi.Voice = sintesi.GetVoices().Item(nomeTrovato)
-               nomeSintesi = sintesi.GetVoices().Item(nomeTrovato).GetDescription.ToString
+               sintesi.Voice = sintesi.GetVoices().Item(iVoceTrovata)
+               nomeSintesi = sintesi.GetVoices().Item(iVoceTrovata).GetDescription.ToString
                echoCarattere = bEchoChar
                echoParola = bEchoWord
                volumeSintesi = vol
@@ -315,7 +314,7 @@ Module Speech
             If useSpeech Then
                If sintesi IsNot Nothing Then
                   ' The rate is raised by one step, up to the maximum of 8.
-                  If sintesi.Rate < 8 Then
+                  If sintesi.Rate < MAX_VEL_SINTESI Then
                      sintesi.Rate += 1
                      velocitaSintesi = sintesi.Rate
                   End If
@@ -333,7 +332,7 @@ Module Speech
             If useSpeech Then
                If sintesi IsNot Nothing Then
                   ' The rate is lowered by one step, down to the minimum of -8.
-                  If sintesi.Rate > -8 Then
+                  If sintesi.Rate > MIN_VEL_SINTESI Then
                      sintesi.Rate -= 1
                      velocitaSintesi = sintesi.Rate
                   End If
@@ -352,8 +351,8 @@ Module Speech
          If Not USEDOTNETSPEECH Then
             If useSpeech Then
                If sintesi IsNot Nothing Then
-                  sintesi.Rate = -8
-                  velocitaSintesi = -8
+                  sintesi.Rate = MIN_VEL_SINTESI
+                  velocitaSintesi = MIN_VEL_SINTESI
                End If
             End If
          End If
@@ -384,8 +383,8 @@ Module Speech
          If Not USEDOTNETSPEECH Then
             If useSpeech Then
                If sintesi IsNot Nothing Then
-                  sintesi.Rate = 8
-                  velocitaSintesi = 8
+                  sintesi.Rate = MAX_VEL_SINTESI
+                  velocitaSintesi = MAX_VEL_SINTESI
                End If
             End If
          End If
@@ -755,8 +754,8 @@ Module Speech
 
       Dim radio As New WindowsApplication1.Winlucy.Dialogs.WinlucyRichiediStringa(gsMsg_VelocitaDa & "-8" & gsMsg_SpazioASpazio & "8: ", CStr(velocitaSintesi), WindowsApplication1.Winlucy.Dialogs.WinlucyRichiediStringa.InputType.Numeri)
       ' The bounds -8 and 8 match the limits of AlzaVelocitaSintesi and AbbassaVelocitaSintesi.
-      radio.MinValue = -8
-   radio.MaxValue = 8
+      radio.MinValue = MIN_VEL_SINTESI
+   radio.MaxValue = MAX_VEL_SINTESI
       radio.Text = gsMsg_VelocitaDa & "-8" & gsMsg_SpazioASpazio & "8: "
       radio.ShowDialog()
       If radio.DialogResult = Windows.Forms.DialogResult.Cancel Then
@@ -848,9 +847,9 @@ Module Speech
          End Try
 
 
-         Dim nomeTrovato As Integer = -1
-         Dim nomeTrovatoIvona As Integer = -1
-         Dim contattoreSintesiLinguaggio As Integer = 0
+         Dim iVoceTrovata As Integer = -1
+         Dim iVoceTrovataIvona As Integer = -1
+         Dim contatoreSintesiLinguaggio As Integer = 0
          If spToken.Count > 0 Then
             For i As Integer = 0 To spToken.Count - 1
                Dim name As String = spToken.Item(i).GetDescription()
@@ -858,50 +857,50 @@ Module Speech
                Select Case gsLanguageName
                   Case "IT"
                      If Enumerable.Contains(gsLanguagesIT, nomeLin) Then
-                        contattoreSintesiLinguaggio += 1
+                        contatoreSintesiLinguaggio += 1
                         ' The first voice in the right language is the fallback. A voice whose
                         ' description contains "ivona" is preferred over it; for IT the
                         ' description must also contain "giorgio". HR has no such preference.
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And name.ToLower.Contains("ivona") And name.ToLower.Contains("giorgio") Then
-                           nomeTrovatoIvona = i
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And name.ToLower.Contains("ivona") And name.ToLower.Contains("giorgio") Then
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "EN"
                      If Enumerable.Contains(gsLanguagesEN, nomeLin) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And name.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And name.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "HR"
                      If Enumerable.Contains(gsLanguagesHR, nomeLin) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
                      End If
                   Case "ES"
                      If Enumerable.Contains(gsLanguagesES, nomeLin) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And name.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And name.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "FR"
                      If Enumerable.Contains(gsLanguagesFR, nomeLin) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And name.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And name.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "AL"
                      If Enumerable.Contains(gsLanguagesAL, nomeLin) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And name.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And name.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                      End If
                End Select
@@ -914,18 +913,18 @@ Module Speech
          End If
 
 
-         If contattoreSintesiLinguaggio > 0 Then
-            If nomeTrovatoIvona <> -1 Then
+         If contatoreSintesiLinguaggio > 0 Then
+            If iVoceTrovataIvona <> -1 Then
                ' Volume and rate come from the cached values. useSpeech is not changed here, so
                ' the caller decides whether speech is enabled.
-               sintesi.Voice = sintesi.GetVoices().Item(nomeTrovatoIvona)
-               nomeSintesi = sintesi.GetVoices().Item(nomeTrovatoIvona).GetDescription.ToString
+               sintesi.Voice = sintesi.GetVoices().Item(iVoceTrovataIvona)
+               nomeSintesi = sintesi.GetVoices().Item(iVoceTrovataIvona).GetDescription.ToString
                sintesi.Volume = volumeSintesi
                sintesi.Rate = velocitaSintesi
                Return True
-            ElseIf nomeTrovato <> -1 Then
-               sintesi.Voice = sintesi.GetVoices().Item(nomeTrovato)
-               nomeSintesi = sintesi.GetVoices().Item(nomeTrovato).GetDescription.ToString
+            ElseIf iVoceTrovata <> -1 Then
+               sintesi.Voice = sintesi.GetVoices().Item(iVoceTrovata)
+               nomeSintesi = sintesi.GetVoices().Item(iVoceTrovata).GetDescription.ToString
                sintesi.Volume = volumeSintesi
                sintesi.Rate = velocitaSintesi
                Return True
@@ -987,9 +986,9 @@ Module Speech
          End Try
 
 
-         Dim nomeTrovato As Integer = -1
-         Dim nomeTrovatoIvona As Integer = -1
-         Dim contattoreSintesiLinguaggio As Integer = 0
+         Dim iVoceTrovata As Integer = -1
+         Dim iVoceTrovataIvona As Integer = -1
+         Dim contatoreSintesiLinguaggio As Integer = 0
          If spToken.Count > 0 Then
             For i As Integer = 0 To spToken.Count - 1
                Dim sDesc As String = spToken.Item(i).GetDescription()
@@ -1001,80 +1000,80 @@ Module Speech
                Select Case sLanguageDaImpostare.ToUpper
                   Case "IT"
                      If Enumerable.Contains(gsLanguagesIT, sLanguage) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And sDesc.ToLower.Contains("ivona") And sDesc.ToLower.Contains("giorgio") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And sDesc.ToLower.Contains("ivona") And sDesc.ToLower.Contains("giorgio") Then
+                           iVoceTrovataIvona = i
                         End If
                         ' A voice name, when given, is matched as a case-insensitive substring.
                         ' Unlike the "ivona" test it does not check for -1, so it overrides that
                         ' preference, and the last matching voice wins.
                         If sNomeVoce <> "" And sDesc.ToLower.Contains(sNomeVoce.ToLower) Then
-                           nomeTrovatoIvona = i
+                           iVoceTrovataIvona = i
                         End If
 
                      End If
                   Case "EN"
                      If Enumerable.Contains(gsLanguagesEN, sLanguage) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And sDesc.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And sDesc.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                         If sNomeVoce <> "" And sDesc.ToLower.Contains(sNomeVoce.ToLower) Then
-                           nomeTrovatoIvona = i
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "HR"
                      If Enumerable.Contains(gsLanguagesHR, sLanguage) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
                         If sNomeVoce <> "" And sDesc.ToLower.Contains(sNomeVoce.ToLower) Then
-                           nomeTrovatoIvona = i
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "ES"
                      If Enumerable.Contains(gsLanguagesES, sLanguage) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And sDesc.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And sDesc.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                         If sNomeVoce <> "" And sDesc.ToLower.Contains(sNomeVoce.ToLower) Then
-                           nomeTrovatoIvona = i
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "FR"
                      If Enumerable.Contains(gsLanguagesFR, sLanguage) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And sDesc.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And sDesc.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                         If sNomeVoce <> "" And sDesc.ToLower.Contains(sNomeVoce.ToLower) Then
-                           nomeTrovatoIvona = i
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "AL"
                      If Enumerable.Contains(gsLanguagesAL, sLanguage) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And sDesc.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And sDesc.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                         If sNomeVoce <> "" And sDesc.ToLower.Contains(sNomeVoce.ToLower) Then
-                           nomeTrovatoIvona = i
+                           iVoceTrovataIvona = i
                         End If
                      End If
                   Case "DE"
                      If Enumerable.Contains(gsLanguagesDE, sLanguage) Then
-                        contattoreSintesiLinguaggio += 1
-                        If nomeTrovato = -1 Then nomeTrovato = i
-                        If nomeTrovatoIvona = -1 And sDesc.ToLower.Contains("ivona") Then
-                           nomeTrovatoIvona = i
+                        contatoreSintesiLinguaggio += 1
+                        If iVoceTrovata = -1 Then iVoceTrovata = i
+                        If iVoceTrovataIvona = -1 And sDesc.ToLower.Contains("ivona") Then
+                           iVoceTrovataIvona = i
                         End If
                         If sNomeVoce <> "" And sDesc.ToLower.Contains(sNomeVoce.ToLower) Then
-                           nomeTrovatoIvona = i
+                           iVoceTrovataIvona = i
                         End If
                      End If
                End Select
@@ -1087,16 +1086,16 @@ Module Speech
          End If
 
 
-         If contattoreSintesiLinguaggio > 0 Then
-            If nomeTrovatoIvona <> -1 Then
-               sintesi.Voice = sintesi.GetVoices().Item(nomeTrovatoIvona)
-               nomeSintesi = sintesi.GetVoices().Item(nomeTrovatoIvona).GetDescription.ToString
+         If contatoreSintesiLinguaggio > 0 Then
+            If iVoceTrovataIvona <> -1 Then
+               sintesi.Voice = sintesi.GetVoices().Item(iVoceTrovataIvona)
+               nomeSintesi = sintesi.GetVoices().Item(iVoceTrovataIvona).GetDescription.ToString
                sintesi.Volume = volumeSintesi
                sintesi.Rate = velocitaSintesi
                Return True
-            ElseIf nomeTrovato <> -1 Then
-               sintesi.Voice = sintesi.GetVoices().Item(nomeTrovato)
-               nomeSintesi = sintesi.GetVoices().Item(nomeTrovato).GetDescription.ToString
+            ElseIf iVoceTrovata <> -1 Then
+               sintesi.Voice = sintesi.GetVoices().Item(iVoceTrovata)
+               nomeSintesi = sintesi.GetVoices().Item(iVoceTrovata).GetDescription.ToString
                sintesi.Volume = volumeSintesi
                sintesi.Rate = velocitaSintesi
                Return True

@@ -654,7 +654,7 @@ Module StampaInBraille
                 Next
             Next
 
-            Dim bEOF As Byte = 3
+            Dim bEOF As Byte = CODE_ETX
             bw.Write(bEOF)
 
             bw.Close()
@@ -1679,63 +1679,63 @@ Module StampaInBraille
     ''' <param name="nomefile"></param>
     ''' <returns></returns>
     Function LoadBraillePrintSettings(nomefile As String) As Boolean
-        Dim bw As BinaryReader = Nothing
+        Dim br As BinaryReader = Nothing
 
         Try
             ' A missing file returns False and leaves all globals unchanged.
             If File.Exists(nomefile) = False Then Return False
 
             Dim fs As FileStream = New FileStream(nomefile, FileMode.Open, FileAccess.Read)
-            bw = New BinaryReader(fs)
+            br = New BinaryReader(fs)
             ' Each field has its own Try. A shorter file loads the fields it has, and every field
             ' after the end of the stream gets its default: 32, 22, "", 9, 12, True, "".
             Try
-                ginCarPerRigaStampaBraille = bw.ReadInt32
+                ginCarPerRigaStampaBraille = br.ReadInt32
             Catch e As Exception
                 ginCarPerRigaStampaBraille = 32
             End Try
 
             Try
-                ginRighePerPaginaStampaBraille = bw.ReadInt32
+                ginRighePerPaginaStampaBraille = br.ReadInt32
             Catch e As Exception
                 ginRighePerPaginaStampaBraille = 22
             End Try
 
             Try
-                gsNomeStampanteBraille = bw.ReadString
+                gsNomeStampanteBraille = br.ReadString
             Catch e As Exception
                 gsNomeStampanteBraille = ""
             End Try
 
             Try
-                giLarghezzaFoglioStampaBrailleInPollici = bw.ReadSingle
+                giLarghezzaFoglioStampaBrailleInPollici = br.ReadSingle
             Catch e As Exception
                 giLarghezzaFoglioStampaBrailleInPollici = 9
             End Try
 
             Try
-                giLunghezzaFoglioStampaBrailleInPollici = bw.ReadSingle
+                giLunghezzaFoglioStampaBrailleInPollici = br.ReadSingle
             Catch e As Exception
                 giLunghezzaFoglioStampaBrailleInPollici = 12
             End Try
 
             Try
-                gbPageNumber = bw.ReadBoolean
+                gbPageNumber = br.ReadBoolean
             Catch e As Exception
                 gbPageNumber = True
             End Try
 
             Try
-                gsTipoStampanteBraille = bw.ReadString
+                gsTipoStampanteBraille = br.ReadString
             Catch e As Exception
                 gsTipoStampanteBraille = ""
             End Try
 
-            bw.Close()
+            br.Close()
             Return True
         Catch e As Exception
-            If bw IsNot Nothing Then
-                bw.Close()
+            If br IsNot Nothing Then
+                br.Close()
             End If
             Return False
         End Try

@@ -148,13 +148,13 @@ Public Class WinlucyVoiceAssistant
 
 
     Private Sub sre_SpeechRecognized(sender As Object, e As Microsoft.Speech.Recognition.SpeechRecognizedEventArgs)
-        Dim IsCaseSensitive As Boolean = True
+        Dim IgnoreCase As Boolean = True
 
         If _dictionary.ContainsKey(_strCulture) Then
             Dim _words() As String = _dictionary(_strCulture)
 
             For i As Integer = 0 To _words.GetUpperBound(0)
-                If String.Compare(_words(i), e.Result.Text, IsCaseSensitive) = 0 Then
+                If String.Compare(_words(i), e.Result.Text, IgnoreCase) = 0 Then
                 End If
             Next
         End If

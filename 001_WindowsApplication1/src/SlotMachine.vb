@@ -161,8 +161,8 @@ Public Class SlotMachine
     'restituisce valore random
     Private Function GetRandom(ByVal Min As Integer, ByVal Max As Integer) As Integer
         Randomize()
-        ' Next excludes its upper bound, so Max + 1 makes Max itself possible. GetRandom(0, 6)
-        ' covers all 7 indices of Simboli.
+        ' Next excludes its upper bound, so Max + 1 makes Max itself possible.
+        ' GetRandom(0, NUMERO_SIMBOLI - 1) covers all the indices of Simboli.
         Return Me.Generator.Next(Min, Max + 1)
     End Function
 
@@ -175,20 +175,20 @@ Public Class SlotMachine
 
         If bSimbolo1 Then
             Do
-                iLastNum = Me.GetRandom(0, 6)
+                iLastNum = Me.GetRandom(0, NUMERO_SIMBOLI - 1)
             Loop Until iLastNum <> Me.iSimbolo1
             Me.iSimbolo1 = iLastNum
         End If
         If bSimbolo2 Then
             Do
-                iLastNum = Me.GetRandom(0, 6)
+                iLastNum = Me.GetRandom(0, NUMERO_SIMBOLI - 1)
             Loop Until iLastNum <> Me.iSimbolo2
             Me.iSimbolo2 = iLastNum
         End If
 
         If bSimbolo3 Then
             Do
-                iLastNum = Me.GetRandom(0, 6)
+                iLastNum = Me.GetRandom(0, NUMERO_SIMBOLI - 1)
             Loop Until iLastNum <> Me.iSimbolo3
             Me.iSimbolo3 = iLastNum
         End If

@@ -63,8 +63,7 @@ Public Class VisualizzaVideo
     End Sub
 
     Private Sub AxWindowsMediaPlayer1_PlayStateChange(sender As Object, e As AxWMPLib._WMPOCXEvents_PlayStateChangeEvent) Handles AxWindowsMediaPlayer1.PlayStateChange
-        ' 8 is the Windows Media Player "media ended" state.
-        If e.newState = 8 Then
+        If e.newState = WMPLib.WMPPlayState.wmppsMediaEnded Then
             Try
                 AxWindowsMediaPlayer1.close()
                 AxWindowsMediaPlayer1.Dispose()

@@ -230,7 +230,7 @@ Public Class WebBrowserFree
                 System.Windows.Forms.Application.DoEvents()
                 ' elapsedSeconds goes up once per 1000 ms tick, so the wait gives up after the
                 ' 60th tick, about one minute after the navigation began.
-                If elapsedSeconds > 59 Then
+                If elapsedSeconds > TIMEOUT_WEBLOAD Then
                     WebBrowser1.Stop()
                     wbLoadingTimer.Stop()
                     wbLoadingTimer.Enabled = False
@@ -338,7 +338,7 @@ Public Class WebBrowserFree
             caricamentoCompletato = False
             While Not WebBrowser1.ReadyState = WebBrowserReadyState.Complete Or WebBrowser1.IsBusy
                 System.Windows.Forms.Application.DoEvents()
-                If elapsedSeconds > 59 Then
+                If elapsedSeconds > TIMEOUT_WEBLOAD Then
                     WebBrowser1.Stop()
                     wbLoadingTimer.Stop()
                     wbLoadingTimer.Enabled = False

@@ -38,7 +38,7 @@ Public Class SelezionaStringaInLista
 #End Region
 
 #Region "Public Methods"
-    'UC4: Aggiunta versione con icona
+    'Aggiunta versione con icona
     Public Sub ActiveLogoLega()
         ' Call this before the form is shown, because the image is only loaded in Shown.
         bShowImmagineBackgroundPresentazioneLega = True
@@ -167,7 +167,7 @@ Public Class SelezionaStringaInLista
 
             If bFullScreen Then statoForm.Maximize(Me)
 
-            'UC4: Aggiunta versione con icona
+            'Aggiunta versione con icona
             If bShowImmagineBackgroundPresentazioneLega Then
                 Dim bitmap As Bitmap
                 Try

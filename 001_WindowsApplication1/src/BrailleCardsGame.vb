@@ -146,15 +146,15 @@ Public Class BrailleCardsGame
             ' the item order set in the designer.
             If indice = NUMLIVELLI_TESSERE Then
                 'records
-                Dim SUSSLCL As New SelezionaStringaInLista
-                SUSSLCL.sLabel = gsMsg_RecordsSpazio
+                Dim dlg As New SelezionaStringaInLista
+                dlg.sLabel = gsMsg_RecordsSpazio
                 For i = 0 To NUMLIVELLI_TESSERE - 1
                     If records(i) <> 0 Then
-                        ReDim Preserve SUSSLCL.stringhe(i)
-                        SUSSLCL.stringhe(i) = gsMsg_LivelloSpazio & i + 1 & gsMsg_SpazioRecord & records(i) & gsMsg_Secondi
+                        ReDim Preserve dlg.stringhe(i)
+                        dlg.stringhe(i) = gsMsg_LivelloSpazio & i + 1 & gsMsg_SpazioRecord & records(i) & gsMsg_Secondi
                     End If
                 Next i
-                SUSSLCL.ShowDialog()
+                dlg.ShowDialog()
             ElseIf indice = NUMLIVELLI_TESSERE + 1 Then
                 'esci
                 Me.Close()
@@ -266,13 +266,13 @@ Public Class BrailleCardsGame
         'n e' il numero dell'elemento selezionato (1..)
         playing = True
 
-        Dim MSSSMOCS As New Messaggio
+        Dim msg As New Messaggio
 
         'suggerimento
-        MSSSMOCS.sLabel = gsMsg_SuggTessereBraille
-        MSSSMOCS.ShowDialog()
+        msg.sLabel = gsMsg_SuggTessereBraille
+        msg.ShowDialog()
         ' Escape on the hint leaves before any level state is reset or the timer started.
-        If MSSSMOCS.escape = True Then
+        If msg.escape = True Then
             playing = False
             Return
         End If
@@ -371,8 +371,8 @@ Public Class BrailleCardsGame
                                 'controlla se record migliorato
                                 If (tempoTMP <= tempiMaxLivelli(nLivelloCorrente - 1)) AndAlso ((tempoTMP < records(nLivelloCorrente - 1)) Or records(nLivelloCorrente - 1) = 0) Then
                                     records(nLivelloCorrente - 1) = tempoTMP
-                                    MSSSMOCS.sLabel = gsMsg_NuovoRecordLivello & nLivelloCorrente & gsMsg_SpazioTempo & tempoTMP & gsMsg_Secondi
-                                    MSSSMOCS.ShowDialog()
+                                    msg.sLabel = gsMsg_NuovoRecordLivello & nLivelloCorrente & gsMsg_SpazioTempo & tempoTMP & gsMsg_Secondi
+                                    msg.ShowDialog()
                                 End If
                                 'termina messaggio 
                                 playing = False
@@ -405,8 +405,8 @@ Public Class BrailleCardsGame
         'tempo scaduto
         If gameOver = True Then
             'fine tempo senza scegliere tutte le tessere
-            MSSSMOCS.sLabel = gsMsg_GameOverTempo & tempiMaxLivelli(nLivelloCorrente - 1) & gsMsg_Secondi
-            MSSSMOCS.ShowDialog()
+            msg.sLabel = gsMsg_GameOverTempo & tempiMaxLivelli(nLivelloCorrente - 1) & gsMsg_Secondi
+            msg.ShowDialog()
             StopTimer()
             playing = False
             Exit Sub

@@ -83,9 +83,9 @@ Partial Public Class Editor
                     Application.DoEvents()
                 Else
                     MessaggioRapido.Visible = False
-                    Dim rsdform4 As New Messaggio
-                    rsdform4.sLabel = sMsg & gsMsg_PuntoSpazioPremiInvio
-                    rsdform4.ShowDialog()
+                    Dim msg As New Messaggio
+                    msg.sLabel = sMsg & gsMsg_PuntoSpazioPremiInvio
+                    msg.ShowDialog()
                 End If
 
                 ' Every exit from this function clears bScanningAndRecognitionInProgress. Any new
@@ -244,16 +244,16 @@ Partial Public Class Editor
                     Application.DoEvents()
                 Else
                     MessaggioRapido.Visible = False
-                    Dim rsdform4 As New Messaggio
-                    rsdform4.sLabel = sMsg & gsMsg_PuntoSpazioPremiInvio
-                    rsdform4.ShowDialog()
+                    Dim msg As New Messaggio
+                    msg.sLabel = sMsg & gsMsg_PuntoSpazioPremiInvio
+                    msg.ShowDialog()
                 End If
                 Return nRes
             Else
 
                 Dim sNomeFileImmagineDestinazione As String = ""
                 Dim sFileNameDialog As New WinlucyRichiediStringa(gsMsg_FileNomeDoc, "")
-                Dim rsdform4 As New Messaggio
+                Dim msg As New Messaggio
 
                 sFileNameDialog.Text = gsMsg_FileSalvaCome
 
@@ -275,12 +275,12 @@ Partial Public Class Editor
                         sNomeFileImmagineDestinazione &= ".jpeg"
 
                         If System.IO.File.Exists(sNomeFileImmagineDestinazione) Then
-                            Dim rsdform5 As New SiNo
-                            rsdform5.sLabel = gsMsg_FileEsistenteSovr
-                            rsdform5.ShowDialog()
+                            Dim sn As New SiNo
+                            sn.sLabel = gsMsg_FileEsistenteSovr
+                            sn.ShowDialog()
                             ' Any answer other than gsMsg_Si asks for a new name and leaves the
                             ' existing file untouched.
-                            If rsdform5.sResult <> gsMsg_Si Then
+                            If sn.sResult <> gsMsg_Si Then
                                 Continue Do
                             End If
 
@@ -297,23 +297,23 @@ Partial Public Class Editor
 
 
                             MessaggioRapido.Visible = False
-                            rsdform4.sLabel = gsMsg_FileSpazio & Path.GetFileName(sNomeFileImmagineDestinazione) & gsMsg_FileSalvato
-                            rsdform4.ShowDialog()
+                            msg.sLabel = gsMsg_FileSpazio & Path.GetFileName(sNomeFileImmagineDestinazione) & gsMsg_FileSalvato
+                            msg.ShowDialog()
                             Return 0
                         Catch exException As Exception
                             img = Nothing
 
                             MessaggioRapido.Visible = False
 
-                            rsdform4.sLabel = gsMsg_ErroreSpazio & exException.Message & gsMsg_PuntoSpazioPremiInvio
+                            msg.sLabel = gsMsg_ErroreSpazio & exException.Message & gsMsg_PuntoSpazioPremiInvio
 
-                            rsdform4.ShowDialog()
+                            msg.ShowDialog()
                             Return 5
                         End Try
                     Else
                         MessaggioRapido.Visible = False
-                        rsdform4.sLabel = gsMsg_FileNomeNonValido
-                        rsdform4.ShowDialog()
+                        msg.sLabel = gsMsg_FileNomeNonValido
+                        msg.ShowDialog()
                     End If
                 Loop
 
@@ -380,16 +380,16 @@ Partial Public Class Editor
                     Application.DoEvents()
                 Else
                     MessaggioRapido.Visible = False
-                    Dim rsdform4 As New Messaggio
-                    rsdform4.sLabel = sMsg & gsMsg_PuntoSpazioPremiInvio
-                    rsdform4.ShowDialog()
+                    Dim msg As New Messaggio
+                    msg.sLabel = sMsg & gsMsg_PuntoSpazioPremiInvio
+                    msg.ShowDialog()
                 End If
                 Return nRes
             Else
 
                 Dim sNomeFileImmagineDestinazione As String = ""
                 Dim sFileNameDialog As New WinlucyRichiediStringa(gsMsg_FileNomeDoc, "")
-                Dim rsdform4 As New Messaggio
+                Dim msg As New Messaggio
 
                 sFileNameDialog.Text = gsMsg_FileSalvaCome
 
@@ -406,10 +406,10 @@ Partial Public Class Editor
                         sNomeFileImmagineDestinazione &= ".jpeg"
 
                         If System.IO.File.Exists(sNomeFileImmagineDestinazione) Then
-                            Dim rsdform5 As New SiNo
-                            rsdform5.sLabel = gsMsg_FileEsistenteSovr
-                            rsdform5.ShowDialog()
-                            If rsdform5.sResult <> gsMsg_Si Then
+                            Dim sn As New SiNo
+                            sn.sLabel = gsMsg_FileEsistenteSovr
+                            sn.ShowDialog()
+                            If sn.sResult <> gsMsg_Si Then
                                 Continue Do
                             End If
 
@@ -437,23 +437,23 @@ Partial Public Class Editor
                             End Using
 
                             MessaggioRapido.Visible = False
-                            rsdform4.sLabel = gsMsg_FileSpazio & Path.GetFileName(sNomeFileImmagineDestinazione) & gsMsg_FileSalvato
-                            rsdform4.ShowDialog()
+                            msg.sLabel = gsMsg_FileSpazio & Path.GetFileName(sNomeFileImmagineDestinazione) & gsMsg_FileSalvato
+                            msg.ShowDialog()
                             Return 0
                         Catch exException As Exception
                             img = Nothing
 
                             MessaggioRapido.Visible = False
 
-                            rsdform4.sLabel = gsMsg_ErroreSpazio & exException.Message & gsMsg_PuntoSpazioPremiInvio
+                            msg.sLabel = gsMsg_ErroreSpazio & exException.Message & gsMsg_PuntoSpazioPremiInvio
 
-                            rsdform4.ShowDialog()
+                            msg.ShowDialog()
                             Return 5
                         End Try
                     Else
                         MessaggioRapido.Visible = False
-                        rsdform4.sLabel = gsMsg_FileNomeNonValido
-                        rsdform4.ShowDialog()
+                        msg.sLabel = gsMsg_FileNomeNonValido
+                        msg.ShowDialog()
                     End If
                 Loop
 
@@ -520,16 +520,16 @@ Partial Public Class Editor
                     Application.DoEvents()
                 Else
                     MessaggioRapido.Visible = False
-                    Dim rsdform4 As New Messaggio
-                    rsdform4.sLabel = sMsg & gsMsg_PuntoSpazioPremiInvio
-                    rsdform4.ShowDialog()
+                    Dim msg As New Messaggio
+                    msg.sLabel = sMsg & gsMsg_PuntoSpazioPremiInvio
+                    msg.ShowDialog()
                 End If
                 Return nRes
             Else
 
                 Dim sNomeFileImmagineDestinazione As String = ""
                 Dim sFileNameDialog As New WinlucyRichiediStringa(gsMsg_FileNomeDoc, "")
-                Dim rsdform4 As New Messaggio
+                Dim msg As New Messaggio
 
                 sFileNameDialog.Text = gsMsg_FileSalvaCome
 
@@ -546,10 +546,10 @@ Partial Public Class Editor
                         sNomeFileImmagineDestinazione &= ".pdf"
 
                         If System.IO.File.Exists(sNomeFileImmagineDestinazione) Then
-                            Dim rsdform5 As New SiNo
-                            rsdform5.sLabel = gsMsg_FileEsistenteSovr
-                            rsdform5.ShowDialog()
-                            If rsdform5.sResult <> gsMsg_Si Then
+                            Dim sn As New SiNo
+                            sn.sLabel = gsMsg_FileEsistenteSovr
+                            sn.ShowDialog()
+                            If sn.sResult <> gsMsg_Si Then
                                 Continue Do
                             End If
                         End If
@@ -563,23 +563,23 @@ Partial Public Class Editor
 
                             MessaggioRapido.Visible = False
 
-                            rsdform4.sLabel = gsMsg_FileSpazio & Path.GetFileName(sNomeFileImmagineDestinazione) & gsMsg_FileSalvato
-                            rsdform4.ShowDialog()
+                            msg.sLabel = gsMsg_FileSpazio & Path.GetFileName(sNomeFileImmagineDestinazione) & gsMsg_FileSalvato
+                            msg.ShowDialog()
                             Return 0
                         Catch exException As Exception
                             img = Nothing
 
                             MessaggioRapido.Visible = False
 
-                            rsdform4.sLabel = gsMsg_ErroreSpazio & exException.Message & gsMsg_PuntoSpazioPremiInvio
+                            msg.sLabel = gsMsg_ErroreSpazio & exException.Message & gsMsg_PuntoSpazioPremiInvio
 
-                            rsdform4.ShowDialog()
+                            msg.ShowDialog()
                             Return 5
                         End Try
                     Else
                         MessaggioRapido.Visible = False
-                        rsdform4.sLabel = gsMsg_FileNomeNonValido
-                        rsdform4.ShowDialog()
+                        msg.sLabel = gsMsg_FileNomeNonValido
+                        msg.ShowDialog()
                     End If
                 Loop
             End If

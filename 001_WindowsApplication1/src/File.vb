@@ -14,10 +14,10 @@ Module File
         ' And binds tighter than Or, so the prompt appears when the box holds text that has never
         ' had a file name, or whenever the document is marked modified, even if the box is empty.
         If (testo1.Text <> "" And nomeFileCompletoPrecedente = "" Or FileModificato = True) Then                          'modifica gestita per controllare anche i nuovi documenti puliti
-            Dim sNFSDF As New SiNo
-            sNFSDF.sLabel = gsMsg_FileNonSalvatoSalvare
-            sNFSDF.ShowDialog()
-            If sNFSDF.sResult = gsMsg_Si Then
+            Dim sn As New SiNo
+            sn.sLabel = gsMsg_FileNonSalvatoSalvare
+            sn.ShowDialog()
+            If sn.sResult = gsMsg_Si Then
                 Dim sNomeFileSalvato As String = ""
                 If nomeFileCompletoPrecedente = "" Then
                     SalvaFileConNomeDaRTBox(testo1, sNomeFileSalvato, segnalibri)
@@ -172,10 +172,10 @@ Module File
         ' prompt. There is no Else, so answering No keeps the old text until the load below
         ' replaces it.
         If (testo1.Text <> "" And nomeFileCompleto = "" Or FileModificato = True) Then                           'modifica gestita per controllare anche i nuovi documenti puliti
-            Dim sNFSDF As New SiNo
-            sNFSDF.sLabel = gsMsg_FileNonSalvatoSalvare
-            sNFSDF.ShowDialog()
-            If sNFSDF.sResult = gsMsg_Si Then
+            Dim sn As New SiNo
+            sn.sLabel = gsMsg_FileNonSalvatoSalvare
+            sn.ShowDialog()
+            If sn.sResult = gsMsg_Si Then
                 If nomeFileCompleto = "" Then
                     SalvaFileConNomeDaRTBox(testo1, nomeFileSalvato, segnalibri)
                 Else
@@ -592,10 +592,10 @@ saltaControlloPDF:
         ' Same prompt rule as NuovoDocumento. After the call the caller always holds no file name
         ' and an unmodified flag.
         If (testo1.Text <> "" And nomeFileCompleto = "" Or FileModificato = True) Then                           'modifica gestita per controllare anche i nuovi documenti puliti
-            Dim sNFSDF As New SiNo
-            sNFSDF.sLabel = gsMsg_FileNonSalvatoSalvare
-            sNFSDF.ShowDialog()
-            If sNFSDF.sResult = gsMsg_Si Then
+            Dim sn As New SiNo
+            sn.sLabel = gsMsg_FileNonSalvatoSalvare
+            sn.ShowDialog()
+            If sn.sResult = gsMsg_Si Then
 
                 Dim sNomeFileTempComodo As String = ""
 

@@ -78,7 +78,7 @@ Module ObveZa
             Dim sSQL As String
 
             Dim textForSearch As String
-            Dim piwi As WinlucyRichiediStringa
+            Dim richiesta As WinlucyRichiediStringa
             Dim nNumero As Integer
             Dim idToSearch() As Integer
             Dim objSelezione As SelezionaStringaInLista = Nothing
@@ -88,12 +88,12 @@ Module ObveZa
             ' result.
             Do While (True)
 
-                piwi = New WinlucyRichiediStringa("Cosa cerchi", "")
+                richiesta = New WinlucyRichiediStringa("Cosa cerchi", "")
 
-                piwi.Text = "Cosa cerchi"
-                piwi.ShowDialog()
+                richiesta.Text = "Cosa cerchi"
+                richiesta.ShowDialog()
 
-                If piwi.DialogResult = DialogResult.Cancel Then
+                If richiesta.DialogResult = DialogResult.Cancel Then
 
                     If (Not OleDbRdr Is Nothing) Then
                         OleDbRdr.Close()
@@ -104,7 +104,7 @@ Module ObveZa
                     Exit Sub
                 End If
 
-                textForSearch = piwi.Value
+                textForSearch = richiesta.Value
 
 
                 ' OLE DB placeholders are positional, so the AddWithValue calls below must stay in

@@ -599,7 +599,7 @@ Public Class ProdottiGarrovel
 
         If indx > -1 Then
 
-            Dim residuo As VisualizzaTesto = New VisualizzaTesto()
+            Dim visualizzaProdotto As VisualizzaTesto = New VisualizzaTesto()
             Dim tProduct As Product = CType(ListaProdotti.Item(indx), Product)
             Dim sMsg As String = ""
 
@@ -618,13 +618,13 @@ Public Class ProdottiGarrovel
 
             Dim myText As String = DecodeHTML(sMsg)
 
-            residuo.sTestoDaVisualizzare = myText
-            residuo.bLetturaAutomatica = Common.gbAutoReadMode
+            visualizzaProdotto.sTestoDaVisualizzare = myText
+            visualizzaProdotto.bLetturaAutomatica = Common.gbAutoReadMode
 
             Application.DoEvents()
-            residuo.ShowDialog()
+            visualizzaProdotto.ShowDialog()
 
-            If residuo.DialogResult = DialogResult.OK And (RemoveEmptyLines(tProduct.Stock) <> "Esaurito.") Then
+            If visualizzaProdotto.DialogResult = DialogResult.OK And (RemoveEmptyLines(tProduct.Stock) <> "Esaurito.") Then
 
                 Dim s As New SiNo
                 s.sLabel = "Vuoi ordinare " + tProduct.Title + " a Garrovel?"
@@ -680,7 +680,7 @@ Public Class ProdottiGarrovel
                 Dim items = xdoc.Descendants("item")
                 For Each item In items
                     Dim title = If(item.Element("title") IsNot Nothing, item.Element("title").Value(), "")
-                    Dim iconElem = item.Elements(ce + "postmeta").FirstOrDefault(Function(e) e.Element(ce + "meta_key").Value() = "tabs_overview")
+                    Dim descrElem = item.Elements(ce + "postmeta").FirstOrDefault(Function(e) e.Element(ce + "meta_key").Value() = "tabs_overview")
                     Dim detailsElem = item.Elements(ce + "postmeta").FirstOrDefault(Function(e) e.Element(ce + "meta_key").Value() = "accordions_details")
                     Dim priceElem = item.Elements(ce + "postmeta").FirstOrDefault(Function(e) e.Element(ce + "meta_key").Value() = "_price")
                     Dim stockElem = item.Elements(ce + "postmeta").FirstOrDefault(Function(e) e.Element(ce + "meta_key").Value() = "_stock_status")
@@ -697,8 +697,8 @@ Public Class ProdottiGarrovel
                         sTitle = title
                     End If
 
-                    If iconElem IsNot Nothing Then
-                        sDescr = iconElem.Element(ce + "meta_value").Value().Trim()
+                    If descrElem IsNot Nothing Then
+                        sDescr = descrElem.Element(ce + "meta_value").Value().Trim()
                         If sDescr = "" Then
                             sDescr = "Non specificato."
                         End If
@@ -1084,7 +1084,7 @@ Public Class ProdottiGarrovel
 
     Private Function SendOrder(ByRef s As SpeditionAddress, ByRef p As DATI_PERSONA_RICHIEDENTE_SERVIZIO, ByVal articolo As String, ByVal prezzo As String) As Boolean
 
-        Dim sub__ As String = "Richiesta ordine da Winlucy"
+        Dim sOggetto As String = "Richiesta ordine da Winlucy"
         Dim entry As String = ""
         Dim m As New Messaggio
 
@@ -1157,7 +1157,7 @@ Public Class ProdottiGarrovel
             With mail
 
                 .To.Add("ordini@rivenditore.example")
-                .Subject = sub__
+                .Subject = sOggetto
                 .Body = entry
 
             End With

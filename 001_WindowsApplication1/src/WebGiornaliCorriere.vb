@@ -426,10 +426,10 @@ Public Class WebGiornaliCorriere
                     Next
                     scegli.ShowDialog()
                     If scegli.escape = True Then Exit While
-                    Dim eee As String = scegli.sResult
+                    Dim sScelta As String = scegli.sResult
                     Dim scegli2 As SelezionaStringaInLista = New SelezionaStringaInLista
 
-                    Select Case eee
+                    Select Case sScelta
                         Case gsMenu_TornaAllaPagina
                             WebText.Focus()
                             Return
@@ -474,15 +474,15 @@ Public Class WebGiornaliCorriere
                             If j > 0 Then
                                 scegliArticolo.ShowDialog()
                                 If scegliArticolo.escape = True Then Exit While
-                                Dim ii As String = scegliArticolo.iResult
+                                Dim indiceArticolo As String = scegliArticolo.iResult
                                 If Not articoli Is Nothing Then
                                     primaPagina = False
                                     dentroArticolo = True
-                                    Dim indirizzoArticolo As String = articoli(ii)
+                                    Dim indirizzoArticolo As String = articoli(indiceArticolo)
                                     indirizzoNavigazione = indirizzoArticolo
                                     tipoDownload = 1
                                     BackgroundWorker1.RunWorkerAsync()
-                                    Me.Text = gsMenu_Corriere & " - " & articoli(ii).ToString
+                                    Me.Text = gsMenu_Corriere & " - " & articoli(indiceArticolo).ToString
                                 End If
                             End If
                             Exit While
@@ -530,8 +530,8 @@ Public Class WebGiornaliCorriere
                             Next
                             scegli2.ShowDialog()
                             If scegli2.escape = True Then Continue While
-                            Dim dzi As String = scegli2.sResult
-                            Select Case dzi
+                            Dim sSceltaSottomenu As String = scegli2.sResult
+                            Select Case sSceltaSottomenu
                                 ' The text is switched to black on white at size 12 while
                                 ' Common.SalvaDoc runs, and the screen colours, font and margin
                                 ' are put back afterwards.
@@ -587,8 +587,8 @@ Public Class WebGiornaliCorriere
                             Next
                             scegli2.ShowDialog()
                             If scegli2.escape = True Then Continue While
-                            Dim dzi As String = scegli2.sResult
-                            Select Case dzi
+                            Dim sSceltaSottomenu As String = scegli2.sResult
+                            Select Case sSceltaSottomenu
                                 ' The start mark is only recorded here. Choosing the end entry
                                 ' selects from this mark to the current caret.
                                 Case gsMenu_InizioSelezione
@@ -621,8 +621,8 @@ Public Class WebGiornaliCorriere
                             Next
                             scegli2.ShowDialog()
                             If scegli2.escape = True Then Continue While
-                            Dim dz As String = scegli2.sResult
-                            Select Case dz
+                            Dim sSceltaSottomenu As String = scegli2.sResult
+                            Select Case sSceltaSottomenu
                                 Case gsMenu_Trova
                                     Common.Trova(WebText, stringaRicerca)
                                     Return
@@ -664,8 +664,8 @@ Public Class WebGiornaliCorriere
                             Next
                             scegli2.ShowDialog()
                             If scegli2.escape = True Then Continue While
-                            Dim dr As String = scegli2.sResult
-                            Select Case dr
+                            Dim sSceltaSottomenu As String = scegli2.sResult
+                            Select Case sSceltaSottomenu
 
 
                                 Case gsMenu_LeggiTestoSel

@@ -288,8 +288,8 @@ MenuIlGiornale:
                         Case gsMenu_Documento
                             appForm1.sLabel = gsMsg_SelezionaSpazio
                             i = 0
-                            Dim sPippo As String
-                            For Each sPippo In Elenco_Menu_Internet_IlGazzettino_Documento
+                            Dim sVoce As String
+                            For Each sVoce In Elenco_Menu_Internet_IlGazzettino_Documento
                                 ReDim Preserve appForm1.stringhe(i)
                                 appForm1.stringhe(i) = Elenco_Menu_Internet_IlGazzettino_Documento(i)
                                 i = i + 1
@@ -351,8 +351,8 @@ MenuIlGiornale:
                         Case gsMenu_Modifica
                             appForm1.sLabel = gsMsg_SelezionaSpazio
                             i = 0
-                            Dim sPluto As String
-                            For Each sPluto In Elenco_Menu_Internet_IlGazzettino_Modifica
+                            Dim sVoce As String
+                            For Each sVoce In Elenco_Menu_Internet_IlGazzettino_Modifica
                                 ReDim Preserve appForm1.stringhe(i)
                                 appForm1.stringhe(i) = Elenco_Menu_Internet_IlGazzettino_Modifica(i)
                                 i = i + 1
@@ -432,8 +432,8 @@ MenuIlGiornale:
                         Case gsMenu_Leggi
                             appForm1.sLabel = gsMsg_SelezionaSpazio
                             i = 0
-                            Dim sPaperino As String
-                            For Each sPaperino In Elenco_Menu_Internet_IlGazzettino_Leggi
+                            Dim sVoce As String
+                            For Each sVoce In Elenco_Menu_Internet_IlGazzettino_Leggi
                                 ReDim Preserve appForm1.stringhe(i)
                                 appForm1.stringhe(i) = Elenco_Menu_Internet_IlGazzettino_Leggi(i)
                                 i = i + 1

@@ -362,8 +362,8 @@ SelGiorno:
                     ReDim Preserve quantigiorni.stringhe(n)
                     ' Weekday with vbSunday yields 1 for Sunday through 7 for Saturday, and
                     ' the number reaches GetNomeGiorno as a string.
-                    Dim makedow As String = Weekday(DateSerial(aa, mese, giorno), vbSunday)
-                    quantigiorni.stringhe(n) = GetNomeGiorno(makedow) & " " & giorno
+                    Dim giornoSettimana As String = Weekday(DateSerial(aa, mese, giorno), vbSunday)
+                    quantigiorni.stringhe(n) = GetNomeGiorno(giornoSettimana) & " " & giorno
                     n += 1
                 Next
                 If precGiorno <> 0 Then
@@ -379,9 +379,9 @@ SelGiorno:
 
                 ' The day list starts at first, so the index is an offset from it: with first
                 ' = 17, index 3 is day 20.
-                Dim girok As Integer = first + quantigiorni.iResult
+                Dim giornoScelto As Integer = first + quantigiorni.iResult
                 Dim App() As APPUNTAMENTO = Nothing
-                App = AgendaAppuntamenti.GetAppuntamentiDelGiorno(girok, mese, aa)
+                App = AgendaAppuntamenti.GetAppuntamentiDelGiorno(giornoScelto, mese, aa)
                 If Not (App Is Nothing) Then
                     Me.OrdinaAppuntamentiTemporalmente(App)
                     Dim nStringa As Integer
@@ -397,7 +397,7 @@ SelGiorno:
                         End If
                     Next
                     If nStringa = 0 Then
-                        messaggio.sLabel = gsMsg_NessunAppPerIl & girok & "-" & mese & "-" & aa & gsMsg_PuntoSpazioPremiInvio
+                        messaggio.sLabel = gsMsg_NessunAppPerIl & giornoScelto & "-" & mese & "-" & aa & gsMsg_PuntoSpazioPremiInvio
                         messaggio.ShowDialog()
                     Else
                         stringaAPP.ShowDialog()
@@ -408,7 +408,7 @@ SelGiorno:
                     End If
 
                 Else
-                    messaggio.sLabel = gsMsg_NessunAppPerIl & girok & "-" & mese & "-" & aa & gsMsg_PuntoSpazioPremiInvio
+                    messaggio.sLabel = gsMsg_NessunAppPerIl & giornoScelto & "-" & mese & "-" & aa & gsMsg_PuntoSpazioPremiInvio
                     messaggio.ShowDialog()
                 End If
 

@@ -31,7 +31,7 @@ Public Class Briscola
     Private CartePozzoPC As ArrayList
 
     ''' <summary>
-    ''' Read by ap, TreDiBriscola, AssoDiBriscola and the strategy functions. It is valid only after
+    ''' Read by CartaDiBriscola, TreDiBriscola, AssoDiBriscola and the strategy functions. It is valid only after
     ''' DaiLeCarte.
     ''' </summary>
     Private semeBriscola As Semi
@@ -349,11 +349,11 @@ Public Class Briscola
     ' definizione di carta di briscola (semebriscola è una 
     ' variabile gloabale al gioco, quindi non va usato come
     ' parametro)
-    Public Function ap(ByVal c As Carta) As Boolean
+    Public Function CartaDiBriscola(ByVal c As Carta) As Boolean
         If c.seme = semeBriscola Then
-            ap = True
+            CartaDiBriscola = True
         Else
-            ap = False
+            CartaDiBriscola = False
         End If
     End Function
     ' definizione di tre di briscola
@@ -376,7 +376,7 @@ Public Class Briscola
     ' - un asso o un tre
     ' - non di briscola
     Public Function Carico(ByVal c As Carta) As Boolean
-        If ap(c) Then
+        If CartaDiBriscola(c) Then
             Carico = False
         Else
             If c.carta = Carte.Asso Or c.carta = Carte.Tre Then
@@ -390,7 +390,7 @@ Public Class Briscola
     ' - una carta da 2 a 7 (escluso il tre)
     ' - non di briscola
     Public Function Liscio(ByVal c As Carta) As Boolean
-        If ap(c) Then
+        If CartaDiBriscola(c) Then
             Liscio = False
         Else
             If c.carta = Carte.Due Or
@@ -409,7 +409,7 @@ Public Class Briscola
     ' definizione di figure
     ' - non di briscola
     Public Function FiguraNonDiBriscola(ByVal c As Carta) As Boolean
-        If ap(c) Then
+        If CartaDiBriscola(c) Then
             FiguraNonDiBriscola = False
         Else
             If c.carta = Carte.Fante Or
@@ -426,7 +426,7 @@ Public Class Briscola
     ' definizione di figure
     ' - di briscola
     Public Function FiguraDiBriscola(ByVal c As Carta) As Boolean
-        If Not ap(c) Then
+        If Not CartaDiBriscola(c) Then
             FiguraDiBriscola = False
         Else
             If c.carta = Carte.Fante Or
@@ -449,7 +449,7 @@ Public Class Briscola
 
         For i As Integer = 0 To elencoCarte.Count - 1
             ctemp = CType(elencoCarte.Item(i), Carta)
-            If ap(ctemp) Then
+            If CartaDiBriscola(ctemp) Then
                 If TrovaLaBriscolaPiuPiccola <> -1 Then
                     ' CartaPiuAlta(best, current) is True when the stored card is higher, so the
                     ' lower current card replaces it.
@@ -476,7 +476,7 @@ Public Class Briscola
 
         For i As Integer = 0 To elencoCarte.Count - 1
             ctemp = CType(elencoCarte.Item(i), Carta)
-            If Not ap(ctemp) Then
+            If Not CartaDiBriscola(ctemp) Then
                 If TrovaLaPiuPiccolaNonDiBriscola <> -1 Then
                     If CartaPiuAlta(nCartaPiccolaTrovata, ctemp) Then
                         TrovaLaPiuPiccolaNonDiBriscola = i
@@ -523,7 +523,7 @@ Public Class Briscola
                 nCartaTemporanea = CType(elencoCarte.Item(i), Carta)
 
                 ' scartiamo per prima una carta che non sia un carico ne' una briscola
-                If Not (Carico(nCartaTemporanea) Or ap(nCartaTemporanea)) Then
+                If Not (Carico(nCartaTemporanea) Or CartaDiBriscola(nCartaTemporanea)) Then
                     ' solo se non esiste una carta piu alta dello stesso seme ancora in gioco
                     If Not EsisteUnaCartaPiuAltaStessoSemeInElenco(nCartaTemporanea, elencoCartePassatealGioco) Then
                         ' Every Remove inside these loops is followed at once by Exit Function, so
@@ -581,8 +581,8 @@ Public Class Briscola
 
     Public Function ComputerEstraiUnaCartadaGiocarePerSecondo(ByRef elencocarte As ArrayList, ByVal cartaGiocataDaAvversario As Carta) As Carta
         Dim nCartaTemporanea As Carta
-        Dim nCartabpp As Carta
-        Dim nCartabppLiscio As Carta
+        Dim nCartaPiuAltaStessoSeme As Carta
+        Dim nCartaPiuAltaStessoSemeLiscio As Carta
         Dim nIndiceCartaDaOttenere As Integer
         Dim nPuntiPozzo As Integer
         Dim bTrovata As Boolean
@@ -625,20 +625,20 @@ Public Class Briscola
                             If bTrovataLiscio Then
                                 ' Keeps the highest same-suit card that beats the lead. Ties are
                                 ' impossible because a suit holds each rank once.
-                                If CartaPiuAlta(nCartaTemporanea, nCartabppLiscio) Then
-                                    nCartabppLiscio = nCartaTemporanea
+                                If CartaPiuAlta(nCartaTemporanea, nCartaPiuAltaStessoSemeLiscio) Then
+                                    nCartaPiuAltaStessoSemeLiscio = nCartaTemporanea
                                 End If
                             Else
                                 bTrovataLiscio = True
-                                nCartabppLiscio = nCartaTemporanea
+                                nCartaPiuAltaStessoSemeLiscio = nCartaTemporanea
                             End If
                         End If
                     End If
                 End If
             Next
             If bTrovataLiscio Then
-                elencocarte.Remove(nCartabppLiscio)
-                ComputerEstraiUnaCartadaGiocarePerSecondo = nCartabppLiscio
+                elencocarte.Remove(nCartaPiuAltaStessoSemeLiscio)
+                ComputerEstraiUnaCartadaGiocarePerSecondo = nCartaPiuAltaStessoSemeLiscio
                 Exit Function
             End If
 
@@ -704,20 +704,20 @@ Public Class Briscola
                             Exit Function
                         Else
                             If bTrovata Then
-                                If CartaPiuAlta(nCartaTemporanea, nCartabpp) Then
-                                    nCartabpp = nCartaTemporanea
+                                If CartaPiuAlta(nCartaTemporanea, nCartaPiuAltaStessoSeme) Then
+                                    nCartaPiuAltaStessoSeme = nCartaTemporanea
                                 End If
                             Else
                                 bTrovata = True
-                                nCartabpp = nCartaTemporanea
+                                nCartaPiuAltaStessoSeme = nCartaTemporanea
                             End If
                         End If
                     End If
                 End If
             Next
             If bTrovata Then
-                elencocarte.Remove(nCartabpp)
-                ComputerEstraiUnaCartadaGiocarePerSecondo = nCartabpp
+                elencocarte.Remove(nCartaPiuAltaStessoSeme)
+                ComputerEstraiUnaCartadaGiocarePerSecondo = nCartaPiuAltaStessoSeme
                 Exit Function
             End If
 
@@ -823,7 +823,7 @@ Public Class Briscola
         ' della presa precedente, ad esempio se rompe e io ho 3 assi e relative figure non butto 
         ' un asso ...idem con tre figure di briscola di seguito ecc..
         ' ha messo una briscola....
-        If ap(cartaGiocataDaAvversario) Then
+        If CartaDiBriscola(cartaGiocataDaAvversario) Then
             ' A plain card is matched by face value here because Liscio() is always False for a
             ' trump.
             If cartaGiocataDaAvversario.carta = Carte.Due Or
@@ -864,7 +864,7 @@ Public Class Briscola
 
                 For i As Integer = 0 To elencocarte.Count - 1
                     nCartaTemporanea = CType(elencocarte.Item(i), Carta)
-                    If ap(nCartaTemporanea) Then
+                    If CartaDiBriscola(nCartaTemporanea) Then
                         ' The arguments are in the opposite order from the loop below. This picks
                         ' a trump that the opponent's card, taken as the lead, would still beat.
                         If CartaVince(cartaGiocataDaAvversario, nCartaTemporanea, semeBriscola) Then
@@ -880,7 +880,7 @@ Public Class Briscola
 
                 For i As Integer = 0 To elencocarte.Count - 1
                     nCartaTemporanea = CType(elencocarte.Item(i), Carta)
-                    If ap(nCartaTemporanea) Then
+                    If CartaDiBriscola(nCartaTemporanea) Then
                         If CartaVince(nCartaTemporanea, cartaGiocataDaAvversario, semeBriscola) Then
                             elencocarte.Remove(nCartaTemporanea)
                             ComputerEstraiUnaCartadaGiocarePerSecondo = nCartaTemporanea
@@ -914,7 +914,7 @@ Public Class Briscola
                     ' subito se io vinco faccio il colore senza provare...
                     For i As Integer = 0 To elencocarte.Count - 1
                         nCartaTemporanea = CType(elencocarte.Item(i), Carta)
-                        If ap(nCartaTemporanea) Then
+                        If CartaDiBriscola(nCartaTemporanea) Then
                             If CartaVince(nCartaTemporanea, cartaGiocataDaAvversario, semeBriscola) Then
                                 elencocarte.Remove(nCartaTemporanea)
                                 ComputerEstraiUnaCartadaGiocarePerSecondo = nCartaTemporanea
@@ -934,7 +934,7 @@ Public Class Briscola
 
                     For i As Integer = 0 To elencocarte.Count - 1
                         nCartaTemporanea = CType(elencocarte.Item(i), Carta)
-                        If ap(nCartaTemporanea) Then
+                        If CartaDiBriscola(nCartaTemporanea) Then
                             If CartaVince(cartaGiocataDaAvversario, nCartaTemporanea, semeBriscola) Then
                                 elencocarte.Remove(nCartaTemporanea)
                                 ComputerEstraiUnaCartadaGiocarePerSecondo = nCartaTemporanea
@@ -1066,7 +1066,7 @@ Public Class Briscola
     ''' <summary>
     ''' Deals three cards each, alternating and starting with the computer. It then turns up one
     ''' more card, whose suit becomes the trump. That card stays out of the deck until the last draw
-    ''' gives it to a hand. semeBriscola must be set here before any strategy or ap() call.
+    ''' gives it to a hand. semeBriscola must be set here before any strategy or CartaDiBriscola() call.
     ''' </summary>
     Private Sub DaiLeCarte()
         Dim mCarta As Carta

@@ -17,7 +17,7 @@ Public Class DaisyFile
         DaisyPath = path
 
         ' Detect the DaisyChapters from the file path + ncc.html
-        MakeDaisy(path, XNcc(path))
+        MakeDaisy(path, ParseNcc(path))
 
         ' If no chapter is present, look for mp3 files
         If Chapters.Count = 0 Then MakeMp3(path)
@@ -80,9 +80,9 @@ Public Class DaisyFile
         Chapters.Clear()
 
         Dim pl As WMPLib.WindowsMediaPlayer
-        Dim p3s() As String = System.IO.Directory.GetFiles(path, "*.mp3")
+        Dim fileMp3() As String = System.IO.Directory.GetFiles(path, "*.mp3")
 
-        If p3s.Length = 0 Then Exit Sub
+        If fileMp3.Length = 0 Then Exit Sub
 
         Try
             pl = New WMPLib.WindowsMediaPlayerClass
@@ -93,11 +93,11 @@ Public Class DaisyFile
         End Try
 
         Try
-            System.Array.Sort(p3s)
+            System.Array.Sort(fileMp3)
         Catch
         End Try
 
-        For Each mp3 As String In p3s
+        For Each mp3 As String In fileMp3
             Dim ch As DaisyChapter = DaisyChapter.ParseMP3(mp3, pl)
             If ch IsNot Nothing Then Chapters.Add(ch)
 
@@ -140,7 +140,7 @@ Public Class DaisyFile
         End Try
     End Function
 
-    Private Function XNcc(ByVal path As String) As XDocument
+    Private Function ParseNcc(ByVal path As String) As XDocument
         Try
             Return XDocument.Parse(OpenNCC(path))
         Catch

@@ -2837,10 +2837,10 @@ Public Class EMail
                 ' arrAttachments before sending.
                 arrAttachments = me2.allegati
                 iMaxNumAttachments = me2.nallegati
-                Dim sErrroeRitornato As String = ""
+                Dim sErroreRitornato As String = ""
                 ' Codes 1, 2 and 3 show the error and start the loop over. Any other non-zero
                 ' value leaves without a message.
-                Dim iRitorno As Integer = Me.InviaMessaggioConCampi(account, arrRecipientsTo, arrRecipientsCc, arrRecipientsBcc, sObject, sBody, arrAttachments, sErrroeRitornato)
+                Dim iRitorno As Integer = Me.InviaMessaggioConCampi(account, arrRecipientsTo, arrRecipientsCc, arrRecipientsBcc, sObject, sBody, arrAttachments, sErroreRitornato)
                 If iRitorno = 0 Then
                     messaggio1.sLabel = Common.gsMsg_EMailInviata
                     messaggio1.ShowDialog()
@@ -2880,17 +2880,17 @@ Public Class EMail
                     Exit Sub
                 ElseIf iRitorno = 1 Then
                     ' Angle brackets are removed from the refused address before it is shown.
-                    sErrroeRitornato = sErrroeRitornato.Replace("<", "")
-                    sErrroeRitornato = sErrroeRitornato.Replace(">", "")
-                    messaggio1.sLabel = sErrroeRitornato & " " & Common.gsMsg_EmailNonValida
+                    sErroreRitornato = sErroreRitornato.Replace("<", "")
+                    sErroreRitornato = sErroreRitornato.Replace(">", "")
+                    messaggio1.sLabel = sErroreRitornato & " " & Common.gsMsg_EmailNonValida
                     messaggio1.ShowDialog()
 
                 ElseIf iRitorno = 2 Then
-                    messaggio1.sLabel = Common.gsMsg_ErroreSpazio + sErrroeRitornato
+                    messaggio1.sLabel = Common.gsMsg_ErroreSpazio + sErroreRitornato
                     messaggio1.ShowDialog()
 
                 ElseIf iRitorno = 3 Then
-                    messaggio1.sLabel = Common.gsMsg_ErroreSpazio & " " & sErrroeRitornato
+                    messaggio1.sLabel = Common.gsMsg_ErroreSpazio & " " & sErroreRitornato
                     messaggio1.ShowDialog()
 
                 Else

@@ -430,52 +430,52 @@ Public Class Labirinto
                         vt.ShowDialog()
 
                         Dim chiediString As New WinlucyRichiediStringa("Scrivi la risposta: ", "", WinlucyRichiediStringa.InputType.Numeri)
-                        Dim iRaddoppiato As Integer
+                        Dim iRispostaAttesa As Integer
                         Do
                             chiediString.Text = "Scrivi la risposta: "
                             chiediString.ShowDialog()
 
 
                             ' Maps each even number GetRandomPari can return for 14..48 to the
-                            ' answer the guard expects. A number missing here leaves iRaddoppiato
+                            ' answer the guard expects. A number missing here leaves iRispostaAttesa
                             ' at its previous value, which is 0 on the first try.
                             Select Case iNumero
                                 Case 14
-                                    iRaddoppiato = 11
+                                    iRispostaAttesa = 11
                                 Case 16
-                                    iRaddoppiato = 6
+                                    iRispostaAttesa = 6
                                 Case 18
-                                    iRaddoppiato = 8
+                                    iRispostaAttesa = 8
                                 Case 20
-                                    iRaddoppiato = 5
+                                    iRispostaAttesa = 5
                                 Case 22
-                                    iRaddoppiato = 8
+                                    iRispostaAttesa = 8
                                 Case 24
-                                    iRaddoppiato = 12
+                                    iRispostaAttesa = 12
                                 Case 26
-                                    iRaddoppiato = 8
+                                    iRispostaAttesa = 8
                                 Case 28
-                                    iRaddoppiato = 8
+                                    iRispostaAttesa = 8
                                 Case 30
-                                    iRaddoppiato = 6
+                                    iRispostaAttesa = 6
                                 Case 32
-                                    iRaddoppiato = 9
+                                    iRispostaAttesa = 9
                                 Case 34
-                                    iRaddoppiato = 13
+                                    iRispostaAttesa = 13
                                 Case 36
-                                    iRaddoppiato = 9
+                                    iRispostaAttesa = 9
                                 Case 38
-                                    iRaddoppiato = 9
+                                    iRispostaAttesa = 9
                                 Case 40
-                                    iRaddoppiato = 8
+                                    iRispostaAttesa = 8
                                 Case 42
-                                    iRaddoppiato = 11
+                                    iRispostaAttesa = 11
                                 Case 44
-                                    iRaddoppiato = 15
+                                    iRispostaAttesa = 15
                                 Case 46
-                                    iRaddoppiato = 11
+                                    iRispostaAttesa = 11
                                 Case 48
-                                    iRaddoppiato = 11
+                                    iRispostaAttesa = 11
 
 
                             End Select
@@ -483,7 +483,7 @@ Public Class Labirinto
                             ' "no" to retrying leaves the guard cell unchanged, so coming back
                             ' asks again.
                             Dim iRispostaData As Integer
-                            If Integer.TryParse(chiediString.Value, iRispostaData) AndAlso iRispostaData = iRaddoppiato Then
+                            If Integer.TryParse(chiediString.Value, iRispostaData) AndAlso iRispostaData = iRispostaAttesa Then
                                 My.Computer.Audio.Play(My.Resources.woohoo, AudioPlayMode.WaitToComplete)
                                 message.sLabel = "Bravo! Risposta esatta! Premi invio."
                                 message.ShowDialog()

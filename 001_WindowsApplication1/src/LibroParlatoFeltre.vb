@@ -2633,22 +2633,22 @@ ChiediAutore:
 
                             Try
                                 'Scrivi nomi all'interno del file.
-                                Dim sqlBookFile As System.IO.StreamWriter = Nothing
+                                Dim swListaGratis As System.IO.StreamWriter = Nothing
                                 If Not IO.File.Exists(lista_gratis_file) Then
                                     Try
-                                        sqlBookFile = New StreamWriter(lista_gratis_file, False)
-                                        sqlBookFile.WriteLine(gsNomeUtente & " " & gsCognomeUtente & " " & gsEmail)
+                                        swListaGratis = New StreamWriter(lista_gratis_file, False)
+                                        swListaGratis.WriteLine(gsNomeUtente & " " & gsCognomeUtente & " " & gsEmail)
                                     Catch exx As Exception
                                     End Try
                                 Else
                                     Try
-                                        sqlBookFile = New StreamWriter(lista_gratis_file, True)
+                                        swListaGratis = New StreamWriter(lista_gratis_file, True)
                                     Catch exy As Exception
                                     End Try
                                 End If
 
-                                If sqlBookFile IsNot Nothing Then sqlBookFile.WriteLine(sLibro)
-                                sqlBookFile.Close()
+                                If swListaGratis IsNot Nothing Then swListaGratis.WriteLine(sLibro)
+                                swListaGratis.Close()
 
                                 'Carica il file inviando il file e l'utente proprietario
                                 UploadFileUtenteAudiolibroGratuitoScaricato(lista_gratis_file)

@@ -52,7 +52,7 @@ Public Class SelezionaSintesiInLista
     Private Sub ListBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
         Dim sCurrentElement As String
         Dim s As String
-        Dim ris As Boolean
+        Dim bErroreVoce As Boolean
 
         ' Resetta i TextBox
         CurrentControlRTB_ReadOnly = Nothing
@@ -68,15 +68,15 @@ Public Class SelezionaSintesiInLista
         BrailleOutString(s, Len(s), False, 0, -1, -1)
 
         ' Prova a settare la sintesi ed in caso di errore non dice nulla
-        ris = False
+        bErroreVoce = False
         ' Empty requirement strings ask for every installed voice. An index with no voice throws,
         ' and the row is then not spoken.
         Try
             sintesi.Voice = sintesi.GetVoices("", "").Item(Me.ListBox1.SelectedIndex)
         Catch ex As Exception
-            ris = True
+            bErroreVoce = True
         End Try
-        If ris = False Then
+        If bErroreVoce = False Then
             ' Volume and speed are reapplied after each voice switch, before the item is spoken in
             ' the new voice.
             Speech.SetVolume(volumeSintesi)

@@ -183,7 +183,7 @@ Module StampaInBrailleImpaginazione
                     aSillabe = SillabaParola(sParolaAttuale)
 
                     'ottengo colonna dalla quale scendere capo con numeri sotto
-                    Dim iColonnaInizioAPapilledaCuiScenderidentazione As Integer = 0
+                    Dim iUltimaSillabaInRiga As Integer = 0
 
                     Dim sSillabeAccumulate As String = ""
                     Dim sFraseFineriga As String = ""
@@ -199,11 +199,11 @@ Module StampaInBrailleImpaginazione
                                 If j <= 0 Then Exit For
 
                                 ' Holds the index of the last syllable kept on the current line.
-                                iColonnaInizioAPapilledaCuiScenderidentazione = j - 1
-                                For m As Integer = 0 To iColonnaInizioAPapilledaCuiScenderidentazione
+                                iUltimaSillabaInRiga = j - 1
+                                For m As Integer = 0 To iUltimaSillabaInRiga
                                     sFraseFineriga += aSillabe(m)
                                 Next
-                                For m As Integer = iColonnaInizioAPapilledaCuiScenderidentazione + 1 To aSillabe.Length - 1
+                                For m As Integer = iUltimaSillabaInRiga + 1 To aSillabe.Length - 1
                                     sFraseInizioNuovaRiga += aSillabe(m)
                                 Next
                                 Exit For

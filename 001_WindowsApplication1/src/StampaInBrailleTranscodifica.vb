@@ -71,7 +71,7 @@ Module StampaInBrailleTranscodifica
         Dim c As Char
 
         Dim index As Integer = indexStart
-        Dim nCharPunct As Integer = 0
+        Dim nCaratteri As Integer = 0
 
         Do
             If index >= s.Length Then
@@ -87,7 +87,7 @@ Module StampaInBrailleTranscodifica
 
             ElseIf Char.IsSeparator(c) Then
                 ' è spazio
-                If nCharPunct = 0 Then
+                If nCaratteri = 0 Then
                     ret += c
                 End If
 
@@ -95,7 +95,7 @@ Module StampaInBrailleTranscodifica
 
             ElseIf Char.IsWhiteSpace(c) Then
                 ' è spazio
-                If nCharPunct = 0 Then
+                If nCaratteri = 0 Then
                     ret += c
                 End If
 
@@ -104,7 +104,7 @@ Module StampaInBrailleTranscodifica
             End If
 
             ret += c
-            nCharPunct += 1
+            nCaratteri += 1
 
             index += 1
         Loop
@@ -216,7 +216,7 @@ Module StampaInBrailleTranscodifica
 
         Dim numCaratteri As Integer
 
-        Dim isLettere_Cifre_Punteggiatura As Boolean = True
+        Dim isSoloLettere As Boolean = True
         Dim isPrimaMaiuscola As Boolean = False
         Dim cc As String
         Dim stringFinale As String = ""
@@ -226,7 +226,7 @@ Module StampaInBrailleTranscodifica
             cc = s.Substring(numCaratteri, 1)
 
             If Not (Char.IsLetter(cc)) Then
-                isLettere_Cifre_Punteggiatura = False
+                isSoloLettere = False
             End If
 
             If numCaratteri = 0 And Char.IsUpper(cc) Then
@@ -237,7 +237,7 @@ Module StampaInBrailleTranscodifica
 
         ' For a word made only of letters, case is kept and only a leading capital is marked, e.g.
         ' "Roma" → "$Roma".
-        If isLettere_Cifre_Punteggiatura Then
+        If isSoloLettere Then
 
             If isPrimaMaiuscola Then
                 Return _before & "$" & s & _c2 & _c1

@@ -42,11 +42,11 @@ Module Tar
             Dim ris As String = ""
 
             Dim str As String
-            Dim sByteLetti As Integer
+            Dim nByteLetti As Integer
             Dim dimensione As Integer
             Dim finetof As Boolean
 
-            Dim bNomeFileLetto As Char, sFN As String, safn(), sNFL As String
+            Dim cCifraDimensione As Char, sFN As String, safn(), sNFL As String
             Dim lpos As Integer
             Dim sdimensione As String
             Dim netto As Integer
@@ -63,7 +63,7 @@ Module Tar
 
             finetof = False
             Do
-                sByteLetti = tarFile.Read(byteArray, 0, dimensione)
+                nByteLetti = tarFile.Read(byteArray, 0, dimensione)
 
                 str = System.Text.Encoding.ASCII.GetString(byteArray)
 
@@ -82,8 +82,8 @@ Module Tar
 
                     Dim size As String = ""
                     For lpos = 123 To 134
-                        bNomeFileLetto = Chr(byteArray(lpos))
-                        If bNomeFileLetto >= "0" And bNomeFileLetto <= "9" Then
+                        cCifraDimensione = Chr(byteArray(lpos))
+                        If cCifraDimensione >= "0" And cCifraDimensione <= "9" Then
                             size = size + Chr(byteArray(lpos))
                         End If
                     Next
@@ -108,7 +108,7 @@ Module Tar
 
                 End If
 
-            Loop Until (sByteLetti <= 0 Or finetof = True)
+            Loop Until (nByteLetti <= 0 Or finetof = True)
             '-----------------------------------------------------------
 
             'CHIUDO IL PTO DI LETTURA
@@ -140,11 +140,11 @@ Module Tar
         Try
 
             Dim str As String
-            Dim sByteLetti As Integer
+            Dim nByteLetti As Integer
             Dim dimensione As Integer
             Dim finetof As Boolean
 
-            Dim bNomeFileLetto As Char
+            Dim cCifraDimensione As Char
             Dim lpos As Integer
             Dim netto As Integer
 
@@ -155,7 +155,7 @@ Module Tar
 
             finetof = False
             Do
-                sByteLetti = tarFile.Read(byteArray, 0, dimensione)
+                nByteLetti = tarFile.Read(byteArray, 0, dimensione)
                 str = System.Text.Encoding.ASCII.GetString(byteArray)
 
                 Dim mf(100) As Byte
@@ -175,8 +175,8 @@ Module Tar
 
                     Dim size As String = ""
                     For lpos = 123 To 134
-                        bNomeFileLetto = Chr(byteArray(lpos))
-                        If bNomeFileLetto >= "0" And bNomeFileLetto <= "7" Then
+                        cCifraDimensione = Chr(byteArray(lpos))
+                        If cCifraDimensione >= "0" And cCifraDimensione <= "7" Then
                             size = size + Chr(byteArray(lpos))
                         End If
                     Next
@@ -187,7 +187,7 @@ Module Tar
                     End If
 
                     'salvo la vera dimensione
-                    Dim viendimensione As Integer = netto
+                    Dim veraDimensione As Integer = netto
 
                     'se la dimensione non è multipla di 512 calcolo la dimensione da leggere
                     Dim mod512 As Integer = netto Mod 512
@@ -253,7 +253,7 @@ Module Tar
 
                                 fsin = New System.IO.FileStream(sFileNameRelativo, IO.FileMode.Create)
                                 Try
-                                    fsin.Write(Mb, 0, viendimensione)
+                                    fsin.Write(Mb, 0, veraDimensione)
                                 Finally
                                     'CHIUDO IL PTO DI SCRITTURA
                                     If Not IsNothing(fsin) Then
@@ -270,7 +270,7 @@ Module Tar
 
                 End If
 
-            Loop Until (sByteLetti <= 0 Or finetof = True)
+            Loop Until (nByteLetti <= 0 Or finetof = True)
 
             'CHIUDO IL PTO DI LETTURA
             If Not IsNothing(tarFile) Then
@@ -304,10 +304,10 @@ Module Tar
         Try
 
             Dim str As String
-            Dim sByteLetti As Integer
+            Dim nByteLetti As Integer
             Dim dimensione As Integer
 
-            Dim bNomeFileLetto As Char, sFN As String, safn(), sNFL As String
+            Dim cCifraDimensione As Char, sFN As String, safn(), sNFL As String
             Dim lpos As Integer
             Dim sdimensione As String
             Dim netto As Integer
@@ -322,7 +322,7 @@ Module Tar
             Dim byteArray(dimensione) As Byte
 
             Do
-                sByteLetti = tarFile.Read(byteArray, 0, dimensione)
+                nByteLetti = tarFile.Read(byteArray, 0, dimensione)
 
                 str = System.Text.Encoding.ASCII.GetString(byteArray)
 
@@ -335,8 +335,8 @@ Module Tar
 
                 Dim size As String = ""
                 For lpos = 123 To 134
-                    bNomeFileLetto = Chr(byteArray(lpos))
-                    If bNomeFileLetto >= "0" And bNomeFileLetto <= "7" Then
+                    cCifraDimensione = Chr(byteArray(lpos))
+                    If cCifraDimensione >= "0" And cCifraDimensione <= "7" Then
                         size = size + Chr(byteArray(lpos))
                     End If
                 Next
@@ -347,7 +347,7 @@ Module Tar
                 End If
 
                 'salvo la vera dimensione
-                Dim viendimensione As Integer = netto
+                Dim veraDimensione As Integer = netto
 
                 'se la dimensione non è multipla di 512 calcolo la dimensione da leggere
                 Dim mod512 As Integer = netto Mod 512
@@ -413,7 +413,7 @@ Module Tar
                         If IO.File.Exists(sFileNameRelativo) = False Then
 
                             fsin = New System.IO.FileStream(sFileNameRelativo, IO.FileMode.Create)
-                            fsin.Write(Mb, 0, viendimensione)
+                            fsin.Write(Mb, 0, veraDimensione)
 
                             'CHIUDO IL PTO DI SCRITTURA
                             If Not IsNothing(fsin) Then
@@ -427,7 +427,7 @@ Module Tar
 
                 '------------------------
 
-            Loop Until sByteLetti <= 0
+            Loop Until nByteLetti <= 0
 
             'CHIUDO IL PTO DI LETTURA
             If Not IsNothing(tarFile) Then
@@ -464,10 +464,10 @@ Module Tar
         Try
 
             Dim str As String
-            Dim sByteLetti As Integer
+            Dim nByteLetti As Integer
             Dim dimensione As Integer
 
-            Dim bNomeFileLetto As Char, sFN As String, safn(), sNFL As String
+            Dim cCifraDimensione As Char, sFN As String, safn(), sNFL As String
             Dim lpos As Integer
             Dim sdimensione As String
             Dim netto As Integer
@@ -485,7 +485,7 @@ Module Tar
             Dim byteArray(dimensione) As Byte
 
             Do
-                sByteLetti = tarFile.Read(byteArray, 0, dimensione)
+                nByteLetti = tarFile.Read(byteArray, 0, dimensione)
 
                 str = System.Text.Encoding.ASCII.GetString(byteArray)
 
@@ -501,8 +501,8 @@ Module Tar
 
                     Dim size As String = ""
                     For lpos = 123 To 134
-                        bNomeFileLetto = Chr(byteArray(lpos))
-                        If bNomeFileLetto >= "0" And bNomeFileLetto <= "7" Then
+                        cCifraDimensione = Chr(byteArray(lpos))
+                        If cCifraDimensione >= "0" And cCifraDimensione <= "7" Then
                             size = size + Chr(byteArray(lpos))
                         End If
                     Next
@@ -513,7 +513,7 @@ Module Tar
                     End If
 
                     'salvo la vera dimensione
-                    Dim viendimensione As Integer = netto
+                    Dim veraDimensione As Integer = netto
 
                     'se la dimensione non è multipla di 512 calcolo la dimensione da leggere
                     Dim mod512 As Integer = netto Mod 512
@@ -581,7 +581,7 @@ Module Tar
 
                                 fsin = New System.IO.FileStream(sFileNameRelativo, IO.FileMode.Create)
                                 Try
-                                    fsin.Write(Mb, 0, viendimensione)
+                                    fsin.Write(Mb, 0, veraDimensione)
                                 Finally
                                     'CHIUDO IL PTO DI SCRITTURA
                                     If Not IsNothing(fsin) Then
@@ -596,7 +596,7 @@ Module Tar
 
                 End If
 
-            Loop Until sByteLetti <= 0
+            Loop Until nByteLetti <= 0
 
             'CHIUDO IL PTO DI LETTURA
             If Not IsNothing(tarFile) Then

@@ -17,7 +17,7 @@ Public Class RadioPlayer
     Const MINVOL = 10
 
 
-    Private Sub MediaPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub RadioPlayer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Replaces the field-initialized player. Because Player is WithEvents, its handlers follow
         ' the new instance.
         Player = New WindowsMediaPlayer
@@ -95,7 +95,7 @@ Public Class RadioPlayer
         Me.Close()
     End Sub
 
-    Private Sub MediaPlayer_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown, TextBox4.PreviewKeyDown
+    Private Sub RadioPlayer_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown, TextBox4.PreviewKeyDown
         Select Case e.KeyCode
             Case Keys.N
                 VolumeDown()
@@ -108,7 +108,7 @@ Public Class RadioPlayer
         End Select
     End Sub
 
-    Private Sub MediaPlayer_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+    Private Sub RadioPlayer_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         Me.SetDesktopLocation(mpx, mpy)
     End Sub
 
@@ -118,7 +118,7 @@ Public Class RadioPlayer
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
-    Private Sub MediaPlayer_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    Private Sub RadioPlayer_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         If bFullScreen Then statoForm.Maximize(Me)
     End Sub
 

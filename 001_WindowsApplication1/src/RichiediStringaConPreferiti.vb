@@ -15,7 +15,7 @@ Public Class RichiediStringaConPreferiti
     Dim sSelectedTextOld As String = ""
     Public sListaPreferiti() As String = Nothing
 
-#Region "TextBox1"
+#Region "ComboBox1"
     Public Sub OnCRMoveCursorCb(numCR As Integer)
 
 
@@ -196,7 +196,7 @@ Public Class RichiediStringaConPreferiti
         Return currentCar
     End Function
 
-    Private Sub TextBox1_KeyUp(sender As Object, e As KeyEventArgs) Handles ComboBox1.KeyUp
+    Private Sub ComboBox1_KeyUp(sender As Object, e As KeyEventArgs) Handles ComboBox1.KeyUp
 
         Dim numCar As Integer = ComboBox1.SelectionStart
         If numCar > 0 And numCar <= ComboBox1.Text.Length Then
@@ -252,7 +252,7 @@ Public Class RichiediStringaConPreferiti
         End If
     End Sub
 
-    Private Sub TextBox1_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboBox1.KeyPress
+    Private Sub ComboBox1_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ComboBox1.KeyPress
         ' KeyPress comes before the character is removed, so previousCar still holds the character
         ' Backspace deletes, as recorded by the last KeyUp.
         If e.KeyChar.ToString = ChrW(Keys.Back) Then
@@ -300,7 +300,7 @@ Public Class RichiediStringaConPreferiti
 
     End Sub
 
-    Private Sub TextBox1_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles ComboBox1.PreviewKeyDown
+    Private Sub ComboBox1_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles ComboBox1.PreviewKeyDown
         Select Case e.KeyCode
             Case Keys.Menu
                 Dim f As SelezionaStringaInLista = New SelezionaStringaInLista
@@ -327,12 +327,12 @@ Public Class RichiediStringaConPreferiti
         End Select
     End Sub
 
-    Private Sub TextBox1_Enter(sender As Object, e As EventArgs) Handles ComboBox1.Enter
+    Private Sub ComboBox1_Enter(sender As Object, e As EventArgs) Handles ComboBox1.Enter
         CurrentControlCB = ComboBox1
         CurrentMe = Me
     End Sub
 
-    Private Sub TextBox1_GotFocus(sender As Object, e As EventArgs) Handles ComboBox1.GotFocus
+    Private Sub ComboBox1_GotFocus(sender As Object, e As EventArgs) Handles ComboBox1.GotFocus
         CurrentControlCB = ComboBox1
         CurrentMe = Me
     End Sub
@@ -341,12 +341,12 @@ Public Class RichiediStringaConPreferiti
     ''' LostFocus and Leave clear the globals, so the callbacks act on this combo only while it has
     ''' focus.
     ''' </summary>
-    Private Sub TextBox1_LostFocus(sender As Object, e As EventArgs) Handles ComboBox1.LostFocus
+    Private Sub ComboBox1_LostFocus(sender As Object, e As EventArgs) Handles ComboBox1.LostFocus
         CurrentControlCB = Nothing
         CurrentMe = Nothing
     End Sub
 
-    Private Sub TextBox1_Leave(sender As Object, e As EventArgs) Handles ComboBox1.Leave
+    Private Sub ComboBox1_Leave(sender As Object, e As EventArgs) Handles ComboBox1.Leave
         CurrentControlCB = Nothing
         CurrentMe = Nothing
     End Sub

@@ -387,7 +387,7 @@ Public Class WebWikipedia
 
     End Function
 
-    Private Sub TextEditor_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles WebText.PreviewKeyDown
+    Private Sub WebText_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles WebText.PreviewKeyDown
         Dim stringa As String
         Dim mySelezionaStringa As SelezionaStringaInLista
         Dim mySottoMenu As SelezionaStringaInLista
@@ -811,7 +811,7 @@ Public Class WebWikipedia
 
     End Sub
 
-    Private Sub TextEditor_KeyUp(sender As Object, e As KeyEventArgs) Handles WebText.KeyUp
+    Private Sub WebText_KeyUp(sender As Object, e As KeyEventArgs) Handles WebText.KeyUp
         Dim yStart As Integer
         Dim sTestoRiga As String
         Dim iColonnaCursore As Integer

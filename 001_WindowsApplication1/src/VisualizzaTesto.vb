@@ -1339,8 +1339,8 @@ RigaCorrente:
                     iCurrentVideoLineOld = iCurrentVideoLine
 
                     If useBraille Then
-                        Dim iLromsg As String
-                        Dim iLromsgStartPosition As Integer
+                        Dim sRigaBraille As String
+                        Dim iColonnaCursore As Integer
                         Dim iStartRowAtScreen As Integer = -1
                         Dim iEndRowAtScreen As Integer = -1
 
@@ -1349,15 +1349,15 @@ RigaCorrente:
                         ' below.
                         index = Testo.GetFirstCharIndexOfCurrentLine()
 
-                        iLromsg = ""
-                        iLromsgStartPosition = 0
+                        sRigaBraille = ""
+                        iColonnaCursore = 0
                         iStartRowAtScreen = -1
                         iEndRowAtScreen = -1
 
-                        getCurrentTesto1RowAtScreen(Testo, index, iCurrentVideoLine, iLromsg, iLromsgStartPosition, iStartRowAtScreen, iEndRowAtScreen)
+                        getCurrentTesto1RowAtScreen(Testo, index, iCurrentVideoLine, sRigaBraille, iColonnaCursore, iStartRowAtScreen, iEndRowAtScreen)
 
                         Application.DoEvents()
-                        Braille.BrailleOutString(iLromsg, Len(iLromsg), True, iLromsgStartPosition, iStartRowAtScreen - index, iEndRowAtScreen - index)
+                        Braille.BrailleOutString(sRigaBraille, Len(sRigaBraille), True, iColonnaCursore, iStartRowAtScreen - index, iEndRowAtScreen - index)
                     End If
                 End If
             End If

@@ -60,9 +60,9 @@ Public Class WebBrowserFree
         Dim sDaLeggere As String = ""
         Dim displaystartColumn As Integer = 0
         Dim firstSelCharOnScreen As Integer = -1
-        Dim firstLinkCharOnScreen As Integer = -1
+        Dim lastSelCharOnScreen As Integer = -1
 
-        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, firstLinkCharOnScreen)
+        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, lastSelCharOnScreen)
 
         Dim PosInizioRigaCorrente As Integer = FirstCharOfCurrentLine
 
@@ -94,9 +94,9 @@ Public Class WebBrowserFree
         Dim sDaLeggere As String = ""
         Dim displaystartColumn As Integer = 0
         Dim firstSelCharOnScreen As Integer = -1
-        Dim firstLinkCharOnScreen As Integer = -1
+        Dim lastSelCharOnScreen As Integer = -1
 
-        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, firstLinkCharOnScreen)
+        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, lastSelCharOnScreen)
 
         Dim PosInizioRigaCorrente As Integer = FirstCharOfCurrentLine
 
@@ -407,9 +407,9 @@ Public Class WebBrowserFree
         Dim sDaLeggere As String = ""
         Dim displaystartColumn As Integer = 0
         Dim firstSelCharOnScreen As Integer = -1
-        Dim firstLinkCharOnScreen As Integer = -1
-        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, firstLinkCharOnScreen)
-        BrailleOutString(sDaLeggere, Len(sDaLeggere), True, displaystartColumn, firstSelCharOnScreen - FirstCharOfCurrentLine, firstLinkCharOnScreen - FirstCharOfCurrentLine)
+        Dim lastSelCharOnScreen As Integer = -1
+        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, lastSelCharOnScreen)
+        BrailleOutString(sDaLeggere, Len(sDaLeggere), True, displaystartColumn, firstSelCharOnScreen - FirstCharOfCurrentLine, lastSelCharOnScreen - FirstCharOfCurrentLine)
         SayString(sDaLeggere, 1)
     End Sub
 
@@ -1360,9 +1360,9 @@ mostraElenco:
         Dim sDaLeggere As String = ""
         Dim displaystartColumn As Integer = 0
         Dim firstSelCharOnScreen As Integer = -1
-        Dim firstLinkCharOnScreen As Integer = -1
-        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, firstLinkCharOnScreen)
-        BrailleOutString(sDaLeggere, Len(sDaLeggere), True, displaystartColumn, firstSelCharOnScreen - FirstCharOfCurrentLine, firstLinkCharOnScreen - FirstCharOfCurrentLine)
+        Dim lastSelCharOnScreen As Integer = -1
+        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, lastSelCharOnScreen)
+        BrailleOutString(sDaLeggere, Len(sDaLeggere), True, displaystartColumn, firstSelCharOnScreen - FirstCharOfCurrentLine, lastSelCharOnScreen - FirstCharOfCurrentLine)
 
 
         sSelectedText = WebText.SelectedText.ToString
@@ -1698,11 +1698,11 @@ mostraElenco:
                         Dim sDaLeggere As String = ""
                         Dim displaystartColumn As Integer = 0
                         Dim firstSelCharOnScreen As Integer = -1
-                        Dim firstLinkCharOnScreen As Integer = -1
+                        Dim lastSelCharOnScreen As Integer = -1
 
-                        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, firstLinkCharOnScreen)
+                        getCurrentTesto1RowAtScreen(WebText, FirstCharOfCurrentLine, iCurrentVideoLine, sDaLeggere, displaystartColumn, firstSelCharOnScreen, lastSelCharOnScreen)
                         System.Windows.Forms.Application.DoEvents()
-                        BrailleOutString(sDaLeggere, Len(sDaLeggere), True, displaystartColumn, firstSelCharOnScreen - FirstCharOfCurrentLine, firstLinkCharOnScreen - FirstCharOfCurrentLine)
+                        BrailleOutString(sDaLeggere, Len(sDaLeggere), True, displaystartColumn, firstSelCharOnScreen - FirstCharOfCurrentLine, lastSelCharOnScreen - FirstCharOfCurrentLine)
                     End If
                 End If
             End If

@@ -85,8 +85,8 @@ Public Class WebIlCorriereAdriatico
         Dim iStartRow As Integer
         Dim sTextRow As String
         Dim iStartColumn As Integer
-        Dim bBoldStart As Integer = -1
-        Dim bBoldEnd As Integer = -1
+        Dim iBoldStart As Integer = -1
+        Dim iBoldEnd As Integer = -1
         Dim iEndRow As Integer
 
         iStartRow = WebText.GetFirstCharIndexOfCurrentLine()
@@ -94,7 +94,7 @@ Public Class WebIlCorriereAdriatico
 
         iEndRow = iStartRow + numCR - 1
         sTextRow = ""
-        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, bBoldStart, bBoldEnd)
+        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, iBoldStart, iBoldEnd)
         If iEndRow >= iStartRow And iEndRow <= iStartRow + sTextRow.Length - 1 Then
             WebText.SelectionStart = iStartRow + numCR - 1
             WebText.DeselectAll()
@@ -112,8 +112,8 @@ Public Class WebIlCorriereAdriatico
         Dim iStartRow As Integer
         Dim sTextRow As String
         Dim iStartColumn As Integer
-        Dim bBoldStart As Integer = -1
-        Dim bBoldEnd As Integer = -1
+        Dim iBoldStart As Integer = -1
+        Dim iBoldEnd As Integer = -1
         Dim iEndRow As Integer
 
         iStartRow = WebText.GetFirstCharIndexOfCurrentLine()
@@ -121,7 +121,7 @@ Public Class WebIlCorriereAdriatico
 
         iEndRow = iStartRow + numCR - 1
         sTextRow = ""
-        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, bBoldStart, bBoldEnd)
+        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, iBoldStart, iBoldEnd)
 
         If iEndRow >= iStartRow And iEndRow <= iStartRow + sTextRow.Length - 1 Then
             WebText.SelectionStart = iStartRow + numCR - 1
@@ -166,13 +166,13 @@ Public Class WebIlCorriereAdriatico
         Dim iStartRow As Integer
         Dim sTextRow As String
         Dim iStartColumn As Integer
-        Dim bBoldStart As Integer = -1
-        Dim bBoldEnd As Integer = -1
+        Dim iBoldStart As Integer = -1
+        Dim iBoldEnd As Integer = -1
         iStartRow = WebText.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = WebText.GetLineFromCharIndex(iStartRow)
         sTextRow = ""
-        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, bBoldStart, bBoldEnd)
-        BrailleOutString(sTextRow, Len(sTextRow), True, iStartColumn, bBoldStart - iStartRow, bBoldEnd - iStartRow)
+        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, iBoldStart, iBoldEnd)
+        BrailleOutString(sTextRow, Len(sTextRow), True, iStartColumn, iBoldStart - iStartRow, iBoldEnd - iStartRow)
         SayString(sTextRow, 1)
     End Sub
 
@@ -454,13 +454,13 @@ Public Class WebIlCorriereAdriatico
         Dim iStartRow As Integer
         Dim sTextRow As String
         Dim iStartColumn As Integer
-        Dim bBoldStart As Integer = -1
-        Dim bBoldEnd As Integer = -1
+        Dim iBoldStart As Integer = -1
+        Dim iBoldEnd As Integer = -1
         iStartRow = WebText.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = WebText.GetLineFromCharIndex(iStartRow)
         sTextRow = ""
-        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, bBoldStart, bBoldEnd)
-        BrailleOutString(sTextRow, Len(sTextRow), True, iStartColumn, bBoldStart - iStartRow, bBoldEnd - iStartRow)
+        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, iBoldStart, iBoldEnd)
+        BrailleOutString(sTextRow, Len(sTextRow), True, iStartColumn, iBoldStart - iStartRow, iBoldEnd - iStartRow)
         sSelectedText = WebText.SelectedText.ToString()
         If sSelectedText <> sSelectedTextOld Then
             sSelectedTextOld = sSelectedText
@@ -626,8 +626,8 @@ Public Class WebIlCorriereAdriatico
                 Dim iStartRow As Integer
                 Dim sTextRow As String
                 Dim iStartColumn As Integer
-                Dim bBoldStart As Integer = -1
-                Dim bBoldEnd As Integer = -1
+                Dim iBoldStart As Integer = -1
+                Dim iBoldEnd As Integer = -1
                 Me.iCurrentVideoLine = Me.WebText.GetLineFromCharIndex(iRealPos)
                 ' Braille is refreshed only when the reading position moves to a new line, so the
                 ' same line is not resent for every word.
@@ -638,9 +638,9 @@ Public Class WebIlCorriereAdriatico
                         ' to iRealPos just above.
                         iStartRow = WebText.GetFirstCharIndexOfCurrentLine()
                         sTextRow = ""
-                        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, bBoldStart, bBoldEnd)
+                        getCurrentTesto1RowAtScreen(WebText, iStartRow, iCurrentVideoLine, sTextRow, iStartColumn, iBoldStart, iBoldEnd)
                         Application.DoEvents()
-                        BrailleOutString(sTextRow, Len(sTextRow), True, iStartColumn, bBoldStart - iStartRow, bBoldEnd - iStartRow)
+                        BrailleOutString(sTextRow, Len(sTextRow), True, iStartColumn, iBoldStart - iStartRow, iBoldEnd - iStartRow)
                     End If
                 End If
             End If

@@ -77,12 +77,12 @@ Public Class Meteo
         Dim newCurrCharIndex As Integer = firstCharIndexOfCurrentLine + numCR - 1
 
         Dim testoInformatoRigaCorrente As String = ""
-        Dim zz As Integer = 0
+        Dim posCursore As Integer = 0
         Dim inizio As Integer = -1
         Dim fine As Integer = -1
 
 
-        Call getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, zz, inizio, fine)
+        Call getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, posCursore, inizio, fine)
 
         ' Calcolo il primo e l'ultimo carattere della riga cliccata
         Dim startCharIndexOfLine As Integer = firstCharIndexOfCurrentLine
@@ -112,12 +112,12 @@ Public Class Meteo
         Dim newCurrCharIndex As Integer = firstCharIndexOfCurrentLine + numCR - 1
 
         Dim testoInformatoRigaCorrente As String = ""
-        Dim zz As Integer = 0
+        Dim posCursore As Integer = 0
         Dim inizio As Integer = -1
         Dim fine As Integer = -1
 
 
-        Call getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, zz, inizio, fine)
+        Call getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, posCursore, inizio, fine)
 
         ' Calcolo il primo e l'ultimo carattere della riga cliccata
         Dim startCharIndexOfLine As Integer = firstCharIndexOfCurrentLine
@@ -554,13 +554,13 @@ Public Class Meteo
         iCurrentVideoLine = WebText.GetLineFromCharIndex(firstCharIndexOfCurrentLine)
 
         Dim testoInformatoRigaCorrente As String = ""
-        Dim zz As Integer = 0
+        Dim posCursore As Integer = 0
         Dim inizio As Integer = -1
         Dim fine As Integer = -1
 
         'Ottengo il testo della prima riga
-        Call getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, zz, inizio, fine)
-        Braille.BrailleOutString(testoInformatoRigaCorrente, Len(testoInformatoRigaCorrente), True, zz, inizio - firstCharIndexOfCurrentLine, fine - firstCharIndexOfCurrentLine)
+        Call getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, posCursore, inizio, fine)
+        Braille.BrailleOutString(testoInformatoRigaCorrente, Len(testoInformatoRigaCorrente), True, posCursore, inizio - firstCharIndexOfCurrentLine, fine - firstCharIndexOfCurrentLine)
         Speech.SayString(testoInformatoRigaCorrente, 1)
 
     End Sub
@@ -1215,13 +1215,13 @@ Public Class Meteo
 
 
                 Dim testoInformatoRigaCorrente As String = ""
-                Dim zz As Integer = 0
+                Dim posCursore As Integer = 0
                 Dim inizio As Integer = -1
                 Dim fine As Integer = -1
 
                 'Ottengo il testo della riga corrente "normalizzata" nel caso venga letto il numero di riga
-                Call getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, zz, inizio, fine)
-                Braille.BrailleOutString(testoInformatoRigaCorrente, Len(testoInformatoRigaCorrente), True, zz, inizio - firstCharIndexOfCurrentLine, fine - firstCharIndexOfCurrentLine)
+                Call getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, posCursore, inizio, fine)
+                Braille.BrailleOutString(testoInformatoRigaCorrente, Len(testoInformatoRigaCorrente), True, posCursore, inizio - firstCharIndexOfCurrentLine, fine - firstCharIndexOfCurrentLine)
 
                 'Se è cambiato il testo selezionato lo leggo
                 sSelectedText = WebText.SelectedText.ToString()
@@ -1466,14 +1466,14 @@ LeggiRiga:
 
                         Dim firstCharIndexOfCurrentLine As Integer = WebText.GetFirstCharIndexOfCurrentLine
                         Dim testoInformatoRigaCorrente As String = ""
-                        Dim zz As Integer = 0
+                        Dim posCursore As Integer = 0
                         Dim inizio As Integer = -1
                         Dim fine As Integer = -1
 
                         'Ottengo il testo della prima riga
-                        Call Common.getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, zz, inizio, fine)
+                        Call Common.getCurrentTesto1RowAtScreen(WebText, firstCharIndexOfCurrentLine, iCurrentVideoLine, testoInformatoRigaCorrente, posCursore, inizio, fine)
                         System.Windows.Forms.Application.DoEvents()
-                        Call Braille.BrailleOutString(testoInformatoRigaCorrente, Len(testoInformatoRigaCorrente), True, zz, inizio - firstCharIndexOfCurrentLine, fine - firstCharIndexOfCurrentLine)
+                        Call Braille.BrailleOutString(testoInformatoRigaCorrente, Len(testoInformatoRigaCorrente), True, posCursore, inizio - firstCharIndexOfCurrentLine, fine - firstCharIndexOfCurrentLine)
                     End If
                 End If
 

@@ -81,11 +81,11 @@ Public Class WebTelevideo
         Dim offset As Integer = iFirstCharIndexOfCurrentLine + numCR - 1
 
         Dim strRow As String = ""
-        Dim iStartOfLine As Integer = 0
+        Dim iCursorPosition As Integer = 0
         Dim iFirstCharPositionAtScreen As Integer = -1
         Dim iLastCharPositionAtScreen As Integer = -1
 
-        Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iStartOfLine, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
+        Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iCursorPosition, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
 
         Dim iEndOfLine As Integer = iFirstCharIndexOfCurrentLine + strRow.Length - 1
 
@@ -106,11 +106,11 @@ Public Class WebTelevideo
         Dim offset As Integer = iFirstCharIndexOfCurrentLine + numCR - 1
 
         Dim strRow As String = ""
-        Dim iStartOfLine As Integer = 0
+        Dim iCursorPosition As Integer = 0
         Dim iFirstCharPositionAtScreen As Integer = -1
         Dim iLastCharPositionAtScreen As Integer = -1
 
-        Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iStartOfLine, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
+        Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iCursorPosition, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
 
         Dim iEndOfLine As Integer = iFirstCharIndexOfCurrentLine + strRow.Length - 1
 
@@ -288,13 +288,13 @@ Public Class WebTelevideo
         Dim iFirstCharIndexOfCurrentLine As Integer = WebText.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = WebText.GetLineFromCharIndex(iFirstCharIndexOfCurrentLine)
         Dim strRow As String = ""
-        Dim iStartOfLine As Integer = 0
+        Dim iCursorPosition As Integer = 0
         Dim iFirstCharPositionAtScreen As Integer = -1
         Dim iLastCharPositionAtScreen As Integer = -1
 
-        Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iStartOfLine, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
+        Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iCursorPosition, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
 
-        Braille.BrailleOutString(strRow, Len(strRow), True, iStartOfLine, iFirstCharPositionAtScreen - iFirstCharIndexOfCurrentLine, iLastCharPositionAtScreen - iFirstCharIndexOfCurrentLine)
+        Braille.BrailleOutString(strRow, Len(strRow), True, iCursorPosition, iFirstCharPositionAtScreen - iFirstCharIndexOfCurrentLine, iLastCharPositionAtScreen - iFirstCharIndexOfCurrentLine)
         Speech.SayString(strRow, 1)
     End Sub
 
@@ -708,15 +708,15 @@ GestisciMenuPrincipale:
         Dim iFirstCharIndexOfCurrentLine As Integer = WebText.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = WebText.GetLineFromCharIndex(iFirstCharIndexOfCurrentLine)
         Dim strRow As String = ""
-        Dim iStartOfLine As Integer = 0
+        Dim iCursorPosition As Integer = 0
         Dim iFirstCharPositionAtScreen As Integer = -1
         Dim iLastCharPositionAtScreen As Integer = -1
 
-        Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iStartOfLine, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
+        Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iCursorPosition, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
 
         ' Braille gets the current row on every key release, with the visible part given as
         ' offsets from the row start.
-        Braille.BrailleOutString(strRow, Len(strRow), True, iStartOfLine, iFirstCharPositionAtScreen - iFirstCharIndexOfCurrentLine, iLastCharPositionAtScreen - iFirstCharIndexOfCurrentLine)
+        Braille.BrailleOutString(strRow, Len(strRow), True, iCursorPosition, iFirstCharPositionAtScreen - iFirstCharIndexOfCurrentLine, iLastCharPositionAtScreen - iFirstCharIndexOfCurrentLine)
 
         ' When a key changes the selection, the new selection is spoken instead of the
         ' key-specific message.
@@ -889,13 +889,13 @@ G1:
                 If Common.useBraille = True Then
                     Dim iFirstCharIndexOfCurrentLine As Integer = WebText.GetFirstCharIndexOfCurrentLine()
                     Dim strRow As String = ""
-                    Dim iStartOfLine As Integer = 0
+                    Dim iCursorPosition As Integer = 0
                     Dim iFirstCharPositionAtScreen As Integer = -1
                     Dim iLastCharPositionAtScreen As Integer = -1
 
-                    Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iStartOfLine, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
+                    Common.getCurrentTesto1RowAtScreen(WebText, iFirstCharIndexOfCurrentLine, iCurrentVideoLine, strRow, iCursorPosition, iFirstCharPositionAtScreen, iLastCharPositionAtScreen)
                     Application.DoEvents()
-                    Braille.BrailleOutString(strRow, Len(strRow), True, iStartOfLine, iFirstCharPositionAtScreen - iFirstCharIndexOfCurrentLine, iLastCharPositionAtScreen - iFirstCharIndexOfCurrentLine)
+                    Braille.BrailleOutString(strRow, Len(strRow), True, iCursorPosition, iFirstCharPositionAtScreen - iFirstCharIndexOfCurrentLine, iLastCharPositionAtScreen - iFirstCharIndexOfCurrentLine)
                 End If
             End If
         End If

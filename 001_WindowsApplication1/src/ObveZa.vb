@@ -65,14 +65,14 @@ Module ObveZa
 
         Try
 
-            Dim Query As String = "Provider=Microsoft.JET.OLEDB.4.0;Data Source="
-            Query = Query + Common.NOME_FILE_DB_OBVEZA
+            Dim sConnessione As String = "Provider=Microsoft.JET.OLEDB.4.0;Data Source="
+            sConnessione = sConnessione + Common.NOME_FILE_DB_OBVEZA
 
             ' Mono has no OleDb: its OleDbConnection throws from the constructor and again from the
             ' finalizer of the half-made object, which ends the program. On Mono the database is
             ' therefore not opened, and the error below is shown.
             If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotSupportedException("OleDb is not implemented.")
-            DbCon = New OleDbConnection(Query)
+            DbCon = New OleDbConnection(sConnessione)
             DbCon.Open()
 
             Dim sSQL As String
@@ -239,7 +239,7 @@ Module ObveZa
         Catch ex As Exception
 
 
-            ' Any failure, in the query, the archive read or the viewer, ends the whole search
+            ' Any failure, in the sConnessione, the archive read or the viewer, ends the whole search
             ' with this one message.
             Dim messaggiotesto As New Messaggio()
 
@@ -339,10 +339,10 @@ Module ObveZa
 
         Try
 
-            Dim Query As String = "Provider=Microsoft.JET.OLEDB.4.0;Data Source="
-            Query = Query + Common.NOME_FILE_DB_OBVEZA
+            Dim sConnessione As String = "Provider=Microsoft.JET.OLEDB.4.0;Data Source="
+            sConnessione = sConnessione + Common.NOME_FILE_DB_OBVEZA
 
-            DbCon = New OleDbConnection(Query)
+            DbCon = New OleDbConnection(sConnessione)
             DbCon.Open()
 
 

@@ -98,7 +98,7 @@ Public Class SlotMachine
             End If
             If rs.Value = "" Then Continue Do
 
-            Dim dGam As Integer = CInt(rs.Value)
+            Dim iPuntata As Integer = CInt(rs.Value)
             ' Must be True before GiocaAllaSlot so that Escape is ignored during the spin.
             Me.bStaGirandoLaRuota = True
             Me.GiocaAllaSlot()
@@ -106,7 +106,7 @@ Public Class SlotMachine
             Me.bStaGirandoLaRuota = False
             ' Net change to the cash is the bet times the multiplier minus the bet. With a bet of
             ' 10, a Bar triple (10) gives +90, a pair (3) gives +20 and no match (0) gives -10.
-            Dim iVincita As Integer = dGam * Me.iPunteggio - dGam
+            Dim iVincita As Integer = iPuntata * Me.iPunteggio - iPuntata
             Me.iCash += iVincita
             Dim m As New Messaggio
             If iVincita > 0 Then

@@ -222,15 +222,15 @@ Module SpeechRecognition
                 End If
             Next
 
-            Dim gbBuilder As New GrammarBuilder()
+            Dim grammarBuilder As New GrammarBuilder()
             ' The grammar culture must match the recognizer culture, or LoadGrammar rejects the
             ' grammar.
-            gbBuilder.Culture = New CultureInfo(strCulture)
+            grammarBuilder.Culture = New CultureInfo(strCulture)
             ' A single Choices element means one utterance matches exactly one whole phrase from
             ' the list.
-            gbBuilder.Append(strChoices)
+            grammarBuilder.Append(strChoices)
 
-            Dim gLoader As Grammar = New Grammar(gbBuilder)
+            Dim gLoader As Grammar = New Grammar(grammarBuilder)
             SpeechRecognitionEngine.LoadGrammar(gLoader)
 
             ' Register for the events

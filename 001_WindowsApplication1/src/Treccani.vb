@@ -666,7 +666,7 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
         Dim s2Choice As New SiNo
         Dim mConverter As New Messaggio
         Dim iIndice As Integer = 0
-        Dim iIndiceTorrente As Integer
+        Dim iUltimaScelta As Integer
         Dim sComando As String = ""
 
 
@@ -692,15 +692,15 @@ Public Class Treccani : Inherits Winlucy.GUI.WinlucyForm
 
         ' -1 means nothing has been chosen yet. After the first choice, the menu reopens on the
         ' entry chosen last.
-        iIndiceTorrente = -1
+        iUltimaScelta = -1
         Do
-            If (iIndiceTorrente <> -1) Then
-                sel.iElemToSelect = iIndiceTorrente
+            If (iUltimaScelta <> -1) Then
+                sel.iElemToSelect = iUltimaScelta
             End If
             sel.ShowDialog()
 
             If sel.escape = False Then
-                iIndiceTorrente = sel.iResult
+                iUltimaScelta = sel.iResult
                 sComando = sel.sResult
 
                 ' Every command other than the legend and the two information texts falls through

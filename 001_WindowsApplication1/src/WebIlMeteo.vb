@@ -903,29 +903,29 @@ Public Class Meteo
                 ' there, shows the main menu again, and any other choice ends the handler.
                 While True
 
-                    Dim sResult As New SelezionaStringaInLista()
-                    sResult.sLabel = gsMsg_SelezionaSpazio
+                    Dim menuMeteo As New SelezionaStringaInLista()
+                    menuMeteo.sLabel = gsMsg_SelezionaSpazio
                     iCont = 0
 
                     ' iCont follows the For Each position, so each list is read by index from 0.
                     For Each s2 In Elenco_Menu_Internet_IlMeteo
-                        ReDim Preserve sResult.stringhe(iCont)
-                        sResult.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo(iCont)
+                        ReDim Preserve menuMeteo.stringhe(iCont)
+                        menuMeteo.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo(iCont)
                         iCont = iCont + 1
                     Next
 
-                    sResult.ShowDialog()
+                    menuMeteo.ShowDialog()
 
 
-                    If sResult.escape Then
+                    If menuMeteo.escape Then
 
                         Exit While
 
                     Else
 
-                        Dim sResult1 As New SelezionaStringaInLista()
+                        Dim sottomenu As New SelezionaStringaInLista()
 
-                        Select Case sResult.sResult
+                        Select Case menuMeteo.sResult
 
 
                             Case gsMenu_TornaAllaPagina
@@ -933,21 +933,21 @@ Public Class Meteo
                                 Exit Sub
                             Case gsMenu_Documento
 
-                                sResult1.sLabel = gsMsg_SelezionaSpazio
+                                sottomenu.sLabel = gsMsg_SelezionaSpazio
                                 iCont = 0
 
                                 For Each s2 In Elenco_Menu_Internet_IlMeteo_Documento
-                                    ReDim Preserve sResult1.stringhe(iCont)
-                                    sResult1.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo_Documento(iCont)
+                                    ReDim Preserve sottomenu.stringhe(iCont)
+                                    sottomenu.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo_Documento(iCont)
                                     iCont = iCont + 1
                                 Next
 
-                                sResult1.ShowDialog()
+                                sottomenu.ShowDialog()
 
-                                If sResult1.escape = False Then
+                                If sottomenu.escape = False Then
 
 
-                                    Select Case sResult1.sResult
+                                    Select Case sottomenu.sResult
 
                                         Case gsMenu_SalvaDocumento
 
@@ -1014,21 +1014,21 @@ Public Class Meteo
 
                             Case gsMenu_Modifica
 
-                                sResult1.sLabel = gsMsg_SelezionaSpazio
+                                sottomenu.sLabel = gsMsg_SelezionaSpazio
                                 iCont = 0
 
                                 For Each s2 In Elenco_Menu_Internet_IlMeteo_Modifica
-                                    ReDim Preserve sResult1.stringhe(iCont)
-                                    sResult1.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo_Modifica(iCont)
+                                    ReDim Preserve sottomenu.stringhe(iCont)
+                                    sottomenu.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo_Modifica(iCont)
                                     iCont = iCont + 1
                                 Next
 
-                                sResult1.ShowDialog()
+                                sottomenu.ShowDialog()
 
-                                If sResult1.escape = False Then
+                                If sottomenu.escape = False Then
 
 
-                                    Select Case sResult1.sResult
+                                    Select Case sottomenu.sResult
 
 
                                         Case gsMenu_InizioSelezione
@@ -1061,21 +1061,21 @@ Public Class Meteo
 
                             Case gsMenu_Vai
 
-                                sResult1.sLabel = gsMsg_SelezionaSpazio
+                                sottomenu.sLabel = gsMsg_SelezionaSpazio
                                 iCont = 0
 
                                 For Each s2 In Elenco_Menu_Internet_IlMeteo_Vai
-                                    ReDim Preserve sResult1.stringhe(iCont)
-                                    sResult1.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo_Vai(iCont)
+                                    ReDim Preserve sottomenu.stringhe(iCont)
+                                    sottomenu.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo_Vai(iCont)
                                     iCont = iCont + 1
                                 Next
 
-                                sResult1.ShowDialog()
+                                sottomenu.ShowDialog()
 
-                                If sResult1.escape = False Then
+                                If sottomenu.escape = False Then
 
 
-                                    Select Case sResult1.sResult
+                                    Select Case sottomenu.sResult
 
 
                                         Case gsMenu_Trova
@@ -1122,21 +1122,21 @@ Public Class Meteo
 
                             Case gsMenu_Leggi
 
-                                sResult1.sLabel = gsMsg_SelezionaSpazio
+                                sottomenu.sLabel = gsMsg_SelezionaSpazio
                                 iCont = 0
 
                                 For Each s2 In Elenco_Menu_Internet_IlMeteo_Leggi
-                                    ReDim Preserve sResult1.stringhe(iCont)
-                                    sResult1.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo_Leggi(iCont)
+                                    ReDim Preserve sottomenu.stringhe(iCont)
+                                    sottomenu.stringhe(iCont) = Elenco_Menu_Internet_IlMeteo_Leggi(iCont)
                                     iCont = iCont + 1
                                 Next
 
-                                sResult1.ShowDialog()
+                                sottomenu.ShowDialog()
 
-                                If sResult1.escape = False Then
+                                If sottomenu.escape = False Then
 
 
-                                    Select Case sResult1.sResult
+                                    Select Case sottomenu.sResult
 
                                         Case gsMenu_LeggiTestoSel
                                             LeggiIlTestoSelezionato(WebText)

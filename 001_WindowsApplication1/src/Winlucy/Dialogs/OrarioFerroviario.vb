@@ -250,18 +250,18 @@ Public Class OrarioFerroviario
 #Region "RECUPERO DATI SITO"
 
     Private Function RestituisciDatiRichiesta(sResource As String) As [String]
-        Dim Credit As [String]
+        Dim sDati As [String]
         Try
             ' Creo le credenziali come null, così si connette senza autenticazione
             Dim myCreds As NetworkCredential = Nothing
 
             ' Nothing credentials send the request without authentication.
-            Credit = RetrieveUri(sResource, myCreds)
+            sDati = RetrieveUri(sResource, myCreds)
         Catch ex As Exception
-            Credit = Nothing
+            sDati = Nothing
         End Try
 
-        Return Credit
+        Return sDati
     End Function
 
     ''' <summary>

@@ -315,7 +315,7 @@ Public Class FileDownloadViaHttp
     End Sub
 
     Private Sub MessaggioTesto_KeyPress(sender As Object, e As KeyPressEventArgs) Handles MessaggioTesto.KeyPress
-        If (e.KeyChar = Chr(27)) Then
+        If (e.KeyChar = ChrW(Keys.Escape)) Then
             Dim SiNo As New SiNo
             SiNo.sLabel = gsMsg_AnnullareDownload
             SiNo.ShowDialog()

@@ -443,7 +443,7 @@ Public Class FileManager
                 End If
 
             End If
-        ElseIf e.KeyChar = Chr(27) Then
+        ElseIf e.KeyChar = ChrW(Keys.Escape) Then
             ' comportarsi in modi diversi a seconda al'annidamento corrente
             If livelloAnnidamento = 0 Then
                 ' escape set to True tells the caller the form was left with Esc from the drive

@@ -762,8 +762,7 @@ Partial Public Class Form1
     Private Sub Listbox1KeyPress(sender As Object, e As KeyPressEventArgs) Handles ListBox1.KeyPress
         Dim c As Char = (e.KeyChar)
         Select Case c
-            ' Chr(13) is the Enter key.
-            Case Chr(13)
+            Case ChrW(Keys.Enter)
                 DoEnter1()
         End Select
 
@@ -787,10 +786,10 @@ Partial Public Class Form1
     Private Sub Listbox2KeyPress(sender As Object, e As KeyPressEventArgs) Handles ListBox2.KeyPress
         Dim c As Char = (e.KeyChar)
         Select Case c
-            ' Enter opens the second-level choice and Escape (Chr(27)) leaves the second level.
-            Case Chr(13)
+            ' Enter opens the second-level choice and Escape leaves the second level.
+            Case ChrW(Keys.Enter)
                 DoEnter2()
-            Case Chr(27)
+            Case ChrW(Keys.Escape)
                 DoExit2()
 
         End Select

@@ -70,11 +70,11 @@ Public Class Messaggio
     Private Sub Messaggio_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
 
         If Not justLoaded Then
-            If e.KeyChar = ChrW(13) Then
+            If e.KeyChar = ChrW(Keys.Enter) Then
                 escape = False
                 Me.Close()
                 e.Handled = True
-            ElseIf e.KeyChar = ChrW(27) Then
+            ElseIf e.KeyChar = ChrW(Keys.Escape) Then
                 escape = True
                 Me.Close()
                 e.Handled = True
@@ -95,9 +95,9 @@ Public Class Messaggio
     Private Sub ZoomBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ZoomBox1.KeyPress
 
         If Not justLoaded Then
-            If e.KeyChar = ChrW(13) Then ' or chr(27) for ESC....
+            If e.KeyChar = ChrW(Keys.Enter) Then
                 Me.Close()
-            ElseIf e.KeyChar = ChrW(27) Then
+            ElseIf e.KeyChar = ChrW(Keys.Escape) Then
                 Me.Close()
             End If
         End If

@@ -146,7 +146,7 @@ Public Class SelectFolder
         Dim i As Integer
         Dim ris As Boolean
 
-        If Asc(e.KeyChar) = 13 Then ' ENTER
+        If e.KeyChar = ChrW(Keys.Enter) Then
             If ListBox1.SelectedItem Is Nothing Then Exit Sub
             i = ListBox1.SelectedIndex
             sResult = ListBox1.SelectedItem.ToString
@@ -189,7 +189,7 @@ Public Class SelectFolder
 
             End If
 
-        ElseIf Asc(e.KeyChar) = 27 Then ' ESC
+        ElseIf e.KeyChar = ChrW(Keys.Escape) Then
             escape = True
             Me.Close()
             Exit Sub

@@ -88,13 +88,13 @@ Public Class SelezionaSintesiInLista
 
     Private Sub ListBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ListBox1.KeyPress
 
-        If Asc(e.KeyChar) = 13 Then ' ENTER
+        If e.KeyChar = ChrW(Keys.Enter) Then
             sResult = ListBox1.SelectedItem.ToString
             iResult = ListBox1.SelectedIndex
             Me.Close()
             Exit Sub
 
-        ElseIf Asc(e.KeyChar) = 27 Then ' ESC
+        ElseIf e.KeyChar = ChrW(Keys.Escape) Then
             escape = True
             Me.Close()
             Exit Sub

@@ -108,7 +108,7 @@ Public Class SelezionaStringaInLista
             Me.DialogResult = Windows.Forms.DialogResult.OK
             e.Handled = True
         Else
-            If e.KeyChar = Chr(27) Then
+            If e.KeyChar = ChrW(Keys.Escape) Then
                 escape = True
                 Me.DialogResult = Windows.Forms.DialogResult.Cancel
                 e.Handled = True

@@ -73,7 +73,7 @@ Public Class SiNo
             Exit Sub
         End If
 
-        If e.KeyChar <> Chr(27) Then Exit Sub
+        If e.KeyChar <> ChrW(Keys.Escape) Then Exit Sub
         escape = True
         Me.Close()
     End Sub

@@ -1259,22 +1259,22 @@ RigaCorrente:
 
         ' Any typed character ends automatic reading.
         StopAutoRead()
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             ' For a form shown with ShowDialog, setting DialogResult ends the dialog: Enter
             ' returns OK and Escape returns Cancel.
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Exit Sub
-        ElseIf e.KeyChar = Chr(27) Then
+        ElseIf e.KeyChar = ChrW(Keys.Escape) Then
             Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         End If
 
     End Sub
 
     Private Sub VisualizzaTesto_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ChrW(Keys.Enter) Then
             ' Here both Enter and Escape close the form without setting a DialogResult.
             Me.Close()
-        ElseIf e.KeyChar = Chr(27) Then
+        ElseIf e.KeyChar = ChrW(Keys.Escape) Then
             Me.Close()
         End If
     End Sub

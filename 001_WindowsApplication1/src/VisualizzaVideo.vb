@@ -75,8 +75,8 @@ Public Class VisualizzaVideo
     End Sub
 
     Private Sub AxWindowsMediaPlayer1_KeyPressEvent(sender As Object, e As AxWMPLib._WMPOCXEvents_KeyPressEvent) Handles AxWindowsMediaPlayer1.KeyPressEvent
-        ' 27 is the Escape key code; the KeyUp handler below checks the same key.
-        If e.nKeyAscii = 27 Then
+        ' The KeyUp handler below checks the same key.
+        If e.nKeyAscii = Keys.Escape Then
             Try
                 AxWindowsMediaPlayer1.close()
                 AxWindowsMediaPlayer1.Dispose()
@@ -90,7 +90,7 @@ Public Class VisualizzaVideo
     End Sub
 
     Private Sub AxWindowsMediaPlayer1_KeyUpEvent(sender As Object, e As AxWMPLib._WMPOCXEvents_KeyUpEvent) Handles AxWindowsMediaPlayer1.KeyUpEvent
-        If e.nKeyCode = 27 Then
+        If e.nKeyCode = Keys.Escape Then
             Try
                 AxWindowsMediaPlayer1.close()
                 AxWindowsMediaPlayer1.Dispose()

@@ -1809,14 +1809,14 @@ verificaIndirizzo:
     Private Sub WebBrowserFree_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         ' Escape stops speech and closes the form. WebText handles the same key in its own
         ' KeyPress.
-        If e.KeyChar = Chr(27) Then
+        If e.KeyChar = ChrW(Keys.Escape) Then
             StopAutoRead()
             Me.Close()
         End If
     End Sub
 
     Private Sub WebText_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles WebText.KeyPress
-        If e.KeyChar = Chr(27) Then
+        If e.KeyChar = ChrW(Keys.Escape) Then
             StopAutoRead()
             Me.Close()
         End If

@@ -1117,7 +1117,7 @@ Public Class WebGiornaliCorriere
     ''' </summary>
     Private Sub WebText_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles WebText.KeyPress
         If Not caricamentoCompletato Then
-            If e.KeyChar = Chr(27) Then
+            If e.KeyChar = ChrW(Keys.Escape) Then
                 Dim msg As New SiNo
                 msg.sLabel = gsMsg_AnnullareDownload
                 msg.ShowDialog()

@@ -1517,7 +1517,7 @@ LeggiRiga:
     ''' Escape stops reading and closes the form whether the form or the text box receives the key.
     ''' </summary>
     Private Sub WebIlMeteo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
-        If e.KeyChar = ChrW(27) Then
+        If e.KeyChar = ChrW(Keys.Escape) Then
             Call StopAutoRead()
             Me.Close()
         End If
@@ -1526,7 +1526,7 @@ LeggiRiga:
 
     Private Sub WebText_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles WebText.KeyPress
 
-        If e.KeyChar = ChrW(27) Then
+        If e.KeyChar = ChrW(Keys.Escape) Then
             Call StopAutoRead()
             Me.Close()
         End If

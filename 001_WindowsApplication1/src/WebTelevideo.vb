@@ -962,14 +962,14 @@ G1:
 
     Private Sub WebTelevideo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         ' Escape stops any speech and closes the form, from either the form or WebText.
-        If e.KeyChar = ChrW(27) Then
+        If e.KeyChar = ChrW(Keys.Escape) Then
             StopAutoRead()
             Me.Close()
         End If
     End Sub
 
     Private Sub WebText_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles WebText.KeyPress
-        If e.KeyChar = ChrW(27) Then
+        If e.KeyChar = ChrW(Keys.Escape) Then
             StopAutoRead()
             Me.Close()
         End If

@@ -70,8 +70,8 @@ Public Class Audioteca
 #Region "menu 1"
     Private Sub Listbox1KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ListBox1.KeyPress
         Select Case e.KeyChar
-            Case Chr(13) : DoEnter1()
-            Case Chr(27) : DoExit1()
+            Case ChrW(Keys.Enter) : DoEnter1()
+            Case ChrW(Keys.Escape) : DoExit1()
         End Select
     End Sub
     Private Sub ListBox1Enter(ByVal l As WinlucyListbox, ByVal s As String) Handles ListBox1.EnterCommand

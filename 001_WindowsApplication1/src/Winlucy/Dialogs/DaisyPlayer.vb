@@ -108,7 +108,7 @@ Partial Public Class DaisyPlayer
     Private Sub Listbox1KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ListBox1.KeyPress
         Select Case e.KeyChar
             Case ControlChars.Cr : Me.DoEnter1()
-            Case ChrW(27) : Me.DoExit1()
+            Case ChrW(Keys.Escape) : Me.DoExit1()
         End Select
     End Sub
 
@@ -159,7 +159,7 @@ Partial Public Class DaisyPlayer
     Private Sub Listbox2KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ListBox2.KeyPress
         Select Case e.KeyChar
             Case ControlChars.Cr : Me.DoEnter2()
-            Case ChrW(27) : Me.DoExit2()
+            Case ChrW(Keys.Escape) : Me.DoExit2()
         End Select
     End Sub
 

@@ -423,7 +423,7 @@ Public Class WinlucyRichiediStringa
             Exit Sub
         End If
         ' Enter and Escape are already handled in KeyDown; this keeps the beep away.
-        If e.KeyChar = ChrW(13) Or e.KeyChar = ChrW(27) Then
+        If e.KeyChar = ChrW(Keys.Enter) Or e.KeyChar = ChrW(Keys.Escape) Then
             e.Handled = True
             Exit Sub
         End If

@@ -681,7 +681,7 @@ Public Class EditorCorpoMessaggio
             ' that row is not read a second time.
             If iCurrentVideoLine <> iCurrentVideoLineOld Then
                 iCurrentVideoLineOld = iCurrentVideoLine
-                If s = "" Or s = vbCr Or Trim(s) = "" Or s = Chr(10) Then
+                If s = "" Or s = vbCr Or Trim(s) = "" Or s = vbLf Then
                     SayString(gsMsg_RigaVuota, 1)
                 Else
                     SayString(s, 1)

@@ -103,7 +103,7 @@ Partial Public Class Form1
                             Dim testo As String = ""
                             testo = Almanacco.GetAlmanaccoFromTelevideo()
                             If (testo <> "") Then
-                                testo = testo & Chr(13) & Chr(10) & " " & Common.gsMsg_PremiInvioPerCont
+                                testo = testo & vbCrLf & " " & Common.gsMsg_PremiInvioPerCont
                                 Dim dlg As New VisualizzaTesto
                                 dlg.sTestoDaVisualizzare = testo
                                 dlg.bLetturaAutomatica = Common.gbAutoReadMode
@@ -523,7 +523,7 @@ Partial Public Class Form1
             Return
         End If
         pwd = dlg30.Value
-        Dim sText As String = nome & Chr(13) & Chr(10) & cognome & Chr(13) & Chr(10) & email & Chr(13) & Chr(10) & pwd
+        Dim sText As String = nome & vbCrLf & cognome & vbCrLf & email & vbCrLf & pwd
 
         Try
             Dim myaccount As EMAIL_ACCOUNT

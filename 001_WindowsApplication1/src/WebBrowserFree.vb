@@ -1489,7 +1489,7 @@ mostraElenco:
                     iCurrentVideoLineOld = iCurrentVideoLine
                     ' Lines holding nothing, a lone CR or LF, or a non-breaking space (ChrW(160))
                     ' are announced as empty.
-                    If sDaLeggere = "" Or sDaLeggere = Chr(13) Or Trim(sDaLeggere) = ChrW(160) Or sDaLeggere = Chr(10) Then
+                    If sDaLeggere = "" Or sDaLeggere = vbCr Or Trim(sDaLeggere) = ChrW(160) Or sDaLeggere = vbLf Then
                         SayString(gsMsg_RigaVuota, 1)
                     Else
                         SayString(sDaLeggere, 1)
@@ -1509,7 +1509,7 @@ mostraElenco:
         For Each link As HtmlElement In htmlElColLinks
             If Not link.InnerText Is Nothing Then
                 If Trim(link.InnerText) <> "" Then
-                    s = s & Trim(link.InnerText) & Chr(13) & Chr(10)
+                    s = s & Trim(link.InnerText) & vbCrLf
                 End If
             End If
         Next
@@ -1527,7 +1527,7 @@ mostraElenco:
         For Each link As HtmlElement In htmlElColLinks
             If Not link.InnerText Is Nothing Then
                 If Trim(link.InnerText) <> "" Then
-                    s = s & Trim(link.InnerText) & Chr(13) & Chr(10)
+                    s = s & Trim(link.InnerText) & vbCrLf
                 End If
             End If
         Next

@@ -1436,16 +1436,16 @@ Public Class WebIlMattino
                                     ' Headline, title, subtitle and body are each followed by CR
                                     ' LF, and empty parts are left out.
                                     If Not articoloDaVisualizzare.Occhiello = "" Then
-                                        newText = newText & articoloDaVisualizzare.Occhiello & Chr(13) & Chr(10)
+                                        newText = newText & articoloDaVisualizzare.Occhiello & vbCrLf
                                     End If
                                     If Not articoloDaVisualizzare.Titolo = "" Then
-                                        newText = newText & articoloDaVisualizzare.Titolo & Chr(13) & Chr(10)
+                                        newText = newText & articoloDaVisualizzare.Titolo & vbCrLf
                                     End If
                                     If Not articoloDaVisualizzare.SottoTitolo = "" Then
-                                        newText = newText & articoloDaVisualizzare.SottoTitolo & Chr(13) & Chr(10)
+                                        newText = newText & articoloDaVisualizzare.SottoTitolo & vbCrLf
                                     End If
                                     If Not articoloDaVisualizzare.Testo = "" Then
-                                        newText = newText & articoloDaVisualizzare.Testo & Chr(13) & Chr(10)
+                                        newText = newText & articoloDaVisualizzare.Testo & vbCrLf
                                     End If
                                     Dim fmV As New VisualizzaTesto()
                                     fmV.sTestoDaVisualizzare = newText

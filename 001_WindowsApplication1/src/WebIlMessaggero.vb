@@ -606,7 +606,7 @@ xxx:            Dim scegliMenu As New SelezionaStringaInLista
 LeggiRiga:
                 If iCurrentVideoLine <> iCurrentVideoLineOld Then
                     iCurrentVideoLineOld = iCurrentVideoLine
-                    If sRiga = "" Or sRiga = (CType(Chr(13), String)) Or Trim(sRiga) = "" Or sRiga = (CType(Chr(10), String)) Then
+                    If sRiga = "" Or sRiga = vbCr Or Trim(sRiga) = "" Or sRiga = vbLf Then
                         SayString(gsMsg_RigaVuota, 1)
                     Else
                         SayString(sRiga, 1)
@@ -1618,16 +1618,16 @@ ReSelectSezione:
                                 ' title, subtitle, body, each ending with CR LF.
                                 Dim sArt As String = ""
                                 If art.Occhiello <> "" Then
-                                    sArt &= art.Occhiello & Chr(13) & Chr(10)
+                                    sArt &= art.Occhiello & vbCrLf
                                 End If
                                 If art.Titolo <> "" Then
-                                    sArt &= art.Titolo & Chr(13) & Chr(10)
+                                    sArt &= art.Titolo & vbCrLf
                                 End If
                                 If art.SottoTitolo <> "" Then
-                                    sArt &= art.SottoTitolo & Chr(13) & Chr(10)
+                                    sArt &= art.SottoTitolo & vbCrLf
                                 End If
                                 If art.Testo <> "" Then
-                                    sArt &= art.Testo & Chr(13) & Chr(10)
+                                    sArt &= art.Testo & vbCrLf
                                 End If
                                 Dim d As New VisualizzaTesto
                                 d.sTestoDaVisualizzare = sArt

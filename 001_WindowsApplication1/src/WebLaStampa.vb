@@ -513,7 +513,7 @@ Public Class WebLaStampa
 
                 ' Empty rows and rows made only of a line break are announced with the empty-row
                 ' message instead of being spoken as text.
-                If CurrentRow = "" Or CurrentRow = Chr(13) Or Trim(CurrentRow) = "" Or CurrentRow = Chr(10) Then
+                If CurrentRow = "" Or CurrentRow = vbCr Or Trim(CurrentRow) = "" Or CurrentRow = vbLf Then
                     Speech.SayString(Common.gsMsg_RigaVuota, 1)
                 Else
                     Speech.SayString(CurrentRow, 1)

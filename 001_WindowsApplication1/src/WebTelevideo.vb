@@ -784,7 +784,7 @@ G1:
                     ' lone line break is announced as an empty row.
                     If iCurrentVideoLine <> iCurrentVideoLineOld Then
                         iCurrentVideoLineOld = iCurrentVideoLine
-                        If strRow = "" Or Chr(13) = strRow Or Trim(strRow) = "" Or strRow = Chr(10) Then
+                        If strRow = "" Or vbCr = strRow Or Trim(strRow) = "" Or strRow = vbLf Then
                             Speech.SayString(Common.gsMsg_RigaVuota, 1)
                             Exit Sub
                         End If

@@ -1434,10 +1434,7 @@ Public Class Briscola
             DaiLeCarte()
             AggiornaCarteAVideo()
 
-            Dim stempbrisc As String = ""
-            stempbrisc = GetNomeCarta(cartaScopertaSulTavolo)
-
-            msg = Common.gsMenu_GamesBriscola & vbCrLf & stempbrisc & vbCrLf & Trim(Common.gsMsg_SpazioPremiInvio)
+            msg = Common.gsMenu_GamesBriscola & vbCrLf & GetNomeCarta(cartaScopertaSulTavolo) & vbCrLf & Trim(Common.gsMsg_SpazioPremiInvio)
             finestraMessaggio.sLabel = msg
             finestraMessaggio.ShowDialog()
             ' start esp 2.6.1

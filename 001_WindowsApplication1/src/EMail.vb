@@ -1283,7 +1283,7 @@ Public Class EMail
     End Sub
 
     Private Function RecipientsEmailValidation(ByVal recipient As String) As Boolean
-        Dim separators() As Char = {CType("'", Char), CType(CChar(Microsoft.VisualBasic.vbNullChar), Char), CType(";", Char)}
+        Dim separators() As Char = {CType("'", Char), CChar(Microsoft.VisualBasic.vbNullChar), CType(";", Char)}
         Dim words As String() = recipient.Split(separators)
         Dim i As Integer
         For i = 0 To words.Length - 1

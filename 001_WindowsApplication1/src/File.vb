@@ -1132,8 +1132,7 @@ saltaControlloPDF:
     Public Function LoadTmpPlainTextFile2String(sNomeFile As String, ByRef s As String) As Boolean
 
         Try
-            Dim sss As String = IO.File.ReadAllText(sNomeFile, System.Text.Encoding.UTF7)
-            s = sss
+            s = IO.File.ReadAllText(sNomeFile, System.Text.Encoding.UTF7)
             Return True
         Catch ex As Exception
             Return False

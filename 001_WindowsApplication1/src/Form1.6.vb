@@ -163,7 +163,7 @@ Partial Public Class Form1
         Dim secondInt As Integer = Date.Now.Second
         ' Weekday with the default first day of week returns 1 for Sunday through 7 for Saturday.
         ' GetNomeGiorno receives that number.
-        Dim giornoSettimana As String = Common.GetNomeGiorno(CInt(CStr(Weekday(DateSerial(yearInt, monthInt, dayInt)))))
+        Dim giornoSettimana As String = Common.GetNomeGiorno(Weekday(DateSerial(yearInt, monthInt, dayInt)))
         Dim msg As New Messaggio
         ' The hour is in 24-hour form and neither part is zero-padded; seconds are not spoken.
         ' Example: 9:05 gives "9", the separator text, then "5".

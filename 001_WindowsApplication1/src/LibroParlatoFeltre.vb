@@ -2582,7 +2582,7 @@ ChiediAutore:
                     Exit Sub
                 Else
                     currLibraryIndex = sel.iResult
-                    sLibro = CStr(aNomeFile(currLibraryIndex))
+                    sLibro = aNomeFile(currLibraryIndex)
                     File.ReplaceWrongCharsOnFileName(sLibro)
                     Dim sLink As String = aLink(currLibraryIndex)
                     'Nome della cartella creata dall'estrazione dello zip remoto

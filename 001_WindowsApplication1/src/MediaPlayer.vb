@@ -25,7 +25,7 @@ Public Class MediaPlayer
     Private statoForm As FormState = New FormState()
 
     ''' <summary>
-    ''' Windowless player object owned by this form. Every call goes through the IWMPPlayer4 cast.
+    ''' Windowless player object owned by this form.
     ''' </summary>
     Private WithEvents Player As WindowsMediaPlayer = New WindowsMediaPlayerClass
     ''' <summary>
@@ -140,7 +140,7 @@ Public Class MediaPlayer
 
         If bRadioMode Then
             TextBox4.Text = "Playing"
-            TextBox5.Text = CType(Player, IWMPPlayer4).settings.volume
+            TextBox5.Text = Player.settings.volume
             TextBox4.Focus()
             msg = TextBox4.Text + " " + sNomeRadio
             Call Braille.BrailleOutString(msg, Len(msg))
@@ -156,14 +156,14 @@ Public Class MediaPlayer
         ' A given file starts at once. In folder mode the first track is only loaded, and playback
         ' waits for the user.
         If sFileToOpen <> "" Then
-            CType(Player, IWMPPlayer4).settings.autoStart = True
-            CType(Player, IWMPPlayer4).URL = sFileToOpen
+            Player.settings.autoStart = True
+            Player.URL = sFileToOpen
         Else
-            CType(Player, IWMPPlayer4).settings.autoStart = False
-            CType(Player, IWMPPlayer4).URL = files(0)
+            Player.settings.autoStart = False
+            Player.URL = files(0)
         End If
 
-        CType(Player, IWMPPlayer4).enableContextMenu = False
+        Player.enableContextMenu = False
 
         ' Refreshes the progress display twice a second through updatePlayer.
         With Timer1
@@ -176,7 +176,7 @@ Public Class MediaPlayer
 
     Private Sub MediaPlayer_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         Call StopMusic()
-        CType(Player, IWMPPlayer4).close()
+        Player.close()
     End Sub
 
     Private Sub MediaPlayer_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
@@ -216,15 +216,15 @@ Public Class MediaPlayer
         GUIMode("Play")
         PreviouslyPlaying = CurrentPlaying
         CurrentPlaying = ListaMusica.SelectedIndices(0)
-        CType(Player, IWMPPlayer4).URL = files(CurrentPlaying)
+        Player.URL = files(CurrentPlaying)
         Call updatePlayer()
-        CType(Player, IWMPPlayer4).controls.play()
+        Player.controls.play()
         StartTimerListen()
     End Sub
 
     Private Sub StopMusic()
         StopTimerListen()
-        CType(Player, IWMPPlayer4).controls.stop()
+        Player.controls.stop()
         GUIMode("Stopped")
     End Sub
 
@@ -232,7 +232,7 @@ Public Class MediaPlayer
     ''' Toggles: resumes when paused, otherwise pauses. The listen timer follows the same state.
     ''' </summary>
     Private Sub PauseMusic()
-        If CType(Player, IWMPPlayer4).playState = WMPPlayState.wmppsPaused Then
+        If Player.playState = WMPPlayState.wmppsPaused Then
             StartTimerListen()
             GUIMode("Play")
         Else
@@ -247,8 +247,8 @@ Public Class MediaPlayer
         CurrentPlaying -= 1
         ' Wraps from the first track to the last.
         If (CurrentPlaying < 0) Then CurrentPlaying = files.Count - 1
-        CType(Player, IWMPPlayer4).URL = files(CurrentPlaying)
-        CType(Player, IWMPPlayer4).controls.play()
+        Player.URL = files(CurrentPlaying)
+        Player.controls.play()
         StartTimerListen()
         Call updatePlayer()
         ListaMusica.SetSelected(CurrentPlaying, True)
@@ -259,8 +259,8 @@ Public Class MediaPlayer
         PreviouslyPlaying = CurrentPlaying
         ' Wraps from the last track to the first, e.g. with 5 files index 4 becomes 0.
         CurrentPlaying = (CurrentPlaying + 1) Mod files.Count
-        CType(Player, IWMPPlayer4).URL = files(CurrentPlaying)
-        CType(Player, IWMPPlayer4).controls.play()
+        Player.URL = files(CurrentPlaying)
+        Player.controls.play()
         StartTimerListen()
         updatePlayer()
         ' SetSelected raises SelectedIndexChanged, which announces the new track.
@@ -271,9 +271,9 @@ Public Class MediaPlayer
 
         Select Case (sGuiMode)
             Case "Play"
-                CType(Player, IWMPPlayer4).controls.play()
+                Player.controls.play()
             Case "Paused"
-                CType(Player, IWMPPlayer4).controls.pause()
+                Player.controls.pause()
             ' Nothing to do: StopMusic has already stopped the player before calling this.
             Case "Stopped"
 
@@ -282,11 +282,11 @@ Public Class MediaPlayer
     End Sub
 
     Private Sub SetVolume(v As Integer)
-        CType(Player, IWMPPlayer4).settings.volume = v
+        Player.settings.volume = v
     End Sub
 
     Private Function GetVolume() As Integer
-        Return CType(Player, IWMPPlayer4).settings.volume
+        Return Player.settings.volume
     End Function
 
     ''' <summary>
@@ -295,15 +295,15 @@ Public Class MediaPlayer
     Const MINVOL As Integer = 10
 
     Private Sub VolumeUp()
-        Dim vol As Integer = CType(Player, IWMPPlayer4).settings.volume
+        Dim vol As Integer = Player.settings.volume
         If (vol < 100) Then vol = vol + MINVOL
-        CType(Player, IWMPPlayer4).settings.volume = vol
+        Player.settings.volume = vol
     End Sub
 
     Private Sub VolumeDown()
-        Dim vol As Integer = CType(Player, IWMPPlayer4).settings.volume
+        Dim vol As Integer = Player.settings.volume
         If (vol > 0) Then vol = vol - MINVOL
-        CType(Player, IWMPPlayer4).settings.volume = vol
+        Player.settings.volume = vol
     End Sub
 
     Private Sub Player_MediaError(pMediaObject As Object) Handles Player.MediaError
@@ -330,14 +330,14 @@ Public Class MediaPlayer
                     PreviouslyPlaying = CurrentPlaying
                     CurrentPlaying = (CurrentPlaying + 1) Mod files.Count
                     NextAllowed = False
-                    CType(Player, IWMPPlayer4).URL = files(CurrentPlaying)
-                    CType(Player, IWMPPlayer4).controls.play()
+                    Player.URL = files(CurrentPlaying)
+                    Player.controls.play()
                     NextAllowed = True
                     Call updatePlayer()
                     ListaMusica.SetSelected(CurrentPlaying, True)
                 Case WMPPlayState.wmppsReady
                     If (NextAllowed = True) Then
-                        CType(Player, IWMPPlayer4).controls.play()
+                        Player.controls.play()
                     End If
             End Select
 
@@ -356,8 +356,8 @@ Public Class MediaPlayer
             With TrackPosition
                 .Minimum = 0
                 ' TrackBar positions are whole seconds of the current media.
-                .Maximum = CInt(CType(Player, IWMPPlayer4).currentMedia.duration)
-                Dim currentPos As Integer = CInt(CType(Player, IWMPPlayer4).controls.currentPosition)
+                .Maximum = CInt(Player.currentMedia.duration)
+                Dim currentPos As Integer = CInt(Player.controls.currentPosition)
                 ' Value outside Minimum..Maximum would throw, e.g. before the duration of a new
                 ' track is known.
                 If currentPos >= .Minimum And currentPos <= .Maximum Then
@@ -366,8 +366,8 @@ Public Class MediaPlayer
             End With
 
             ' Update Text-Progress
-            If (CType(Player, IWMPPlayer4).currentMedia.durationString <> "00.00" Or CType(Player, IWMPPlayer4).controls.currentPositionString <> "00.00") And (CType(Player, IWMPPlayer4).currentMedia.durationString <> "" And CType(Player, IWMPPlayer4).controls.currentPositionString <> "") Then
-                TxtProgress.Text = CType(Player, IWMPPlayer4).controls.currentPositionString & " - " & CType(Player, IWMPPlayer4).currentMedia.durationString
+            If (Player.currentMedia.durationString <> "00.00" Or Player.controls.currentPositionString <> "00.00") And (Player.currentMedia.durationString <> "" And Player.controls.currentPositionString <> "") Then
+                TxtProgress.Text = Player.controls.currentPositionString & " - " & Player.currentMedia.durationString
                 ' Kept off the braille display while the menu is open or the window is hidden for
                 ' background play.
                 If inMenu = False And MediaPlayerNascosto = False Then
@@ -407,7 +407,7 @@ Public Class MediaPlayer
 
             ' Escape stops a playing track and repeats its name. When nothing is playing, it
             ' closes the player and the window.
-            If (CType(Player, IWMPPlayer4).playState = WMPPlayState.wmppsPlaying) Then
+            If (Player.playState = WMPPlayState.wmppsPlaying) Then
                 If (ListaMusica.Items.Count > 0 AndAlso (ListaMusica.SelectedIndex >= 0 And ListaMusica.SelectedIndex < ListaMusica.Items.Count)) Then
                     StopMusic()
                     Dim msg As String = ListaMusica.SelectedItem.ToString
@@ -417,7 +417,7 @@ Public Class MediaPlayer
                 End If
             Else
                 Call StopMusic()
-                CType(Player, IWMPPlayer4).close()
+                Player.close()
                 Me.Close()
                 MyBase.Dispose()
             End If
@@ -619,7 +619,7 @@ Public Class MediaPlayer
 
                     Case gsMenu_Esci
                         Call StopMusic()
-                        CType(Player, IWMPPlayer4).close()
+                        Player.close()
                         Me.Close()
                         MyBase.Dispose()
 
@@ -654,7 +654,7 @@ Public Class MediaPlayer
             ' In radio mode Enter or Space toggles pause and updates the status text. In list mode
             ' they play the selected track.
             If bRadioMode = True Then
-                If CType(Player, IWMPPlayer4).playState = WMPPlayState.wmppsPlaying Then
+                If Player.playState = WMPPlayState.wmppsPlaying Then
                     Call PauseMusic()
                     Dim msg As String
                     TextBox4.Text = "Pause"
@@ -680,7 +680,7 @@ Public Class MediaPlayer
         ElseIf e.KeyChar = ChrW(Keys.Escape) Then
             ' Escape while playing pauses the radio or stops the track. When nothing is playing,
             ' it closes the window.
-            If CType(Player, IWMPPlayer4).playState = WMPPlayState.wmppsPlaying Then
+            If Player.playState = WMPPlayState.wmppsPlaying Then
                 If bRadioMode Then
                     Call PauseMusic()
                     TextBox4.Text = "Pause"
@@ -699,7 +699,7 @@ Public Class MediaPlayer
                 End If
             Else
                 Call StopMusic()
-                CType(Player, IWMPPlayer4).close()
+                Player.close()
                 Me.Close()
                 MyBase.Dispose()
             End If
@@ -715,11 +715,11 @@ Public Class MediaPlayer
         Select Case e.KeyCode
             Case Keys.Up
                 VolumeUp()
-                TextBox5.Text = CType(Player, IWMPPlayer4).settings.volume
+                TextBox5.Text = Player.settings.volume
             Case Keys.Down
-                If CType(Player, IWMPPlayer4).settings.volume > MINVOL Then
+                If Player.settings.volume > MINVOL Then
                     VolumeDown()
-                    TextBox5.Text = CType(Player, IWMPPlayer4).settings.volume
+                    TextBox5.Text = Player.settings.volume
                 End If
         End Select
     End Sub

@@ -63,7 +63,7 @@ Public Class Telebook
             End If
 
             Dim f As New FileStream(nomefile, FileMode.Open, FileAccess.Read)
-            br = New BinaryReader(CType(f, Stream))
+            br = New BinaryReader(f)
             sEmail = Common.DecryptString(br.ReadString)
             sPassword = Common.DecryptString(br.ReadString)
             br.Close()
@@ -82,7 +82,7 @@ Public Class Telebook
         Try
             If IO.File.Exists(nomefile) Then IO.File.Delete(nomefile)
             Dim f As New FileStream(nomefile, FileMode.CreateNew, FileAccess.ReadWrite)
-            bw = New BinaryWriter(CType(f, Stream))
+            bw = New BinaryWriter(f)
             bw.Write(Common.EncryptString(sEmail))
             bw.Write(Common.EncryptString(sPassword))
             bw.Close()

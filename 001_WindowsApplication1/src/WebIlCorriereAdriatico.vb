@@ -970,9 +970,9 @@ Public Class WebIlCorriereAdriatico
 
                 ' Only the first pass, which is today, gets the gsOggiSpazio prefix.
                 If dataAttuale = dataAttualeBackup Then
-                    sDataUserFriendly = gsOggiSpazio + CStr(dataAttuale.Day) + " " + GetNomeMese(CInt(dataAttuale.Month)) + " " + CStr(dataAttuale.Year)
+                    sDataUserFriendly = gsOggiSpazio + CStr(dataAttuale.Day) + " " + GetNomeMese(dataAttuale.Month) + " " + CStr(dataAttuale.Year)
                 Else
-                    sDataUserFriendly = CStr(dataAttuale.Day) + " " + GetNomeMese(CInt(dataAttuale.Month)) + " " + CStr(dataAttuale.Year)
+                    sDataUserFriendly = CStr(dataAttuale.Day) + " " + GetNomeMese(dataAttuale.Month) + " " + CStr(dataAttuale.Year)
                 End If
                 ' Logga data ciclata nel tentativo
                 sCompleteFileNameToCheck = ServerIP + sSiglaGiornale + sDataInformatica + ".tar.gz"
@@ -1136,7 +1136,7 @@ Public Class WebIlCorriereAdriatico
                                 ' folder "FERMO".
                                 For j = 0 To EDIZIONI_CORRIERE_ADRIATICO.Count() - 1
                                     If sCartella.ToLower = EDIZIONI_CORRIERE_ADRIATICO(j).ToLower Then
-                                        sCartella = CStr(EDIZIONI_CORRIERE_ADRIATICO_NOMI_CARTELLE(j))
+                                        sCartella = EDIZIONI_CORRIERE_ADRIATICO_NOMI_CARTELLE(j)
                                     End If
                                 Next
                                 WebText.Text = gsEstrazioneSpazio + gsMsg_VirgolaSpazioAttendere
@@ -1218,7 +1218,7 @@ Public Class WebIlCorriereAdriatico
                                 Dim iSectionSelected = -1
                                 Do
                                     If iSectionSelected <> -1 Then
-                                        oSelezionaStringaInListaSezioni.iElemToSelect = CInt(iSectionSelected)
+                                        oSelezionaStringaInListaSezioni.iElemToSelect = iSectionSelected
                                     End If
                                     Application.DoEvents()
                                     oSelezionaStringaInListaSezioni.ShowDialog()
@@ -1343,7 +1343,7 @@ Public Class WebIlCorriereAdriatico
                                             Dim iArticleSelected = -1
                                             Do
                                                 If iArticleSelected <> -1 Then
-                                                    oSelezionaStringaInListaArticoli.iElemToSelect = CInt(iArticleSelected)
+                                                    oSelezionaStringaInListaArticoli.iElemToSelect = iArticleSelected
                                                 End If
                                                 Application.DoEvents()
                                                 oSelezionaStringaInListaArticoli.ShowDialog()

@@ -185,27 +185,27 @@ Partial Public Class Bibbia
     ''' </summary>
     Sub OnCRMoveCursorRtbReadOnly(ByVal numCR As Integer)
         ' numCR - numero carattere cui deve effettuare posizionamento da inizio buffer rtb
-        Dim istart, iStopCar, iCarCorrente As Integer
+        Dim iUltimoCarRiga, iPrimoCarRiga, iCarCorrente As Integer
         Dim sCurrTesto As String = ""
-        Dim i2 As Integer = 0
-        Dim numwbext As Integer = -1
-        Dim numVirgolab As Integer = -1
+        Dim iColonnaCursore As Integer = 0
+        Dim iInizioSelezione As Integer = -1
+        Dim iFineSelezione As Integer = -1
         ' determino posizione parola in rtfb in termini di char abs a partire da 0 corrispondente a numCR
-        iStopCar = WebText.GetFirstCharIndexOfCurrentLine()
-        iCurrentVideoLine = WebText.GetLineFromCharIndex(iStopCar)
+        iPrimoCarRiga = WebText.GetFirstCharIndexOfCurrentLine()
+        iCurrentVideoLine = WebText.GetLineFromCharIndex(iPrimoCarRiga)
         ' numCR counts from 1 within the current line. With the line starting at char 120 and
         ' numCR 5, the cursor goes to char 124.
-        iCarCorrente = iStopCar + numCR - 1
+        iCarCorrente = iPrimoCarRiga + numCR - 1
         ' recupero testo videata visualizzata e setto puntatori
-        getCurrentTesto1RowAtScreen(WebText, iStopCar, iCurrentVideoLine, sCurrTesto, i2, numwbext, numVirgolab)
+        getCurrentTesto1RowAtScreen(WebText, iPrimoCarRiga, iCurrentVideoLine, sCurrTesto, iColonnaCursore, iInizioSelezione, iFineSelezione)
         ' recupero testo videata visualizzata e setto puntatori
-        istart = iStopCar + sCurrTesto.Length - 1
+        iUltimoCarRiga = iPrimoCarRiga + sCurrTesto.Length - 1
         ' cerco la parola numCR posizionamento del cursore +1
-        If iCarCorrente >= iStopCar And iCarCorrente <= istart Then
-            WebText.SelectionStart = iStopCar + numCR - 1
+        If iCarCorrente >= iPrimoCarRiga And iCarCorrente <= iUltimoCarRiga Then
+            WebText.SelectionStart = iPrimoCarRiga + numCR - 1
             WebText.DeselectAll()
             ' ho trovato parola faccio uscita barra in posizione e con sintesi su parola
-            BrailleOutString(sCurrTesto, Len(sCurrTesto), True, numCR - 1, -1, -1) ' Correzione 24: mancava parametro offset 1
+            BrailleOutString(sCurrTesto, Len(sCurrTesto), True, numCR - 1, -1, -1)
             ' Passes all the text from the cursor to the end of the buffer, not just the rest of
             ' the line.
             SayCar(WebText.Text.Substring(WebText.SelectionStart))
@@ -217,34 +217,34 @@ Partial Public Class Bibbia
     ''' </summary>
     Sub OnCRDoubleClickRtbReadOnly(ByVal numCR As Integer)
         ' numCR - numero carattere cui deve effettuare posizionamento da inizio buffer rtb
-        Dim istart, iStopCar, iCarCorrente As Integer
+        Dim iUltimoCarRiga, iPrimoCarRiga, iCarCorrente As Integer
         Dim sCurrTesto As String = ""
-        Dim i2 As Integer = 0
-        Dim numwbext As Integer = -1
-        Dim numVirgolab As Integer = -1
-        Dim iPosPiu1 As Integer
-        Dim iPosMenu1 As Integer
+        Dim iColonnaCursore As Integer = 0
+        Dim iInizioSelezione As Integer = -1
+        Dim iFineSelezione As Integer = -1
+        Dim iFineParola As Integer
+        Dim iInizioParola As Integer
 
         ' determino posizione parola in rtfb in termini di char abs a partire da 0 corrispondente a numCR
-        iStopCar = WebText.GetFirstCharIndexOfCurrentLine()
-        iCurrentVideoLine = WebText.GetLineFromCharIndex(iStopCar)
+        iPrimoCarRiga = WebText.GetFirstCharIndexOfCurrentLine()
+        iCurrentVideoLine = WebText.GetLineFromCharIndex(iPrimoCarRiga)
         ' Same 1-based mapping as OnCRMoveCursorRtbReadOnly: line start plus numCR minus 1.
-        iCarCorrente = iStopCar + numCR - 1
+        iCarCorrente = iPrimoCarRiga + numCR - 1
         ' recupero testo videata visualizzata e setto puntatori
-        getCurrentTesto1RowAtScreen(WebText, iStopCar, iCurrentVideoLine, sCurrTesto, i2, numwbext, numVirgolab)
+        getCurrentTesto1RowAtScreen(WebText, iPrimoCarRiga, iCurrentVideoLine, sCurrTesto, iColonnaCursore, iInizioSelezione, iFineSelezione)
         ' recupero testo videata visualizzata e setto puntatori
-        istart = iStopCar + sCurrTesto.Length - 1
+        iUltimoCarRiga = iPrimoCarRiga + sCurrTesto.Length - 1
         ' cerco la parola numCR posizionamento del cursore +1
-        If iCarCorrente >= iStopCar And iCarCorrente <= istart Then
-            WebText.SelectionStart = iStopCar + numCR - 1
+        If iCarCorrente >= iPrimoCarRiga And iCarCorrente <= iUltimoCarRiga Then
+            WebText.SelectionStart = iPrimoCarRiga + numCR - 1
             Dim sParolaCorrente As String = ""
-            GetParolaAlCursoreFromRTB(WebText, sParolaCorrente, iPosMenu1, iPosPiu1)
+            GetParolaAlCursoreFromRTB(WebText, sParolaCorrente, iInizioParola, iFineParola)
             ' gestione barra e riga in cui sono. leggo in maniera rudimentale.
-            If iPosPiu1 >= iPosMenu1 Then
+            If iFineParola >= iInizioParola Then
                 WebText.DeselectAll()
-                WebText.Select(iPosMenu1, iPosPiu1 - iPosMenu1 + 1)
+                WebText.Select(iInizioParola, iFineParola - iInizioParola + 1)
                 ' ho trovato parola faccio uscita barra in posizione e con sintesi su parola
-                BrailleOutString(sCurrTesto, Len(sCurrTesto), True, iPosPiu1 - iStopCar, iPosMenu1 - iStopCar, iPosPiu1 - iStopCar)
+                BrailleOutString(sCurrTesto, Len(sCurrTesto), True, iFineParola - iPrimoCarRiga, iInizioParola - iPrimoCarRiga, iFineParola - iPrimoCarRiga)
 
                 sSelectedText = WebText.SelectedText.ToString
                 ' Speech happens only when the selection changes, so double clicking the same word
@@ -283,38 +283,38 @@ Partial Public Class Bibbia
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub UpdateFirstRowOnBS()
-        Dim iStopCar As Integer
+        Dim iPrimoCarRiga As Integer
         Dim sCurrTesto As String = ""
-        Dim i2 As Integer = 0
-        Dim numwbext As Integer = -1
-        Dim numVirgolab As Integer = -1
+        Dim iColonnaCursore As Integer = 0
+        Dim iInizioSelezione As Integer = -1
+        Dim iFineSelezione As Integer = -1
         ' determino posizione parola in rtfb in termini di char abs a partire da 0 corrispondente a numCR
-        iStopCar = WebText.GetFirstCharIndexOfCurrentLine()
-        iCurrentVideoLine = WebText.GetLineFromCharIndex(iStopCar)
+        iPrimoCarRiga = WebText.GetFirstCharIndexOfCurrentLine()
+        iCurrentVideoLine = WebText.GetLineFromCharIndex(iPrimoCarRiga)
         ' recupero testo videata visualizzata e setto puntatori
-        getCurrentTesto1RowAtScreen(WebText, iStopCar, iCurrentVideoLine, sCurrTesto, i2, numwbext, numVirgolab)
+        getCurrentTesto1RowAtScreen(WebText, iPrimoCarRiga, iCurrentVideoLine, sCurrTesto, iColonnaCursore, iInizioSelezione, iFineSelezione)
         ' recupero testo videata visualizzata e setto puntatori
         ' ho trovato parola faccio uscita barra in posizione e con sintesi su parola
-        BrailleOutString(sCurrTesto, Len(sCurrTesto), True, i2, numwbext - iStopCar, numVirgolab - iStopCar)
+        BrailleOutString(sCurrTesto, Len(sCurrTesto), True, iColonnaCursore, iInizioSelezione - iPrimoCarRiga, iFineSelezione - iPrimoCarRiga)
         ' This and UpdateFirstRowOnBSWaitingSpeech send the same line to the Braille bar and
         ' differ only in the second argument to SayString.
         SayString(sCurrTesto, 1)
     End Sub
 
     Private Sub UpdateFirstRowOnBSWaitingSpeech()
-        Dim iStopCar As Integer
+        Dim iPrimoCarRiga As Integer
         Dim sCurrTesto As String = ""
-        Dim i2 As Integer = 0
-        Dim numwbext As Integer = -1
-        Dim numVirgolab As Integer = -1
+        Dim iColonnaCursore As Integer = 0
+        Dim iInizioSelezione As Integer = -1
+        Dim iFineSelezione As Integer = -1
         ' determino posizione parola in rtfb in termini di char abs a partire da 0 corrispondente a numCR
-        iStopCar = WebText.GetFirstCharIndexOfCurrentLine()
-        iCurrentVideoLine = WebText.GetLineFromCharIndex(iStopCar)
+        iPrimoCarRiga = WebText.GetFirstCharIndexOfCurrentLine()
+        iCurrentVideoLine = WebText.GetLineFromCharIndex(iPrimoCarRiga)
         ' recupero testo videata visualizzata e setto puntatori
-        getCurrentTesto1RowAtScreen(WebText, iStopCar, iCurrentVideoLine, sCurrTesto, i2, numwbext, numVirgolab)
+        getCurrentTesto1RowAtScreen(WebText, iPrimoCarRiga, iCurrentVideoLine, sCurrTesto, iColonnaCursore, iInizioSelezione, iFineSelezione)
         ' recupero testo videata visualizzata e setto puntatori
         ' ho trovato parola faccio uscita barra in posizione e con sintesi su parola
-        BrailleOutString(sCurrTesto, Len(sCurrTesto), True, i2, numwbext - iStopCar, numVirgolab - iStopCar)
+        BrailleOutString(sCurrTesto, Len(sCurrTesto), True, iColonnaCursore, iInizioSelezione - iPrimoCarRiga, iFineSelezione - iPrimoCarRiga)
         SayString(sCurrTesto, 0)
     End Sub
 

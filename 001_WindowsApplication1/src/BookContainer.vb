@@ -106,7 +106,7 @@ Public Class BookContainer
 	Public Sub SearchByDate(ByVal txt As String)
 		Me.Search.Clear()
 		For Each bi As BookItem In Me.Catalog
-			If bi.IsDateTime(txt) Then
+			If bi.InseritoDalGiorno(txt) Then
 				Me.Search.Add(bi.Duplicate())
 			End If
 		Next

@@ -94,7 +94,7 @@ Public Class BookItem
 
 
 	' verifica se DataInserimento è maggiore o uguale a d
-	Public Function IsDateTime(ByVal d As String) As Boolean
+	Public Function InseritoDalGiorno(ByVal d As String) As Boolean
 		Dim dataIns As Date
 		If DateTime.TryParse(Me.DataInserimento, dataIns) AndAlso dataIns >= CType(d, Date) Then
 			Return True

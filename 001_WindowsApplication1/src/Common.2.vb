@@ -113,8 +113,8 @@ Partial Module Common
     Public Sub LeggiFraseCorrente(ByRef rtb As RichTextBox)
         Dim ll As Char
         Dim testo As String
-        Dim fineStart As Integer
-        Dim inizioEnd As Integer
+        Dim fineFrase As Integer
+        Dim inizioFrase As Integer
         Dim i As Integer
         Dim trovato As Boolean = False
 
@@ -126,9 +126,9 @@ Partial Module Common
             End If
             i = i + 1
         Loop
-        ' fineStart is the index of the first . ! or ? at or after the cursor, or TextLength - 1
+        ' fineFrase is the index of the first . ! or ? at or after the cursor, or TextLength - 1
         ' if there is none.
-        fineStart = i - 1
+        fineFrase = i - 1
 
         trovato = False
         i = rtb.SelectionStart
@@ -139,13 +139,13 @@ Partial Module Common
             End If
             i = i - 1
         Loop
-        ' inizioEnd is the index of the nearest terminator at or before the cursor, or 0 if there
+        ' inizioFrase is the index of the nearest terminator at or before the cursor, or 0 if there
         ' is none.
-        inizioEnd = i + 1
-        ' Mid is 1-based, so this takes indices inizioEnd to fineStart - 1. Example: in "Ciao. Va
+        inizioFrase = i + 1
+        ' Mid is 1-based, so this takes indices inizioFrase to fineFrase - 1. Example: in "Ciao. Va
         ' bene? Si." with the cursor at 9, fineStart is 13, inizioEnd is 4, and ". Va bene" is
         ' spoken. With the cursor on a terminator the length is 0 and nothing is heard.
-        testo = Mid(rtb.Text.ToString, inizioEnd + 1, fineStart - inizioEnd)
+        testo = Mid(rtb.Text.ToString, inizioFrase + 1, fineFrase - inizioFrase)
         Speech.SayString(testo, 1)
     End Sub
 
@@ -196,7 +196,7 @@ Partial Module Common
     End Sub
 
     Public Sub Trova(ByRef rtb As RichTextBox, ByRef s As String)
-        Dim vbDb As Integer
+        Dim posTrovata As Integer
         Dim sLocateInto As String
 
         Dim dlg As New WindowsApplication1.Winlucy.Dialogs.WinlucyRichiediStringa(gsMenu_Trova, "")
@@ -209,14 +209,14 @@ Partial Module Common
         ' Hands the term back to the caller for TrovaSuccessivo.
         s = sLocateInto
         ' Without a start index, Find searches the whole text and selects the first match.
-        vbDb = rtb.Find(sLocateInto)
-        If vbDb <> -1 Then
+        posTrovata = rtb.Find(sLocateInto)
+        If posTrovata <> -1 Then
             ' Mono's Find gives the position without selecting the match, as .NET's does.
-            rtb.Select(vbDb, sLocateInto.Length)
+            rtb.Select(posTrovata, sLocateInto.Length)
             Dim indRiga As Integer
             Dim indPrimoCar   As Integer
             Dim indUltimCar   As Integer
-            indRiga = rtb.GetLineFromCharIndex(vbDb)
+            indRiga = rtb.GetLineFromCharIndex(posTrovata)
             indPrimoCar = rtb.GetFirstCharIndexFromLine(indRiga)
             ' GetFirstCharIndexFromLine returns -1 past the last line, hence the fallback to
             ' TextLength below.
@@ -235,13 +235,13 @@ Partial Module Common
             dlg1.ShowDialog()
             If dlg1.sResult = gsMsg_Si Then
                 rtb.SelectionStart = 0
-                vbDb = rtb.Find(sLocateInto)
-                If vbDb <> -1 Then
-                    rtb.Select(vbDb, sLocateInto.Length)
+                posTrovata = rtb.Find(sLocateInto)
+                If posTrovata <> -1 Then
+                    rtb.Select(posTrovata, sLocateInto.Length)
                     Dim indRiga As Integer
                     Dim indPrimoCar   As Integer
                     Dim indUltimCar   As Integer
-                    indRiga = rtb.GetLineFromCharIndex(vbDb)
+                    indRiga = rtb.GetLineFromCharIndex(posTrovata)
                     indPrimoCar = rtb.GetFirstCharIndexFromLine(indRiga)
                     indUltimCar = rtb.GetFirstCharIndexFromLine(indRiga + 1)
                     If indUltimCar = -1 Then indUltimCar = rtb.TextLength
@@ -261,7 +261,7 @@ Partial Module Common
 
 
     Public Sub TrovaSuccessivo(ByRef rtb As RichTextBox, s As String)
-        Dim vbDb As Integer
+        Dim posTrovata As Integer
 
 
         ' cerca la parola se è diversa dal null string: ""
@@ -270,14 +270,14 @@ Partial Module Common
                 ' Starting one past SelectionStart skips the match that Find selected last time.
                 ' The search does not wrap: past the last match the not-found message appears, and
                 ' with the cursor on the last character nothing happens.
-                vbDb = rtb.Find(s, rtb.SelectionStart + 1, RichTextBoxFinds.None)
+                posTrovata = rtb.Find(s, rtb.SelectionStart + 1, RichTextBoxFinds.None)
 
-                If vbDb <> -1 Then
-                    rtb.Select(vbDb, s.Length)
+                If posTrovata <> -1 Then
+                    rtb.Select(posTrovata, s.Length)
                     Dim indRiga As Integer
                     Dim indPrimoCar   As Integer
                     Dim indUltimCar   As Integer
-                    indRiga = rtb.GetLineFromCharIndex(vbDb)
+                    indRiga = rtb.GetLineFromCharIndex(posTrovata)
                     indPrimoCar = rtb.GetFirstCharIndexFromLine(indRiga)
                     indUltimCar = rtb.GetFirstCharIndexFromLine(indRiga + 1)
                     If indUltimCar = -1 Then indUltimCar = rtb.TextLength

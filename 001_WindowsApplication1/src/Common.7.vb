@@ -306,22 +306,22 @@ Partial Module Common
             For i As Integer = 0 To lenRigaBraille - 1
                 testo = testo & "_"
             Next
-            Dim SchermataAlInizio As Single = 12
-            Dim meghafont As Font = Nothing
+            Dim dimensioneFontProva As Single = 12
+            Dim fontProva As Font = Nothing
             Dim bmp As Bitmap = Nothing
             Dim g As Graphics = Nothing
             Dim bSchermataPiena As Boolean = False
-            While SchermataAlInizio < 144 And bSchermataPiena = False
-                meghafont = New Font("Lucida console", SchermataAlInizio, FontStyle.Regular)
+            While dimensioneFontProva < 144 And bSchermataPiena = False
+                fontProva = New Font("Lucida console", dimensioneFontProva, FontStyle.Regular)
                 bmp = New Bitmap(iScreenWidth + 200, 48)
                 g = Graphics.FromImage(bmp)
-                If g.MeasureString(testo, meghafont).Width > iScreenWidth Then
+                If g.MeasureString(testo, fontProva).Width > iScreenWidth Then
                     bSchermataPiena = True
                 End If
-                SchermataAlInizio = SchermataAlInizio + 1
+                dimensioneFontProva = dimensioneFontProva + 1
             End While
-            fontSizePT = meghafont.SizeInPoints
-            If meghafont IsNot Nothing Then meghafont.Dispose()
+            fontSizePT = fontProva.SizeInPoints
+            If fontProva IsNot Nothing Then fontProva.Dispose()
             If bmp IsNot Nothing Then bmp.Dispose()
             If g IsNot Nothing Then g.Dispose()
 

@@ -692,17 +692,17 @@ Ripeti:
                 ' This one SiNo dialog is reused for the preview question, the exit confirmations
                 ' and the final confirmation. sLabel and defaultOption are set again before each
                 ' use.
-                Dim bStampaAPartireDaPaginaX As New SiNo
+                Dim siNoStampa As New SiNo
 
-                bStampaAPartireDaPaginaX.sLabel = "Visualizzare l'anteprima di stampa braille?"
+                siNoStampa.sLabel = "Visualizzare l'anteprima di stampa braille?"
 
-                bStampaAPartireDaPaginaX.defaultOption = False
+                siNoStampa.defaultOption = False
 
-                bStampaAPartireDaPaginaX.ShowDialog()
+                siNoStampa.ShowDialog()
 
                 ' "Sì" shows the preview and then carries on, Escape leaves, and "No" carries on
                 ' without a preview.
-                If bStampaAPartireDaPaginaX.sResult = gsMsg_Si Then
+                If siNoStampa.sResult = gsMsg_Si Then
 
                     Dim sVisualizzaTesto As String = ""
 
@@ -718,7 +718,7 @@ Ripeti:
 
                     Visualizza.ShowDialog()
 
-                ElseIf bStampaAPartireDaPaginaX.escape Then
+                ElseIf siNoStampa.escape Then
 
                     Exit Sub
 
@@ -747,13 +747,13 @@ Verifica2:
                 ' with Verifica2 and Verifica3 as the retry points.
                 If msg2.DialogResult = DialogResult.Cancel Then
 
-                    bStampaAPartireDaPaginaX.sLabel = "Sicuri di voler uscire?"
+                    siNoStampa.sLabel = "Sicuri di voler uscire?"
 
-                    bStampaAPartireDaPaginaX.defaultOption = False
+                    siNoStampa.defaultOption = False
 
-                    bStampaAPartireDaPaginaX.ShowDialog()
+                    siNoStampa.ShowDialog()
 
-                    If bStampaAPartireDaPaginaX.sResult = gsMsg_Si Then
+                    If siNoStampa.sResult = gsMsg_Si Then
 
                         Exit Sub
 
@@ -781,13 +781,13 @@ Verifica3:
 
                 If msg3.DialogResult = DialogResult.Cancel Then
 
-                    bStampaAPartireDaPaginaX.sLabel = "Sicuri di voler uscire?"
+                    siNoStampa.sLabel = "Sicuri di voler uscire?"
 
-                    bStampaAPartireDaPaginaX.defaultOption = False
+                    siNoStampa.defaultOption = False
 
-                    bStampaAPartireDaPaginaX.ShowDialog()
+                    siNoStampa.ShowDialog()
 
-                    If bStampaAPartireDaPaginaX.sResult = gsMsg_Si Then
+                    If siNoStampa.sResult = gsMsg_Si Then
 
                         Exit Sub
 
@@ -804,13 +804,13 @@ Verifica3:
                 ' give 3.
                 ginPagineTotaliStampaBraille = nStampaFinoAPagina - nStampaDaPagina + 1
 
-                bStampaAPartireDaPaginaX.sLabel = gsMsg_VerrannoStampateSpazio + CStr(nStampaFinoAPagina - nStampaDaPagina + 1) + gsMsg_SpazioPagineInBrailleContinuare
+                siNoStampa.sLabel = gsMsg_VerrannoStampateSpazio + CStr(nStampaFinoAPagina - nStampaDaPagina + 1) + gsMsg_SpazioPagineInBrailleContinuare
 
-                bStampaAPartireDaPaginaX.defaultOption = True
+                siNoStampa.defaultOption = True
 
-                bStampaAPartireDaPaginaX.ShowDialog()
+                siNoStampa.ShowDialog()
 
-                If bStampaAPartireDaPaginaX.sResult = gsMsg_No Or bStampaAPartireDaPaginaX.escape Then
+                If siNoStampa.sResult = gsMsg_No Or siNoStampa.escape Then
 
                     Exit Sub
 
@@ -906,17 +906,17 @@ Verifica3:
 
                 ' A result of 0 means the text was sent, 1 means a send error, and -1 leaves
                 ' without a message.
-                Dim sErrore2 As Integer = StampaInBraille.StampaTestoInBraille(gsNomeStampanteBraille)
+                Dim iEsitoStampa As Integer = StampaInBraille.StampaTestoInBraille(gsNomeStampanteBraille)
 
-                If sErrore2 = 0 Then
+                If iEsitoStampa = 0 Then
 
                     msg.sLabel = gsMsg_StampaInNeroTestoInviatoAllaStampante + gsMsg_SpazioPremiInvio
 
-                ElseIf sErrore2 = 1 Then
+                ElseIf iEsitoStampa = 1 Then
 
                     msg.sLabel = gsMsg_StampaInNeroErroreInvioTestoAllaStampante + gsMsg_SpazioPremiInvio
 
-                ElseIf sErrore2 = -1 Then
+                ElseIf iEsitoStampa = -1 Then
 
                     Exit Sub
 
@@ -1023,25 +1023,25 @@ Verifica3:
                         ' break before each "\par" and loses the characters beyond its code page.
                         Dim sNew As String = TextEditor.Text
 
-                        Dim tempFirstRowContent As String = ""
+                        Dim sTestoUnito As String = ""
 
                         ' Chr(0) is the placeholder below: any such characters already in the
                         ' text are removed first.
-                        tempFirstRowContent = sNew.Replace(Chr(0).ToString, "")
+                        sTestoUnito = sNew.Replace(Chr(0).ToString, "")
 
                         ' Line breaks that follow a full stop are hidden behind Chr(0) so
                         ' they survive the next step. For example, "uno⏎due.⏎tre" ends up
                         ' as "uno due.⏎tre".
-                        tempFirstRowContent = tempFirstRowContent.Replace("." & vbLf, Chr(0).ToString)
+                        sTestoUnito = sTestoUnito.Replace("." & vbLf, Chr(0).ToString)
 
                         ' Every other line break becomes a space, which joins lines not ending in a
                         ' full stop. Breaks after "!", "?" or ":" are joined too, because only "."
                         ' is protected.
-                        tempFirstRowContent = tempFirstRowContent.Replace(vbLf, " ")
+                        sTestoUnito = sTestoUnito.Replace(vbLf, " ")
 
-                        tempFirstRowContent = tempFirstRowContent.Replace(Chr(0).ToString, "." & vbLf)
+                        sTestoUnito = sTestoUnito.Replace(Chr(0).ToString, "." & vbLf)
 
-                        TextEditor.Text = tempFirstRowContent
+                        TextEditor.Text = sTestoUnito
 
                         ' The text is set anew, so the editor font, background and text colour
                         ' are applied again to the whole text.
@@ -1105,7 +1105,7 @@ Verifica3:
 
                             'Recupera la stringa che è stata copiata negli Appunti
 
-                            Dim nLunghezzaDelTestoIncollato As Integer = 0
+                            Dim nPosizioneDopoIncollato As Integer = 0
 
                             Dim nStartSelection = TextEditor.SelectionStart
 
@@ -1122,7 +1122,7 @@ Verifica3:
                                 ' This is the position just after the pasted text. With the caret
                                 ' at 10, a 100-character text and 30 characters pasted, 10 + 130 −
                                 ' 100 = 40.
-                                nLunghezzaDelTestoIncollato = nStartSelection + newTextLength - textlength
+                                nPosizioneDopoIncollato = nStartSelection + newTextLength - textlength
 
                                 TextEditor.SelectAll()
 
@@ -1136,9 +1136,9 @@ Verifica3:
 
                                 ' The caret is moved only when that position lies strictly inside
                                 ' the text.
-                                If nLunghezzaDelTestoIncollato > 0 And nLunghezzaDelTestoIncollato < TextEditor.TextLength - 1 Then
+                                If nPosizioneDopoIncollato > 0 And nPosizioneDopoIncollato < TextEditor.TextLength - 1 Then
 
-                                    TextEditor.SelectionStart = nLunghezzaDelTestoIncollato 'inserisce il cursore alla fine della stringa copiata
+                                    TextEditor.SelectionStart = nPosizioneDopoIncollato 'inserisce il cursore alla fine della stringa copiata
 
                                     UpdateFirstRowOnBS()
 
@@ -1818,11 +1818,11 @@ creaMp3:
 
                                         For i As Integer = 0 To fileMp3DaCopiare.Count - 1
 
-                                            Dim fileDalarreId As String = fileMp3DaCopiare(i)
+                                            Dim fileOrigine As String = fileMp3DaCopiare(i)
 
-                                            If System.IO.File.Exists(fileDalarreId) Then
+                                            If System.IO.File.Exists(fileOrigine) Then
 
-                                                Dim f As New System.IO.FileInfo(fileDalarreId)
+                                                Dim f As New System.IO.FileInfo(fileOrigine)
 
                                                 spazioOccupato = spazioOccupato + f.Length
 
@@ -1851,21 +1851,21 @@ creaMp3:
 
                                         For i As Integer = 0 To fileMp3DaCopiare.Count - 1
 
-                                            Dim fileDalarreId As String = fileMp3DaCopiare(i)
+                                            Dim fileOrigine As String = fileMp3DaCopiare(i)
 
                                             ' Files go to the root of the drive under their own
                                             ' names.
-                                            Dim fileAdArrivoId As String = Path.Combine(drive.Name, Path.GetFileName(fileDalarreId))
+                                            Dim fileDestinazione As String = Path.Combine(drive.Name, Path.GetFileName(fileOrigine))
 
-                                            If System.IO.File.Exists(fileDalarreId) Then
+                                            If System.IO.File.Exists(fileOrigine) Then
 
-                                                If System.IO.File.Exists(fileAdArrivoId) Then
+                                                If System.IO.File.Exists(fileDestinazione) Then
 
                                                     'Un file con lo stesso nome è già presente nella chiavetta o nel disco rigido rimovibile
 
                                                     Dim sOverwriteExistingFile As New SiNo
 
-                                                    sOverwriteExistingFile.sLabel = gsMsg_FileSpazio + System.IO.Path.GetFileName(fileAdArrivoId) + gsMsg_SpazioGiaEsistenteSovrascrivere
+                                                    sOverwriteExistingFile.sLabel = gsMsg_FileSpazio + System.IO.Path.GetFileName(fileDestinazione) + gsMsg_SpazioGiaEsistenteSovrascrivere
 
                                                     sOverwriteExistingFile.defaultOption = True
 
@@ -1884,13 +1884,13 @@ creaMp3:
 
                                                         MessaggioRapido.Visible = True
 
-                                                        MessaggioRapido.Text = gsMsg_CopiaFileSpazio + Path.GetFileName(fileAdArrivoId) + gsMsg_SpazioInCorsoAttendere
+                                                        MessaggioRapido.Text = gsMsg_CopiaFileSpazio + Path.GetFileName(fileDestinazione) + gsMsg_SpazioInCorsoAttendere
 
-                                                        MessaggioBS(gsMsg_CopiaFileSpazio + Path.GetFileName(fileAdArrivoId) + gsMsg_SpazioInCorsoAttendere, False)
+                                                        MessaggioBS(gsMsg_CopiaFileSpazio + Path.GetFileName(fileDestinazione) + gsMsg_SpazioInCorsoAttendere, False)
 
                                                         Application.DoEvents()
 
-                                                        My.Computer.FileSystem.CopyFile(fileMp3DaCopiare(i), fileAdArrivoId, True)
+                                                        My.Computer.FileSystem.CopyFile(fileMp3DaCopiare(i), fileDestinazione, True)
 
                                                         contaFileTrasferiti = contaFileTrasferiti + 1
 
@@ -1900,13 +1900,13 @@ creaMp3:
 
                                                     MessaggioRapido.Visible = True
 
-                                                    MessaggioRapido.Text = gsMsg_CopiaFileSpazio + Path.GetFileName(fileAdArrivoId) + gsMsg_SpazioInCorsoAttendere
+                                                    MessaggioRapido.Text = gsMsg_CopiaFileSpazio + Path.GetFileName(fileDestinazione) + gsMsg_SpazioInCorsoAttendere
 
-                                                    MessaggioBS(gsMsg_CopiaFileSpazio + Path.GetFileName(fileAdArrivoId) + gsMsg_SpazioInCorsoAttendere, False)
+                                                    MessaggioBS(gsMsg_CopiaFileSpazio + Path.GetFileName(fileDestinazione) + gsMsg_SpazioInCorsoAttendere, False)
 
                                                     Application.DoEvents()
 
-                                                    My.Computer.FileSystem.CopyFile(fileMp3DaCopiare(i), fileAdArrivoId, True)
+                                                    My.Computer.FileSystem.CopyFile(fileMp3DaCopiare(i), fileDestinazione, True)
 
                                                     contaFileTrasferiti = contaFileTrasferiti + 1
 

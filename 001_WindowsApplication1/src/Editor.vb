@@ -440,13 +440,13 @@ Partial Public Class Editor
 
     End Function
 
-    Private Function GetPreInsert() As String
+    Private Function GetTestoDopoCursore() As String
         Dim i As Integer = TextEditor.SelectionStart
         ' Returns the text from the caret to the end.
         Return TextEditor.Text.Substring(i, (TextEditor.TextLength - i))
     End Function
 
-    Private Function GetPostInsert() As String
+    Private Function GetTestoPrimaCursore() As String
         Dim i As Integer = TextEditor.SelectionStart
         ' Returns the text before the caret.
         Return TextEditor.Text.Substring(0, i)
@@ -457,29 +457,29 @@ Partial Public Class Editor
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub RefreshPageNumber(ByVal i As Integer)
-        Dim sTempPreInsert As String = Me.GetPreInsert()
-        Dim sTempPostInsert As String = Me.GetPostInsert()
+        Dim sTestoDopo As String = Me.GetTestoDopoCursore()
+        Dim sTestoPrima As String = Me.GetTestoPrimaCursore()
 
         Dim pattern As String = "-- Pagina (\d+) --"
         Dim regex As New System.Text.RegularExpressions.Regex(pattern)
         Dim matches As System.Text.RegularExpressions.MatchCollection =
-            regex.Matches(sTempPreInsert)
+            regex.Matches(sTestoDopo)
         Dim numeroPagina As Integer = i
         ' Markers after the caret are numbered in order from i, whatever numbers they had before.
         ' A new number with more or fewer digits moves the markers after it.
         Dim scarto As Integer = 0
         For Each myMatch As System.Text.RegularExpressions.Match In matches
             Dim originalString As String = "-- Pagina " + numeroPagina.ToString + " --"
-            sTempPreInsert = sTempPreInsert.Remove(myMatch.Index + scarto, myMatch.Value.Length)
-            sTempPreInsert = sTempPreInsert.Insert(myMatch.Index + scarto, originalString)
+            sTestoDopo = sTestoDopo.Remove(myMatch.Index + scarto, myMatch.Value.Length)
+            sTestoDopo = sTestoDopo.Insert(myMatch.Index + scarto, originalString)
             scarto += originalString.Length - myMatch.Value.Length
             numeroPagina += 1
         Next
 
         ' Replacing Text loses the caret, so it is put back at the end of the unchanged leading
         ' part.
-        TextEditor.Text = sTempPostInsert + sTempPreInsert
-        TextEditor.SelectionStart = sTempPostInsert.Length
+        TextEditor.Text = sTestoPrima + sTestoDopo
+        TextEditor.SelectionStart = sTestoPrima.Length
     End Sub
 
     Private Function GetPageNumber(ByVal s As String) As Integer
@@ -503,27 +503,27 @@ Partial Public Class Editor
     End Sub
 
     Private Sub RefreshPages()
-        Dim sTempPreInsert As String = Me.GetPreInsert()
-        Dim sTempPostInsert As String = Me.GetPostInsert()
+        Dim sTestoDopo As String = Me.GetTestoDopoCursore()
+        Dim sTestoPrima As String = Me.GetTestoPrimaCursore()
 
         Dim pattern As String = "-- Pagina (\d+) --"
         Dim regex As New System.Text.RegularExpressions.Regex(pattern)
         Dim matches As System.Text.RegularExpressions.MatchCollection = _
-            regex.Matches(sTempPreInsert)
+            regex.Matches(sTestoDopo)
         ' Renumbering starts one above the highest marker before the caret.
         Dim iPageNumber As Integer = CheckPageNumber() + 1
         ' A new number with more or fewer digits moves the markers after it.
         Dim scarto As Integer = 0
         For Each myMatch As System.Text.RegularExpressions.Match In matches
             Dim originalString As String = "-- Pagina " + iPageNumber.ToString + " --"
-            sTempPreInsert = sTempPreInsert.Remove(myMatch.Index + scarto, myMatch.Value.Length)
-            sTempPreInsert = sTempPreInsert.Insert(myMatch.Index + scarto, originalString)
+            sTestoDopo = sTestoDopo.Remove(myMatch.Index + scarto, myMatch.Value.Length)
+            sTestoDopo = sTestoDopo.Insert(myMatch.Index + scarto, originalString)
             scarto += originalString.Length - myMatch.Value.Length
             iPageNumber += 1
         Next
 
-        TextEditor.Text = sTempPostInsert + sTempPreInsert
-        TextEditor.SelectionStart = sTempPostInsert.Length
+        TextEditor.Text = sTestoPrima + sTestoDopo
+        TextEditor.SelectionStart = sTestoPrima.Length
 
     End Sub
 

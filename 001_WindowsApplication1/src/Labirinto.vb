@@ -157,8 +157,8 @@ Public Class Labirinto
     ''' </summary>
     Private Sub GetPosizionePartenza(ByVal mappa As String(,), ByRef pX As Integer, ByRef pY As Integer)
         'scorre la tabella cercando la posizioni di inizio marcata con 0
-        For x As Integer = 0 To 9
-            For y As Integer = 0 To 9
+        For x As Integer = 0 To map10x10Righe - 1
+            For y As Integer = 0 To map10x10Colonne - 1
                 ' Scans row by row and returns the first "0" found.
                 If map10x10(x, y) = "0" Then
                     pX = x
@@ -550,7 +550,7 @@ Public Class Labirinto
                             nX = posizioneAttualeX - 1
                             nY = posizioneAttualeY
                             'controllo se le coordinate sono dentro la matrice
-                            If nX >= 0 And nX < 10 And nY >= 0 And nY < 10 Then
+                            If nX >= 0 And nX < map10x10Righe And nY >= 0 And nY < map10x10Colonne Then
 
                                 If map10x10(nX, nY) = "x" Then
 
@@ -580,7 +580,7 @@ Public Class Labirinto
                             nX = posizioneAttualeX + 1
                             nY = posizioneAttualeY
                             'controllo se le coordinate sono dentro la matrice
-                            If nX >= 0 And nX < 10 And nY >= 0 And nY < 10 Then
+                            If nX >= 0 And nX < map10x10Righe And nY >= 0 And nY < map10x10Colonne Then
 
                                 If map10x10(nX, nY) = "x" Then
 
@@ -603,7 +603,7 @@ Public Class Labirinto
                             nX = posizioneAttualeX
                             nY = posizioneAttualeY - 1
                             'controllo se le coordinate sono dentro la matrice
-                            If nX >= 0 And nX < 10 And nY >= 0 And nY < 10 Then
+                            If nX >= 0 And nX < map10x10Righe And nY >= 0 And nY < map10x10Colonne Then
 
                                 If map10x10(nX, nY) = "x" Then
 
@@ -626,7 +626,7 @@ Public Class Labirinto
                             nX = posizioneAttualeX
                             nY = posizioneAttualeY + 1
                             'controllo se le coordinate sono dentro la matrice
-                            If nX >= 0 And nX < 10 And nY >= 0 And nY < 10 Then
+                            If nX >= 0 And nX < map10x10Righe And nY >= 0 And nY < map10x10Colonne Then
 
                                 If map10x10(nX, nY) = "x" Then
 

@@ -9,55 +9,55 @@ Partial Module Common
     Public Function TrovaInizioFrasePrecedente(ByRef rtb As RichTextBox) As Integer
         Dim iSelStart As Integer = rtb.SelectionStart
         Dim elemT As Char
-        Dim bTrovateLettere As Boolean
-        Dim iTrovatoInizioFrase As Boolean
-        Dim iTrovatoInizioParola As Boolean
+        Dim bSoloTerminatori As Boolean
+        Dim bTrovatoInizioFrase As Boolean
+        Dim bNessunaLetteraAncora As Boolean
         Dim i As Integer
-        ' bTrovateLettere stays True while only terminators and whitespace have been seen. A full
+        ' bSoloTerminatori stays True while only terminators and whitespace have been seen. A full
         ' stop right behind the caret, as at the end of a finished sentence, is therefore passed
         ' over instead of being taken as a boundary.
-        iTrovatoInizioFrase = False : bTrovateLettere = True
+        bTrovatoInizioFrase = False : bSoloTerminatori = True
         For i = rtb.SelectionStart - 1 To 0 Step -1
             If i >= 0 Then
                 elemT = CChar(rtb.Text.Substring(i, 1))
                 If elemT <> "." And elemT <> "!" And elemT <> "?" And Not (Char.IsWhiteSpace(elemT)) Then
-                    bTrovateLettere = False
+                    bSoloTerminatori = False
                 End If
-                If (elemT = "." Or elemT = "!" Or elemT = "?") And bTrovateLettere = False Then
-                    iTrovatoInizioFrase = True
+                If (elemT = "." Or elemT = "!" Or elemT = "?") And bSoloTerminatori = False Then
+                    bTrovatoInizioFrase = True
                     Exit For
                 End If
             Else
                 Exit For
             End If
         Next i
-        If iTrovatoInizioFrase = True Then
-            iTrovatoInizioFrase = False
+        If bTrovatoInizioFrase = True Then
+            bTrovatoInizioFrase = False
             ' The first scan stopped on the terminator that closes the sentence before the
             ' caret's. Stepping past it, then skipping punctuation and spaces until a letter
             ' appears, means the next terminator reached closes the sentence before that one. In
             ' "Uno. Due. Tre" with the caret at the end, the first scan stops at 8, this loop
             ' stops at 3, and the result is 5, the "D".
             i = i - 1
-            iTrovatoInizioParola = True
-            While i >= 0 And Not iTrovatoInizioFrase
+            bNessunaLetteraAncora = True
+            While i >= 0 And Not bTrovatoInizioFrase
                 elemT = CChar(rtb.Text.Substring(i, 1))
-                If iTrovatoInizioParola Then
+                If bNessunaLetteraAncora Then
                     If elemT <> "." And elemT <> "!" And elemT <> "?" And Not (Char.IsPunctuation(elemT) Or Char.IsWhiteSpace(elemT)) Then
-                        iTrovatoInizioParola = False
+                        bNessunaLetteraAncora = False
                     End If
                 End If
                 If elemT <> "." And elemT <> "!" And elemT <> "?" And Not (Char.IsWhiteSpace(elemT)) Then
-                    bTrovateLettere = False
+                    bSoloTerminatori = False
                 End If
-                If (elemT = "." Or elemT = "!" Or elemT = "?") And bTrovateLettere = False And iTrovatoInizioParola = False Then
-                    iTrovatoInizioFrase = True
+                If (elemT = "." Or elemT = "!" Or elemT = "?") And bSoloTerminatori = False And bNessunaLetteraAncora = False Then
+                    bTrovatoInizioFrase = True
                 Else
                     i = i - 1
                 End If
             End While
-            If iTrovatoInizioFrase = True Then
-                iTrovatoInizioFrase = False
+            If bTrovatoInizioFrase = True Then
+                bTrovatoInizioFrase = False
                 i = i + 1
                 ' Only whitespace is skipped. The result is the first non-whitespace character
                 ' after the terminator; if the text ends first, the caret position comes back
@@ -67,11 +67,11 @@ Partial Module Common
                     If Char.IsWhiteSpace(elemT) Then
                         i = i + 1
                     Else
-                        iTrovatoInizioFrase = True
+                        bTrovatoInizioFrase = True
                         Exit While
                     End If
                 End While
-                If iTrovatoInizioFrase Then
+                If bTrovatoInizioFrase Then
                     Return i
                 Else
                     Return iSelStart
@@ -95,37 +95,37 @@ Partial Module Common
     Public Function TrovaInizioFraseCorrente(ByRef rtb As RichTextBox) As Integer
         Dim iSelStart As Integer = rtb.SelectionStart
         Dim elemT As Char
-        Dim bTrovateLettere As Boolean
-        Dim iTrovatoInizioFrase As Boolean
+        Dim bSoloTerminatori As Boolean
+        Dim bTrovatoInizioFrase As Boolean
         Dim i As Integer
-        iTrovatoInizioFrase = False : bTrovateLettere = True
+        bTrovatoInizioFrase = False : bSoloTerminatori = True
         For i = rtb.SelectionStart - 1 To 0 Step -1
             If i >= 0 Then
                 elemT = CChar(rtb.Text.Substring(i, 1))
                 If elemT <> "." And elemT <> "!" And elemT <> "?" And Not (Char.IsWhiteSpace(elemT)) Then
-                    bTrovateLettere = False
+                    bSoloTerminatori = False
                 End If
-                If (elemT = "." Or elemT = "!" Or elemT = "?") And bTrovateLettere = False Then
-                    iTrovatoInizioFrase = True
+                If (elemT = "." Or elemT = "!" Or elemT = "?") And bSoloTerminatori = False Then
+                    bTrovatoInizioFrase = True
                     Exit For
                 End If
             Else
                 Exit For
             End If
         Next i
-        If iTrovatoInizioFrase = True Then
-            iTrovatoInizioFrase = False
+        If bTrovatoInizioFrase = True Then
+            bTrovatoInizioFrase = False
             i = i + 1
             While i < rtb.TextLength
                 elemT = CChar(rtb.Text.Substring(i, 1))
                 If Char.IsWhiteSpace(elemT) Then
                     i = i + 1
                 Else
-                    iTrovatoInizioFrase = True
+                    bTrovatoInizioFrase = True
                     Exit While
                 End If
             End While
-            If iTrovatoInizioFrase Then
+            If bTrovatoInizioFrase Then
                 Return i
             Else
                 Return iSelStart
@@ -142,29 +142,29 @@ Partial Module Common
     Public Function TrovaInizioFraseSuccessiva(ByRef rtb As RichTextBox) As Integer
         Dim iSelStart As Integer = rtb.SelectionStart
         Dim elemT As Char
-        Dim iTrovatoInizioFrase As Boolean
+        Dim bTrovatoInizioFrase As Boolean
         Dim i As Integer
-        iTrovatoInizioFrase = False
+        bTrovatoInizioFrase = False
         For i = rtb.SelectionStart To rtb.TextLength - 1
             elemT = CChar(rtb.Text.Substring(i, 1))
             If (elemT = "." Or elemT = "!" Or elemT = "?") Then
-                iTrovatoInizioFrase = True
+                bTrovatoInizioFrase = True
                 Exit For
             End If
         Next i
-        If iTrovatoInizioFrase Then
-            iTrovatoInizioFrase = False
+        If bTrovatoInizioFrase Then
+            bTrovatoInizioFrase = False
             i = i + 1
             While i < rtb.TextLength
                 elemT = CChar(rtb.Text.Substring(i, 1))
                 If Char.IsWhiteSpace(elemT) Then
                     i = i + 1
                 Else
-                    iTrovatoInizioFrase = True
+                    bTrovatoInizioFrase = True
                     Exit While
                 End If
             End While
-            If iTrovatoInizioFrase Then
+            If bTrovatoInizioFrase Then
                 Return i
             Else
                 Return iSelStart

@@ -279,7 +279,7 @@ Partial Module Common
             ' The order is a string followed by an Int32, and it must match what
             ' SaveLanguageSettings writes.
             gsLanguageName = ff_binary.ReadString
-            gsLanguageID = ff_binary.ReadInt32
+            giLanguageID = ff_binary.ReadInt32
             ff_binary.Close()
             Return True
         Catch ex As Exception
@@ -613,7 +613,7 @@ Partial Module Common
             f_binary = New BinaryWriter(f)
             ' The written order must match LoadLanguageSettings: name first, then ID.
             f_binary.Write(gsLanguageName)
-            f_binary.Write(gsLanguageID)
+            f_binary.Write(giLanguageID)
             f_binary.Close()
             Return True
         Catch ex As Exception

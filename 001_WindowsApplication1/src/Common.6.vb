@@ -1406,7 +1406,7 @@ Partial Module Common
             TipoRicerchePagineBianche = {gsMsg_Nome, gsMsg_Numero, gsMsg_Indirizzo}
 
             'setting options available in the contacts search
-            TipoRiceraRubrica = {gsMsg_Nome, gsMsg_Cognome, gsMsg_Citta, gsMsgTuttiICampi}
+            TipoRicercaRubrica = {gsMsg_Nome, gsMsg_Cognome, gsMsg_Citta, gsMsgTuttiICampi}
 
 
             ' True is reached only after every lookup and every array assignment has completed

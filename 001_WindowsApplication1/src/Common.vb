@@ -258,7 +258,7 @@ Partial Module Common
 
     Public FasceOrarie() As String
     Public TipoRicerchePagineBianche() As String
-    Public TipoRiceraRubrica() As String
+    Public TipoRicercaRubrica() As String
 
     Public gi_ListenTime As Integer
     Public DEFAULT_LISTEN_TIME
@@ -329,11 +329,11 @@ Partial Module Common
 
     Public NOMEFILE_LANGUAGE_SETTINGS As String
     Public gsLanguageName As String
-    Public gsLanguageID As Integer
+    Public giLanguageID As Integer
     Public gsLanguageCulture As String
     ''' <summary>
     ''' There is no As clause, so all three names are Object. Assigning LANGUAGE_ID_DEFAULT to the
-    ''' Integer gsLanguageID converts at run time and throws InvalidCastException if it holds text
+    ''' Integer giLanguageID converts at run time and throws InvalidCastException if it holds text
     ''' that is not a number.
     ''' </summary>
     Public LANGUAGE_NAME_DEFAULT, LANGUAGE_ID_DEFAULT, LANGUAGE_CULTURE_DEFAULT
@@ -1725,7 +1725,7 @@ Partial Module Common
     Public NOME_FILE_DB_OBVEZA As String
     Public NOME_FILE_DAT_SALUTE As String
     Public NOME_FILE_DAT_RICETTE As String
-    Public NOME_FILE_DAT_DIRIONARIO As String
+    Public NOME_FILE_DAT_DIZIONARIO As String
     Public NOME_FILE_DAT_ECONOMIA_DOMESTICA As String
     Public NOMEFILE_NOME_WL_LOG As String
     Public NOMEFILE_PAGINAWEB_YOUTUBE As String

@@ -140,7 +140,7 @@ Partial Public Class Editor
         Dim posCursoreAssoluto As Integer
         Dim posFinale As Integer
         Dim inizioParola As Integer
-        Dim lunghParola As Integer
+        Dim fineParola As Integer
 
         ' ------- riposiziona il Cursore.
         ' ---- posiziona il Cursore nella posizione del carattere desiderato
@@ -162,16 +162,16 @@ Partial Public Class Editor
             Dim parola As String
 
             parola = ""
-            GetParolaAlCursoreFromRTB(TextEditor, parola, inizioParola, lunghParola)
-            If lunghParola >= inizioParola Then
+            GetParolaAlCursoreFromRTB(TextEditor, parola, inizioParola, fineParola)
+            If fineParola >= inizioParola Then
                 TextEditor.DeselectAll()
-                ' lunghParola is used as the index of the word's last character, not as a length,
-                ' so the selection spans lunghParola - inizioParola + 1 characters. For example,
-                ' with inizioParola 10 and lunghParola 14, five characters are selected. The two
+                ' fineParola is used as the index of the word's last character, not as a length,
+                ' so the selection spans fineParola - inizioParola + 1 characters. For example,
+                ' with inizioParola 10 and fineParola 14, five characters are selected. The two
                 ' highlight bounds passed to BrailleOutString are converted to offsets within the
                 ' line by subtracting posIniziale.
-                TextEditor.Select(inizioParola, lunghParola - inizioParola + 1)
-                BrailleOutString(sRiga, Len(sRiga), True, lunghParola - posIniziale, inizioParola - posIniziale, lunghParola - posIniziale)
+                TextEditor.Select(inizioParola, fineParola - inizioParola + 1)
+                BrailleOutString(sRiga, Len(sRiga), True, fineParola - posIniziale, inizioParola - posIniziale, fineParola - posIniziale)
                 sSelectedText = TextEditor.SelectedText.ToString
 
                 If sSelectedText <> sSelectedTextOld Then

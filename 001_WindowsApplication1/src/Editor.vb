@@ -542,7 +542,7 @@ Partial Public Class Editor
         ' Nothing happens on Cancel or an empty answer. A number with no marker shows the
         ' "Pagina non trovata." message and leaves the caret where it was.
         If n.DialogResult <> System.Windows.Forms.DialogResult.Cancel AndAlso n.Value <> "" Then
-            Dim index As Integer = CInt(SetCarretToPage(CInt(n.Value)))
+            Dim index As Integer = CInt(TrovaPosizionePagina(CInt(n.Value)))
             If index = -1 Then
                 m.ShowDialog()
             Else
@@ -558,7 +558,7 @@ Partial Public Class Editor
     ''' <param name="i"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function SetCarretToPage(ByVal i As Integer)
+    Private Function TrovaPosizionePagina(ByVal i As Integer)
         '-- Pagina (\d+) --
         Dim pattern As String = "-- Pagina (\d+) --"
         Dim regex As New System.Text.RegularExpressions.Regex(pattern)

@@ -341,7 +341,7 @@ Partial Public Class Form1 : Inherits WinlucyForm
     ''' value, which is Nothing on first use. VB compares Nothing as equal to "", so no greeting is
     ''' shown.
     ''' </summary>
-    Private Sub InitAlamanacco()
+    Private Sub InitAlmanacco()
         If Common.gbAvvioAutomaticoAlmanacco = True Then
             If Common.ConnectedToInternet Then
                 sAlmanacco = Almanacco.GetAlmanaccoFromTelevideo()

@@ -315,7 +315,7 @@ Partial Public Class Form1
     End Sub
     Sub LoadDefaultLanguageSettings()
         gsLanguageName = LANGUAGE_NAME_DEFAULT
-        gsLanguageID = LANGUAGE_ID_DEFAULT
+        giLanguageID = LANGUAGE_ID_DEFAULT
 
 
     End Sub

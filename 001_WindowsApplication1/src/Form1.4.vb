@@ -239,7 +239,7 @@ Partial Public Class Form1
         dlgMail.ShowDialog()
         Me.EsciDaApp()
     End Sub
-    Private Sub OpenJunkEmails()
+    Private Sub OpenDeletedEmails()
         inApp = True
         Dim dlgMail As EMail = New EMail()
         dlgMail.CartellaCorrente = Common.CARTELLA_POSTA_ELIMINATA

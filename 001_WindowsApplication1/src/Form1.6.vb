@@ -72,14 +72,14 @@ Partial Public Class Form1
 
         inApp = True
         Dim sOperando As String
-        Dim dTris As Double
-        Dim bTris As Boolean = False
+        Dim dRisultato As Double
+        Dim bRisultato As Boolean = False
         Dim dTmp As Double = 0
         Dim bExit As Boolean = False
         While bExit = False
             Dim InfoInput As Winlucy.Dialogs.WinlucyRichiediStringa
-            If bTris Then
-                dTmp = dTris
+            If bRisultato Then
+                dTmp = dRisultato
                 InfoInput = New Winlucy.Dialogs.WinlucyRichiediStringa(Common.gsMsg_Risultato, CStr(dTmp), Winlucy.Dialogs.WinlucyRichiediStringa.InputType.VirgolaMobile)
                 InfoInput.Text = Common.gsMsg_Risultato
             Else
@@ -110,8 +110,8 @@ Partial Public Class Form1
                 EsciDaApp()
                 Exit Sub
             Else
-                ' sResult must equal one of the Case constants below. Any other text leaves dTris
-                ' unchanged from the previous round (0 at first), yet bTris still becomes True.
+                ' sResult must equal one of the Case constants below. Any other text leaves dRisultato
+                ' unchanged from the previous round (0 at first), yet bRisultato still becomes True.
                 sOperando = SelOp.sResult
             End If
             'secondo termine
@@ -129,26 +129,26 @@ Partial Public Class Form1
             'calcolo
             Select Case sOperando
                 Case Common.gsMsg_Moltiplicato
-                    dTris = dTmp * dSecondoTermine
+                    dRisultato = dTmp * dSecondoTermine
                 Case Common.gsMsg_Diviso
-                    ' The divisor is compared exactly with 0. On division by zero bTris is not
+                    ' The divisor is compared exactly with 0. On division by zero bRisultato is not
                     ' set, so the next round prompts again with the previous value. Example: 6 ÷ 0
                     ' shows the message, then reopens the prompt prefilled with 6.
                     If dSecondoTermine = 0 Then
                         bDivisionePerZero = True
                     Else
-                        dTris = dTmp / dSecondoTermine
+                        dRisultato = dTmp / dSecondoTermine
                     End If
                 Case Common.gsMsg_Meno
-                    dTris = dTmp - dSecondoTermine
+                    dRisultato = dTmp - dSecondoTermine
                 Case Common.gsMsg_Piu
-                    dTris = dTmp + dSecondoTermine
+                    dRisultato = dTmp + dSecondoTermine
             End Select
             If bDivisionePerZero Then
                 Dim msg As New Messaggio With {.sLabel = Common.gsMsg_DivPerZero}
                 msg.ShowDialog()
             Else
-                bTris = True
+                bRisultato = True
             End If
         End While
     End Sub
@@ -294,10 +294,10 @@ Partial Public Class Form1
                 End If
             End If
             Try
-                Dim AddresseeEmail As New MailMessage()
-                AddresseeEmail.IsBodyHtml = False
-                AddresseeEmail.From = New System.Net.Mail.MailAddress(account.UserName)
-                With AddresseeEmail
+                Dim mailIscrizione As New MailMessage()
+                mailIscrizione.IsBodyHtml = False
+                mailIscrizione.From = New System.Net.Mail.MailAddress(account.UserName)
+                With mailIscrizione
                     ' The recipient address alone carries the request. The body stays empty, and
                     ' the From address is the one that gets subscribed.
                     .To.Add("gruppo-esempio+subscribe@googlegroups.com")
@@ -312,7 +312,7 @@ Partial Public Class Form1
                 ' The status message is shown before Send because Send blocks until the server
                 ' replies.
                 Common.MessaggioBS(Common.gsMsg_InvioRichInCorso, False)
-                clientSmtp.Send(AddresseeEmail)
+                clientSmtp.Send(mailIscrizione)
                 sTmp = Common.gsMsg_RichOk
                 msg.sLabel = sTmp
                 msg.ShowDialog()
@@ -401,10 +401,10 @@ Partial Public Class Form1
                 End If
             End If
             Try
-                Dim AddresseeEmail As New MailMessage()
-                AddresseeEmail.IsBodyHtml = False
-                AddresseeEmail.From = New System.Net.Mail.MailAddress(account.UserName)
-                With AddresseeEmail
+                Dim mailIscrizione As New MailMessage()
+                mailIscrizione.IsBodyHtml = False
+                mailIscrizione.From = New System.Net.Mail.MailAddress(account.UserName)
+                With mailIscrizione
                     .To.Add("gruppo-esempio+unsubscribe@googlegroups.com")
                     .Subject = "Annullamento iscrizione al gruppo su WinLucy"
                     .Body = ""
@@ -415,7 +415,7 @@ Partial Public Class Form1
                 clientSmtp.Credentials = New System.Net.NetworkCredential(account.UserName, account.Password)
                 clientSmtp.EnableSsl = account.bEnableSSLSmtp
                 Common.MessaggioBS(Common.gsMsg_InvioRichInCorso, False)
-                clientSmtp.Send(AddresseeEmail)
+                clientSmtp.Send(mailIscrizione)
                 sTmp = Common.gsMsg_RichOk
                 msg.sLabel = sTmp
                 msg.ShowDialog()

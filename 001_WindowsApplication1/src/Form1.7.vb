@@ -22,8 +22,8 @@ Partial Public Class Form1
 		Dim menuSiNo As SiNo
 		Dim msg As Messaggio
 
-		Dim fontsize_6 As Single
-		Dim fontsize_NoUSB As Single
+		Dim fontsize_TouchMe As Single
+		Dim fontsize_HIMSUSB As Single
 		Dim fontsize_Bluetooth As Single
 		Dim fontsize_Luce As Single
 
@@ -37,23 +37,23 @@ Partial Public Class Form1
 				' With the display in use, the font size is set to the value that fits the braille
 				' line. Otherwise the current size is only ever raised to that value, never
 				' lowered.
-				GetRightFontSize(lenRigaBraille, fontsize_6, giAvailableWndWidth)
+				GetRightFontSize(lenRigaBraille, fontsize_TouchMe, giAvailableWndWidth)
 				If useBraille = True Then
-					giCharSize = fontsize_6
+					giCharSize = fontsize_TouchMe
 				Else
-					If giCharSize < fontsize_6 Then
-						giCharSize = fontsize_6
+					If giCharSize < fontsize_TouchMe Then
+						giCharSize = fontsize_TouchMe
 					End If
 				End If
 				msg.sLabel = nomeRigaBraille & gsMsg_SpazioTrovataSuCom & commPort & gsMsg_PuntoSpazioPremiInvio
 				msg.ShowDialog()
 			ElseIf Braille.searchHIMSBrailleUSB() Then
-				GetRightFontSize(lenRigaBraille, fontsize_NoUSB, giAvailableWndWidth)
+				GetRightFontSize(lenRigaBraille, fontsize_HIMSUSB, giAvailableWndWidth)
 				If useBraille = True Then
-					giCharSize = fontsize_NoUSB
+					giCharSize = fontsize_HIMSUSB
 				Else
-					If giCharSize < fontsize_NoUSB Then
-						giCharSize = fontsize_NoUSB
+					If giCharSize < fontsize_HIMSUSB Then
+						giCharSize = fontsize_HIMSUSB
 					End If
 				End If
 				msg.sLabel = nomeRigaBraille & gsMsg_SpazioTrovataPuntoEscl & gsMsg_SpazioPremiInvio
@@ -481,26 +481,26 @@ again1:
 		Select Case sResult
 			Case gsMenuItaliano
 				gsLanguageName = IT_LANGUAGE_NAME
-				gsLanguageID = IT_LANGUAGE_ID
+				giLanguageID = IT_LANGUAGE_ID
 			Case gsMenuInglese
 				gsLanguageName = EN_LANGUAGE_NAME
-				gsLanguageID = EN_LANGUAGE_ID
+				giLanguageID = EN_LANGUAGE_ID
 			Case gsMenuCroato
 				gsLanguageName = HR_LANGUAGE_NAME
-				gsLanguageID = HR_LANGUAGE_ID
+				giLanguageID = HR_LANGUAGE_ID
 			Case gsMenuSpagnolo
 				gsLanguageName = ES_LANGUAGE_NAME
-				gsLanguageID = ES_LANGUAGE_ID
+				giLanguageID = ES_LANGUAGE_ID
 			Case gsMenuFrancese
 				gsLanguageName = FR_LANGUAGE_NAME
-				gsLanguageID = FR_LANGUAGE_ID
+				giLanguageID = FR_LANGUAGE_ID
 			Case gsMenuAlbanese
 				gsLanguageName = AL_LANGUAGE_NAME
-				gsLanguageID = AL_LANGUAGE_ID
+				giLanguageID = AL_LANGUAGE_ID
 		End Select
 		' Settings are saved before the restart so the new language is loaded at startup.
 		SaveLanguageSettings(NOMEFILE_LANGUAGE_SETTINGS)
-		LoadLanguageStrings(gsLanguageName, gsLanguageID)
+		LoadLanguageStrings(gsLanguageName, giLanguageID)
 		Application.Restart()
 	End Sub
 

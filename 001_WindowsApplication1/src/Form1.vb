@@ -82,7 +82,7 @@ Partial Public Class Form1
         New WinlucyMenuItem("Posta inviata", AddressOf OpenSentItems, Nothing),
         New WinlucyMenuItem("Posta in uscita", AddressOf OpenOutBox, Nothing),
         New WinlucyMenuItem("Bozze", AddressOf OpenDraft, Nothing),
-        New WinlucyMenuItem("Cestino", AddressOf OpenJunkEmails, Nothing),
+        New WinlucyMenuItem("Cestino", AddressOf OpenDeletedEmails, Nothing),
         New WinlucyMenuItem("Archivio posta ricevuta", AddressOf OpenInBoxArchive, Nothing),
         New WinlucyMenuItem("Archivio posta inviata", AddressOf OpenSentItemsArchive, Nothing),
         New WinlucyMenuItem("Configurazione accounts", AddressOf OpenAccountSettings, Nothing),
@@ -314,7 +314,7 @@ Partial Public Class Form1
 
         Try
             InitFineReader()
-            InitAlamanacco()
+            InitAlmanacco()
             InitMenu()
             InitRubrica()
             InitOrganizer()
@@ -495,7 +495,7 @@ Partial Public Class Form1
         Try
             ' Application.Exit only asks the message loops to close and then returns, so
             ' winlucyExit is set to skip the rest of HandleCreated and Form1_Load.
-            If Not LoadLanguageStrings(gsLanguageName, gsLanguageID) Then
+            If Not LoadLanguageStrings(gsLanguageName, giLanguageID) Then
                 Log("error, exit from WinLucy")
                 winlucyExit = True
                 Application.Exit()

@@ -1066,7 +1066,7 @@ inserimentoAnnullato:
             .sLabel = gsMsg_RicercaPerDuePunti
         }
         Dim iIndexToSearch As Integer = 0
-        For Each s As String In TipoRiceraRubrica
+        For Each s As String In TipoRicercaRubrica
             ReDim Preserve frmSelStr.stringhe(iIndexToSearch)
             frmSelStr.stringhe(iIndexToSearch) = s
             iIndexToSearch += 1
@@ -1075,7 +1075,7 @@ inserimentoAnnullato:
         ' La ricerca e' stata annullata
         If frmSelStr.escape Then Return False
 
-        ' The position in TipoRiceraRubrica selects the case below: 0 is first name, 1 is surname,
+        ' The position in TipoRicercaRubrica selects the case below: 0 is first name, 1 is surname,
         ' 2 is city and 3 is free text. Reordering that list changes the meaning of each case.
         iTipoRicerca = frmSelStr.iResult
 

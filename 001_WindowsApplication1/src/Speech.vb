@@ -514,7 +514,7 @@ Module Speech
       If SpeechCreated = False Then
          Try
             ' Selezione del linguaggio
-            Dim sLang As String = Convert.ToString(gsLanguageID, 16)
+            Dim sLang As String = Convert.ToString(giLanguageID, 16)
             Dim sVendor As String = "Language=" & sLang
 
 
@@ -602,7 +602,7 @@ Module Speech
          If sintesi Is Nothing Then
             sintesi = New SpVoice()
          End If
-         Dim sLang As String = Convert.ToString(gsLanguageID, 16)
+         Dim sLang As String = Convert.ToString(giLanguageID, 16)
          Dim sVendor As String = "Language=" & sLang
 
 

@@ -620,11 +620,11 @@ Partial Module Common
             Dim absolute As New Point(CInt(65535.0 / bounds.Width * Location.X), CInt(65535.0 / bounds.Height * Location.Y))
 
             ' Move to the selected coordinates and click the left mouse button once.
-            mouse_event(&H8000 Or &H1, absolute.X, absolute.Y, 0, 0)
-            ' The press (&H2) has to come after the move and before the release (&H4) to give a
-            ' single click at that point.
-            mouse_event(&H8000 Or &H2, absolute.X, absolute.Y, 0, 0)
-            mouse_event(&H8000 Or &H4, absolute.X, absolute.Y, 0, 0)
+            mouse_event(meFlags.MOUSEEVENTF_ABSOLUTE Or meFlags.MOUSEEVENTF_MOVE, absolute.X, absolute.Y, 0, 0)
+            ' The press has to come after the move and before the release to give a single click at
+            ' that point.
+            mouse_event(meFlags.MOUSEEVENTF_ABSOLUTE Or meFlags.MOUSEEVENTF_LEFTDOWN, absolute.X, absolute.Y, 0, 0)
+            mouse_event(meFlags.MOUSEEVENTF_ABSOLUTE Or meFlags.MOUSEEVENTF_LEFTUP, absolute.X, absolute.Y, 0, 0)
 
         Catch ex As Exception
 

@@ -846,7 +846,6 @@ Partial Module Common
     Public gsMsg_PasswordSpazio As String
     Public gsMsg_SrvSmtpSpazio As String
 
-    'WL_001_000
     Public gsMsg_SrvSmtpPortaSpazio As String
     Public gsMsg_SrvSmtpSSLTrueSpazio As String
 

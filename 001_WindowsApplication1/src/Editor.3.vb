@@ -1027,19 +1027,19 @@ Verifica3:
 
                         ' Chr(0) is the placeholder below: any such characters already in the
                         ' text are removed first.
-                        sTestoUnito = sNew.Replace(Chr(0).ToString, "")
+                        sTestoUnito = sNew.Replace(vbNullChar, "")
 
                         ' Line breaks that follow a full stop are hidden behind Chr(0) so
                         ' they survive the next step. For example, "uno⏎due.⏎tre" ends up
                         ' as "uno due.⏎tre".
-                        sTestoUnito = sTestoUnito.Replace("." & vbLf, Chr(0).ToString)
+                        sTestoUnito = sTestoUnito.Replace("." & vbLf, vbNullChar)
 
                         ' Every other line break becomes a space, which joins lines not ending in a
                         ' full stop. Breaks after "!", "?" or ":" are joined too, because only "."
                         ' is protected.
                         sTestoUnito = sTestoUnito.Replace(vbLf, " ")
 
-                        sTestoUnito = sTestoUnito.Replace(Chr(0).ToString, "." & vbLf)
+                        sTestoUnito = sTestoUnito.Replace(vbNullChar, "." & vbLf)
 
                         TextEditor.Text = sTestoUnito
 

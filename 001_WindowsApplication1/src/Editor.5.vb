@@ -698,7 +698,7 @@ Partial Public Class Editor
             ' begin while the program is reading aloud.
             If autoReadMode Then
                 StopAutoRead()
-                '8.6.7   il riconoscimento vocale deve essere disabilitato anche quando il programma legge in automatico.
+                'il riconoscimento vocale deve essere disabilitato anche quando il programma legge in automatico.
                 bRecognitionInProgress = False
                 Return
             End If

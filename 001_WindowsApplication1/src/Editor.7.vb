@@ -29,7 +29,7 @@ Partial Public Class Editor
     ''' </summary>
     Private Sub TimerButtons_Tick(sender As Object, e As EventArgs)
         tempoTrascorsoDaPressioneTasto = tempoTrascorsoDaPressioneTasto + 1
-        If tempoTrascorsoDaPressioneTasto >= 2 Then
+        If tempoTrascorsoDaPressioneTasto >= TEMPO_DI_ATTESA_PRESSIONE_TASTO Then
             With timerButtons
                 .Stop()
                 .Enabled = False

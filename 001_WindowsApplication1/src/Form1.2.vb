@@ -18,7 +18,7 @@ Partial Public Class Form1 : Inherits WinlucyForm
         Common.Log("Braille...")
         Try
             If Common.useBraille = True Then
-                If Common.tipoRigaBraille = "TouchMe" Then
+                If Common.tipoRigaBraille = NOME_TOUCHME Then
                     If Common.portType = Common.PORT_TYPE_DEFAULT_COM Then
                         Common.Log("Init Touchme...")
                         ' DoEvents before each probe lets the window repaint and show the log line
@@ -33,7 +33,7 @@ Partial Public Class Form1 : Inherits WinlucyForm
                             Common.Log("not found.")
                         End If
                     End If
-                ElseIf Common.tipoRigaBraille = "Luce Braille" Then
+                ElseIf Common.tipoRigaBraille = NOME_LUCE Then
                     If Common.portType = Common.PORT_TYPE_DEFAULT_USB Then
                         Common.Log("Init Luce on USB...")
                         Application.DoEvents()
@@ -58,7 +58,7 @@ Partial Public Class Form1 : Inherits WinlucyForm
                             Common.Log("not found.")
                         End If
                     End If
-                ElseIf Common.tipoRigaBraille = "Braille Edge, Braille Sense" Then
+                ElseIf Common.tipoRigaBraille = NOME_HIMS Then
                     'Ricerco prima a USB.
                     If Common.portType = Common.PORT_TYPE_DEFAULT_USB Then
                         Common.Log("Init HIMS on USB...")
@@ -386,11 +386,11 @@ Partial Public Class Form1 : Inherits WinlucyForm
             If Common.sintesi IsNot Nothing Then Common.sintesi = Nothing
             ' The shutdown routine is chosen by the configured display type; any other type
             ' releases no braille device here.
-            If Common.tipoRigaBraille = "TouchMe" Then
+            If Common.tipoRigaBraille = NOME_TOUCHME Then
                 Braille.shutDownTouchMeBraille()
-            ElseIf Common.tipoRigaBraille = "Braille Edge, Braille Sense" Then
+            ElseIf Common.tipoRigaBraille = NOME_HIMS Then
                 Braille.shutDownHIMSBraille()
-            ElseIf Common.tipoRigaBraille = "Luce Braille" Then
+            ElseIf Common.tipoRigaBraille = NOME_LUCE Then
                 Braille.shutDownLuceBraille()
             End If
 

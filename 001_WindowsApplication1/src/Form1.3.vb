@@ -338,9 +338,9 @@ Partial Public Class Form1
         cursorBrailleBlinking = CURSORBRAILLEBLINKING_DEFAULT
         ' brailleType changes only for these exact, case-sensitive display names. Any other name
         ' leaves COMMON.brailleType as it was.
-        If tipoRigaBraille = "Braille Edge, Braille Sense" Or tipoRigaBraille = "Luce Braille" Then
+        If tipoRigaBraille = NOME_HIMS Or tipoRigaBraille = NOME_LUCE Then
             COMMON.brailleType = BRAILLE_TYPE_DEFAULT_HIMS_LUCE
-        ElseIf tipoRigaBraille = "TouchMe" Then
+        ElseIf tipoRigaBraille = NOME_TOUCHME Then
             COMMON.brailleType = BRAILLE_TYPE_DEFAULT_TOUCHME
         End If
 
@@ -394,7 +394,7 @@ Partial Public Class Form1
     Sub LoadDefaultOtherSettings()
         bFullScreen = FULL_SCREEN_DEFAULT
         bLockWindowsTopMost = BLOCK_WINDOWS_DEFAULT
-        bMenuRidottiPerLaScuola = False
+        bMenuRidottiPerLaScuola = MENU_RIDOTTI_PER_LA_SCUOLA_DEFAULT
     End Sub
     ''' <summary>
     ''' Each group is loaded from its own file. When loading returns False, that group's defaults

@@ -260,22 +260,21 @@ Partial Module Common
 
     Function CheckInternetConnection() As Boolean
         Dim iFlags As Int64
-        ' The bit values are the WinINet connection flags. The checks run in this order, so when
-        ' several bits are set the first match wins. If none matches, gsConnectionStateString
+        ' The checks run in this order, so when several bits are set the first match wins. If none matches, gsConnectionStateString
         ' keeps its previous text. True is returned whenever the call succeeds, even with the
         ' offline bit set.
         If InternetGetConnectedState(iFlags, 0) Then
-            If (iFlags And 2) Then
+            If (iFlags And InetConnState.lan) Then
                 gsConnectionStateString = "LAN."
-            ElseIf (iFlags And 1) Then
+            ElseIf (iFlags And InetConnState.modem) Then
                 gsConnectionStateString = "Modem."
-            ElseIf (iFlags And &H40) Then
+            ElseIf (iFlags And InetConnState.configured) Then
                 gsConnectionStateString = "Configured."
-            ElseIf (iFlags And &H4) Then
+            ElseIf (iFlags And InetConnState.proxy) Then
                 gsConnectionStateString = "Proxy"
-            ElseIf (iFlags And &H10) Then
+            ElseIf (iFlags And InetConnState.ras) Then
                 gsConnectionStateString = "RAS."
-            ElseIf (iFlags And &H20) Then
+            ElseIf (iFlags And InetConnState.offline) Then
                 gsConnectionStateString = "Offline."
             End If
             Return True

@@ -1,5 +1,5 @@
 ' Stand-in for the ABBYY FineReader Engine COM interop (namespace FREngine): OCR engine and scanner.
-' Only the types and members that FineReaderOcr.vb, Editor.5.vb and Common.vb use.
+' Only the types and members that FineReaderOcr.vb, Editor.Scansione.vb and Common.vb use.
 ' Recognition is handed to Debian's tesseract (tesseract-ocr, tesseract-ocr-ita), PDF pages are
 ' turned into images by poppler's pdftoppm, and image PDFs are written by tesseract's "pdf" config.
 ' The scanner is a device: one "stand-in scanner" is listed; the sheets on its glass are the image

@@ -1,6 +1,6 @@
 ' Stand-in for OpenPop.NET (POP3 client and MIME parser, not served here): a facade over NuGet
 ' MailKit/MimeKit with only the namespaces, types and members WinLucy calls (EMail.vb; Form1.vb,
-' Form1.7.vb, Editor.3.vb and Common.8.vb only import the namespaces). Messages are numbered
+' Form1.Impostazioni.vb, Editor.Menu.vb and Common.Inizializzazione.vb only import the namespaces). Messages are numbered
 ' from 1, as in OpenPop. A message keeps the bytes it was read from, and Save writes them back.
 Imports System.Collections.Generic
 Imports System.IO

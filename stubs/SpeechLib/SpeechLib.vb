@@ -33,7 +33,7 @@ Namespace SpeechLib
         SSFMCreateForWrite = 3
     End Enum
 
-    ' The enums below are only imported by the program (Bibbia.4.vb); none of their values is used.
+    ' The enums below are only imported by the program (Bibbia.Ricerca.vb); none of their values is used.
     Public Enum SpeechVoiceEvents
         SVEStartInputStream = 2
         SVEEndInputStream = 4

@@ -475,7 +475,7 @@ Public Class EditorTests
         WL.StampaInBrailleImpaginazione.ImpaginaBraille(brl)
     End Sub
 
-    ''' <summary>The file the Editor sends to the embosser for a printer type (Editor.3 and StampaTestoInBraille).</summary>
+    ''' <summary>The file the Editor sends to the embosser for a printer type (Editor.Menu and StampaTestoInBraille).</summary>
     Private Shared Function FileBraille(tipo As String, testo As String, caratteri As Integer, righe As Integer) As Byte()
         WL.Common.winlucyInitialization()
         WL.Common.gsTipoStampanteBraille = tipo

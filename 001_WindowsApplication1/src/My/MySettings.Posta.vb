@@ -4,7 +4,7 @@ Namespace My
 
         ''' <summary>
         ''' Server SMTP del servizio di posta WinLucy: l'account WinLucy e la richiesta di un
-        ''' account WinLucy (Form1.4.vb) spediscono da qui. Il valore predefinito è l'indirizzo
+        ''' account WinLucy (Form1.Posta.vb) spediscono da qui. Il valore predefinito è l'indirizzo
         ''' che il codice scriveva; si imposta in WinLucy.exe.config, sezione
         ''' applicationSettings/WindowsApplication1.My.MySettings.
         ''' </summary>

@@ -3,7 +3,7 @@ Namespace My
     Partial Friend NotInheritable Class MySettings
 
         ''' <summary>
-        ''' Server SMTP della richiesta di assistenza (Strumenti, Assistenza: Form1.6.vb
+        ''' Server SMTP della richiesta di assistenza (Strumenti, Assistenza: Form1.Strumenti.vb
         ''' RequireSupport). Il valore predefinito è l'indirizzo che il codice scriveva; si imposta
         ''' in WinLucy.exe.config, sezione applicationSettings/WindowsApplication1.My.MySettings.
         ''' </summary>
@@ -50,7 +50,7 @@ Namespace My
         End Property
 
         ''' <summary>
-        ''' Host di cui Velocità Internet (Form1.5.vb OpenVelocitaInternet) misura il ping. Il valore
+        ''' Host di cui Velocità Internet (Form1.InternetCultura.vb OpenVelocitaInternet) misura il ping. Il valore
         ''' predefinito è l'host che il codice scriveva.
         ''' </summary>
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),

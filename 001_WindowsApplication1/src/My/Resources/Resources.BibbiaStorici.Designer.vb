@@ -1,7 +1,7 @@
 Namespace My.Resources
 
     '''<summary>
-    '''  Capitoli della Bibbia da _0279 a _0562 (letti da Bibbia.2.vb), parte del modulo fortemente tipizzato delle risorse.
+    '''  Capitoli della Bibbia da _0279 a _0562 (letti da Bibbia.Libri.vb), parte del modulo fortemente tipizzato delle risorse.
     '''</summary>
     Partial Friend Module Resources
 

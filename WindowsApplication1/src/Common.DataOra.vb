@@ -260,9 +260,9 @@ Partial Module Common
 
     Function CheckInternetConnection() As Boolean
         Dim iFlags As Int64
-        ' The checks run in this order, so when several bits are set the first match wins. If none matches, gsConnectionStateString
-        ' keeps its previous text. True is returned whenever the call succeeds, even with the
-        ' offline bit set.
+        ' The checks run in this order, so when several bits are set the first match wins. If none
+        ' matches, gsConnectionStateString keeps its previous text. True is returned whenever the
+        ' call succeeds, even with the offline bit set.
         If InternetGetConnectedState(iFlags, 0) Then
             If (iFlags And InetConnState.lan) Then
                 gsConnectionStateString = "LAN."

@@ -150,21 +150,21 @@ Partial Module Common
     ''' <param name="sPassword"> Per ottenere la password.</param>
     ''' <returns>Esito dell'operazione</returns>
     Public Function LoadGenericAccountSetting(ByRef sEmail As String, ByRef sPassword As String, ByVal nomefile As String) As Boolean
-        Dim bw As BinaryReader = Nothing
+        Dim br As BinaryReader = Nothing
         Try
             If System.IO.File.Exists(nomefile) = False Then Return False
             Dim stream As New FileStream(nomefile, FileMode.Open, FileAccess.Read)
             ' The file holds two length-prefixed encrypted strings, e-mail first and then
             ' password.
-            bw = New BinaryReader(stream)
-            sEmail = DecryptString(bw.ReadString())
+            br = New BinaryReader(stream)
+            sEmail = DecryptString(br.ReadString())
             ' If this read fails, sEmail has already been overwritten even though the function
             ' returns False.
-            sPassword = DecryptString(bw.ReadString())
-            bw.Close()
+            sPassword = DecryptString(br.ReadString())
+            br.Close()
             Return True
         Catch ex As Exception
-            If bw IsNot Nothing Then bw.Close()
+            If br IsNot Nothing Then br.Close()
             Return False
         End Try
     End Function

@@ -239,7 +239,7 @@ Module ObveZa
         Catch ex As Exception
 
 
-            ' Any failure, in the sConnessione, the archive read or the viewer, ends the whole search
+            ' Any failure, in the Query, the archive read or the viewer, ends the whole search
             ' with this one message.
             Dim messaggiotesto As New Messaggio()
 

@@ -203,20 +203,20 @@ Public Class WebLaStampa
                 ' Do or Exit Sub. Escape in a submenu skips the inner If and reaches the next pass
                 ' of this loop, so it returns to the main menu.
                 Do
-                    Dim label As New SelezionaStringaInLista()
-                    label.sLabel = Common.gsMsg_SelezionaSpazio
+                    Dim menuPrincipale As New SelezionaStringaInLista()
+                    menuPrincipale.sLabel = Common.gsMsg_SelezionaSpazio
                     i = 0
                     For Each _str As String In Common.Elenco_Menu_Internet_IlGazzettino
-                        ReDim Preserve label.stringhe(i)
-                        label.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino(i)
+                        ReDim Preserve menuPrincipale.stringhe(i)
+                        menuPrincipale.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino(i)
                         i = i + 1
                     Next
-                    label.ShowDialog()
-                    If (label.escape) Then
+                    menuPrincipale.ShowDialog()
+                    If (menuPrincipale.escape) Then
                         Exit Do
                     Else
-                        Dim selezioneTesto As String = label.sResult
-                        Dim label1 As New SelezionaStringaInLista()
+                        Dim selezioneTesto As String = menuPrincipale.sResult
+                        Dim sottomenu As New SelezionaStringaInLista()
                         Select Case selezioneTesto
                             Case Common.gsMenu_TornaAllaPagina
                                 WebText.Focus()
@@ -224,16 +224,16 @@ Public Class WebLaStampa
                             Case Common.gsMenu_Indietro
                                 Exit Do
                             Case Common.gsMenu_Documento
-                                label1.sLabel = Common.gsMsg_SelezionaSpazio
+                                sottomenu.sLabel = Common.gsMsg_SelezionaSpazio
                                 i = 0
                                 For Each _str As String In Common.Elenco_Menu_Internet_IlGazzettino_Documento
-                                    ReDim Preserve label1.stringhe(i)
-                                    label1.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino_Documento(i)
+                                    ReDim Preserve sottomenu.stringhe(i)
+                                    sottomenu.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino_Documento(i)
                                     i = i + 1
                                 Next
-                                label1.ShowDialog()
-                                If label1.escape = False Then
-                                    Dim selezione1Testo As String = label1.sResult
+                                sottomenu.ShowDialog()
+                                If sottomenu.escape = False Then
+                                    Dim selezione1Testo As String = sottomenu.sResult
                                     Select Case selezione1Testo
                                         ' The text is switched to black on white at size 12 only
                                         ' for the save. Afterwards the display colours, size and
@@ -288,16 +288,16 @@ Public Class WebLaStampa
                                     End Select
                                 End If
                             Case Common.gsMenu_Modifica
-                                label1.sLabel = Common.gsMsg_SelezionaSpazio
+                                sottomenu.sLabel = Common.gsMsg_SelezionaSpazio
                                 i = 0
                                 For Each _str As String In Common.Elenco_Menu_Internet_IlGazzettino_Modifica
-                                    ReDim Preserve label1.stringhe(i)
-                                    label1.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino_Modifica(i)
+                                    ReDim Preserve sottomenu.stringhe(i)
+                                    sottomenu.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino_Modifica(i)
                                     i = i + 1
                                 Next
-                                label1.ShowDialog()
-                                If label1.escape = False Then
-                                    Dim selezione2Testo As String = label1.sResult
+                                sottomenu.ShowDialog()
+                                If sottomenu.escape = False Then
+                                    Dim selezione2Testo As String = sottomenu.sResult
                                     Select Case selezione2Testo
                                         Case Common.gsMenu_InizioSelezione
                                             inizioSelezione = WebText.SelectionStart
@@ -321,16 +321,16 @@ Public Class WebLaStampa
                                     End Select
                                 End If
                             Case Common.gsMenu_Vai
-                                label1.sLabel = Common.gsMsg_SelezionaSpazio
+                                sottomenu.sLabel = Common.gsMsg_SelezionaSpazio
                                 i = 0
                                 For Each _str As String In Common.Elenco_Menu_Internet_IlGazzettino_Vai
-                                    ReDim Preserve label1.stringhe(i)
-                                    label1.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino_Vai(i)
+                                    ReDim Preserve sottomenu.stringhe(i)
+                                    sottomenu.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino_Vai(i)
                                     i = i + 1
                                 Next
-                                label1.ShowDialog()
-                                If label1.escape = False Then
-                                    Dim selezione3Testo As String = label1.sResult
+                                sottomenu.ShowDialog()
+                                If sottomenu.escape = False Then
+                                    Dim selezione3Testo As String = sottomenu.sResult
                                     Select Case selezione3Testo
                                         Case Common.gsMenu_Trova
                                             Common.Trova(WebText, stringaRicerca)
@@ -363,16 +363,16 @@ Public Class WebLaStampa
                                     End Select
                                 End If
                             Case Common.gsMenu_Leggi
-                                label1.sLabel = Common.gsMsg_SelezionaSpazio
+                                sottomenu.sLabel = Common.gsMsg_SelezionaSpazio
                                 i = 0
                                 For Each _str As String In Common.Elenco_Menu_Internet_IlGazzettino_Leggi
-                                    ReDim Preserve label1.stringhe(i)
-                                    label1.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino_Leggi(i)
+                                    ReDim Preserve sottomenu.stringhe(i)
+                                    sottomenu.stringhe(i) = Common.Elenco_Menu_Internet_IlGazzettino_Leggi(i)
                                     i = i + 1
                                 Next
-                                label1.ShowDialog()
-                                If label1.escape = False Then
-                                    Dim selezione2Testo As String = label1.sResult
+                                sottomenu.ShowDialog()
+                                If sottomenu.escape = False Then
+                                    Dim selezione2Testo As String = sottomenu.sResult
                                     Select Case selezione2Testo
                                         Case Common.gsMenu_LeggiTestoSel
                                             Common.LeggiIlTestoSelezionato(WebText)
@@ -708,7 +708,7 @@ Public Class WebLaStampa
     Private Sub GestisciLaStampa()
 
         Dim avviso As New Messaggio()
-        Dim label As New SiNo()
+        Dim sn As New SiNo()
         Dim Messaggio As New Messaggio()
 
         Try
@@ -740,13 +740,13 @@ Public Class WebLaStampa
                                                                          Return testoData
                                                                      End Function).ToList())
 
-            Dim label1 As New SelezionaStringaInLista()
-            label1.sLabel = Common.gsSelezionaGiornale
+            Dim selGiornale As New SelezionaStringaInLista()
+            selGiornale.sLabel = Common.gsSelezionaGiornale
             Dim i As Integer = 0
             Dim _str As String = ""
             For Each _str In availableDates
-                ReDim Preserve label1.stringhe(i)
-                label1.stringhe(i) = availableDates(i)
+                ReDim Preserve selGiornale.stringhe(i)
+                selGiornale.stringhe(i) = availableDates(i)
                 i = i + 1
             Next
             Dim iFirstSelection As Integer = -1
@@ -756,15 +756,15 @@ Public Class WebLaStampa
 ' list is shown again.
 gestioneTestata:
             If (iFirstSelection <> -1) Then
-                label1.iElemToSelect = iFirstSelection
+                selGiornale.iElemToSelect = iFirstSelection
             End If
             Application.DoEvents()
-            label1.ShowDialog()
-            If (label1.escape = True) Then
+            selGiornale.ShowDialog()
+            If (selGiornale.escape = True) Then
                 Me.Close()
             Else
-                Dim testataTesto As String = label1.sResult
-                iFirstSelection = label1.iResult
+                Dim testataTesto As String = selGiornale.sResult
+                iFirstSelection = selGiornale.iResult
 
                 Dim testataDate As Object = dateList(iFirstSelection)
 
@@ -773,28 +773,28 @@ gestioneTestata:
                 edizioni = New ArrayList(TalteVan.Newspapers.GEDIClient.GEDiClient.getAvailableEditions(testataDate, GEDI_EPAPER_NAME))
 
                 Dim selectedEd As String = ""
-                Dim label11 As New SelezionaStringaInLista()
-                label11.sLabel = Common.gsSelezionaArea
+                Dim selArea As New SelezionaStringaInLista()
+                selArea.sLabel = Common.gsSelezionaArea
                 i = 0
                 _str = ""
                 For Each _str In edizioni
-                    ReDim Preserve label11.stringhe(i)
-                    label11.stringhe(i) = _str
+                    ReDim Preserve selArea.stringhe(i)
+                    selArea.stringhe(i) = _str
                     i = i + 1
                 Next
                 Dim iSecondSelection As Integer = -1
 gestioneEdizione:
                 If (iSecondSelection <> -1) Then
-                    label11.iElemToSelect = iSecondSelection
+                    selArea.iElemToSelect = iSecondSelection
                 End If
                 Application.DoEvents()
-                label11.ShowDialog()
-                If (label11.escape = True) Then
+                selArea.ShowDialog()
+                If (selArea.escape = True) Then
                     GoTo gestioneTestata
                 End If
 
-                selectedEd = label11.sResult
-                iSecondSelection = label11.iResult
+                selectedEd = selArea.sResult
+                iSecondSelection = selArea.iResult
 
 
                 WebText.Text = gsElaborazioneDati & Common.gsMsg_VirgolaSpazioAttendere
@@ -823,50 +823,50 @@ gestioneEdizione:
                 IO.Directory.Delete(_gcartella, True)
 
                 Dim selectedSec As String = ""
-                Dim label2 As New SelezionaStringaInLista()
-                label2.sLabel = Common.gsSelezionaSezione
+                Dim selSezione As New SelezionaStringaInLista()
+                selSezione.sLabel = Common.gsSelezionaSezione
                 i = 0
                 _str = ""
                 For Each _str In sezioni
-                    ReDim Preserve label2.stringhe(i)
-                    label2.stringhe(i) = _str
+                    ReDim Preserve selSezione.stringhe(i)
+                    selSezione.stringhe(i) = _str
                     i = i + 1
                 Next
                 Dim iThirdSelection As Integer = -1
 gestioneArticolo:
 
                 If (iThirdSelection <> -1) Then
-                    label2.iElemToSelect = iThirdSelection
+                    selSezione.iElemToSelect = iThirdSelection
                 End If
                 Application.DoEvents()
-                label2.ShowDialog()
-                If (label2.escape = True) Then
+                selSezione.ShowDialog()
+                If (selSezione.escape = True) Then
                     GoTo gestioneEdizione
                 End If
 
-                selectedSec = label2.sResult
-                iThirdSelection = label2.iResult
+                selectedSec = selSezione.sResult
+                iThirdSelection = selSezione.iResult
 
                 ' Sections are looked up by name, so sResult must be exactly one of the keys
-                ' listed in label2.
+                ' listed in selSezione.
                 articoli = New ArrayList(paper.Sections(selectedSec).Articles)
 
-                Dim label3 As New SelezionaStringaInLista()
-                label3.sLabel = Common.gsSelezionaArticolo
+                Dim selArticolo As New SelezionaStringaInLista()
+                selArticolo.sLabel = Common.gsSelezionaArticolo
                 i = 0
-                ' label3.stringhe is filled in articoli order, which lets iResult index articoli
+                ' selArticolo.stringhe is filled in articoli order, which lets iResult index articoli
                 ' further down.
                 For Each a As TalteVan.Newspapers.Model.Article In articoli
-                    ReDim Preserve label3.stringhe(i)
+                    ReDim Preserve selArticolo.stringhe(i)
                     If (a.Title <> "") Then
-                        label3.stringhe(i) = a.Title
+                        selArticolo.stringhe(i) = a.Title
                     Else
                         ' Untitled articles are listed by their first 30 characters; a
                         ' 45-character content shows characters 0 to 29.
                         If a.Content.Length > 30 Then
-                            label3.stringhe(i) = a.Content.Substring(0, 30)
+                            selArticolo.stringhe(i) = a.Content.Substring(0, 30)
                         Else
-                            label3.stringhe(i) = a.Content
+                            selArticolo.stringhe(i) = a.Content
                         End If
                     End If
                     i = i + 1
@@ -877,15 +877,15 @@ gestioneArticolo:
                 ' escape leaves this loop, going back to the section list.
                 Do
                     If (iFourthSelection <> -1) Then
-                        label3.iElemToSelect = iFourthSelection
+                        selArticolo.iElemToSelect = iFourthSelection
                     End If
                     Application.DoEvents()
-                    label3.ShowDialog()
-                    If (label3.escape = True) Then
+                    selArticolo.ShowDialog()
+                    If (selArticolo.escape = True) Then
                         GoTo gestioneArticolo
                     End If
 
-                    iFourthSelection = label3.iResult
+                    iFourthSelection = selArticolo.iResult
 
                     Dim article As TalteVan.Newspapers.Model.Article = CType(articoli(iFourthSelection), TalteVan.Newspapers.Model.Article)
                     Dim textToViz As String = ""

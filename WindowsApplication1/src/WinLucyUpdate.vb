@@ -52,9 +52,9 @@ Public Class WinLucyUpdate
 
 				Dim newsClient As New WebClient
 				newsClient.DownloadFile(newsAddress, NewsFile)
-				Dim newsFileF As String = My.Computer.FileSystem.ReadAllText(NewsFile)
+				Dim sNews As String = My.Computer.FileSystem.ReadAllText(NewsFile)
 				Dim risultato As New VisualizzaTesto
-				risultato.sTestoDaVisualizzare = newsFileF.ToString
+				risultato.sTestoDaVisualizzare = sNews
 				risultato.bLetturaAutomatica = Common.gbAutoReadMode
 				risultato.ShowDialog()
 			End If
@@ -121,18 +121,18 @@ Public Class WinLucyUpdate
 			Braille.BrailleOutString(Txt1, Len(Txt1))
 			base.DownloadFileAsync(Src, Dst)
 			' The while loop will continue until the DownloadFileAsynch operation has completed, so the funtion returns a value after the download.
-			Dim s As Integer
+			Dim secondi As Integer
 			While base.IsBusy OrElse Not completato
 				' Let's pump windows message here to avoid the form to become unresponsive (cannot move back to desktop or other appplications)
 				Application.DoEvents()
 				' We do not unnecesarily slow down the operating system
 				Threading.Thread.Sleep(1000)
-				s += 1
-				If s >= 500 Then
+				secondi += 1
+				If secondi >= 500 Then
 					base.CancelAsync()
 					Return 1
 				End If
-				If s Mod 10 = 0 Then
+				If secondi Mod 10 = 0 Then
 					Speech.SayString("Attendere", Common.TipoStringa.StringaStatoAttivita)
 				End If
 			End While

@@ -76,23 +76,23 @@ Public Class ObveZaUnzip
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
-        Dim nErrorFilesCount As Integer
+        Dim nFileMancanti As Integer
         Dim nFile As Integer
         Try
 
             ' The first pass only counts the missing files, so the progress text can show the
             ' total, for example "2 di 5".
-            nErrorFilesCount = 0
+            nFileMancanti = 0
             For Each sFile As String In Common.ElencoObveZaFile
                 If Not File.Exists(Path.Combine(Common.CARTELLA_OBVEZA, sFile)) Then
-                    nErrorFilesCount += 1
+                    nFileMancanti += 1
                 End If
             Next
 
-            If nErrorFilesCount > 0 Then
+            If nFileMancanti > 0 Then
 
                 nFile = 1
-                Dim nFileTotali As Integer = nErrorFilesCount
+                Dim nFileTotali As Integer = nFileMancanti
 
                 Dim updateChangeTextsSafe As New ChangeTextsSafe(AddressOf ChangeTexts)
                 Dim updateUnZipCompleteSafe As New UnZipCompleteSafe(AddressOf UnZipComplete)
@@ -139,7 +139,7 @@ Public Class ObveZaUnzip
                                                               End Sub))
 
             Dim updateUnZipCompleteSafe As New UnZipCompleteSafe(AddressOf UnZipComplete)
-            Me.Invoke(updateUnZipCompleteSafe, True, nFile, nErrorFilesCount)
+            Me.Invoke(updateUnZipCompleteSafe, True, nFile, nFileMancanti)
             Exit Sub
         End Try
     End Sub

@@ -444,7 +444,7 @@ Module Stringhe
 
     End Function
 
-    Public Function RemoveFinalSpaces(ByVal s As String) As String
+    Public Function RemoveFinalControlChars(ByVal s As String) As String
         Dim iMax As Integer
         Dim i As Integer
         Dim c As Char
@@ -469,12 +469,12 @@ Module Stringhe
             ' are cut from the end. Returns "" when no character qualifies.
             If bIsValido Or bIsNumber Or bIsSymbol Or bIsSeparator Or bIsPunctuation Then
                 ris = s.Substring(0, i + 1)
-                RemoveFinalSpaces = ris
+                RemoveFinalControlChars = ris
                 Exit Function
             End If
         Next
 
-        RemoveFinalSpaces = ris
+        RemoveFinalControlChars = ris
 
     End Function
 
@@ -496,7 +496,7 @@ Module Stringhe
             bIsSymbol = Char.IsSymbol(c)
             bIsSeparator = Char.IsSeparator(c)
             bIsPunctuation = Char.IsPunctuation(c)
-            ' Same test as RemoveFinalSpaces, so the two agree on where valid text ends. Returns
+            ' Same test as RemoveFinalControlChars, so the two agree on where valid text ends. Returns
             ' -1 for an empty string or one made only of control characters.
             If bIsValido Or bIsNumber Or bIsSymbol Or bIsSeparator Or bIsPunctuation Then
                 Return i

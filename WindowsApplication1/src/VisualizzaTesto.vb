@@ -823,7 +823,7 @@ Public Class VisualizzaTesto
         Dim cursorPosition As Integer
         Dim iEndCursorPosition As Integer
         Dim iStartCursorPosition As Integer
-        Dim riga As String
+        Dim parola As String
 
         index = Testo.GetFirstCharIndexOfCurrentLine()
         iCurrentVideoLine = Testo.GetLineFromCharIndex(index)
@@ -840,8 +840,8 @@ Public Class VisualizzaTesto
         If ((cursorPosition >= index) And (cursorPosition <= iLast)) Then
 
             Testo.SelectionStart = index + numCR - 1
-            riga = ""
-            GetParolaAlCursoreFromRTB(Testo, riga, iStartCursorPosition, iEndCursorPosition)
+            parola = ""
+            GetParolaAlCursoreFromRTB(Testo, parola, iStartCursorPosition, iEndCursorPosition)
 
             ' GetParolaAlCursoreFromRTB reports an inclusive range. An end before the start means
             ' no word was found, and nothing is selected or spoken.
@@ -977,10 +977,10 @@ Public Class VisualizzaTesto
                         Exit Sub
                     End If
 
-                    Dim v As String = oVisSelString.sResult
+                    Dim sScelta As String = oVisSelString.sResult
 
                     Dim oVisVaiSelString As New SelezionaStringaInLista
-                    Select Case v
+                    Select Case sScelta
                         Case gsMenu_Visualizza_TornaAlTesto
                             Testo.Focus()
                             Exit Sub
@@ -997,8 +997,8 @@ Public Class VisualizzaTesto
                                 Continue Do
                             End If
 
-                            Dim z As String = oVisVaiSelString.sResult
-                            Select Case z
+                            Dim sSceltaVai As String = oVisVaiSelString.sResult
+                            Select Case sSceltaVai
                                 Case gsMenu_Trova
                                     Trova(Testo, stringaRicerca)
                                     Exit Sub
@@ -1041,8 +1041,8 @@ Public Class VisualizzaTesto
                                 Continue Do
                             End If
 
-                            Dim z As String = oVisVaiSelString.sResult
-                            Select Case z
+                            Dim sSceltaVai As String = oVisVaiSelString.sResult
+                            Select Case sSceltaVai
                                 Case gsMenu_LeggiTestoSel
                                     LeggiIlTestoSelezionato(Testo)
                                     Exit Sub

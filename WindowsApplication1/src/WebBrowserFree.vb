@@ -1522,12 +1522,12 @@ mostraElenco:
     ''' </summary>
     Public Function GetOnlyHeadersH3() As String
         Dim s As String = ""
-        Dim htmlElColLinks As HtmlElementCollection = WebBrowser1.Document.GetElementsByTagName("h3")
+        Dim htmlElColHeaders As HtmlElementCollection = WebBrowser1.Document.GetElementsByTagName("h3")
 
-        For Each link As HtmlElement In htmlElColLinks
-            If Not link.InnerText Is Nothing Then
-                If Trim(link.InnerText) <> "" Then
-                    s = s & Trim(link.InnerText) & vbCrLf
+        For Each header As HtmlElement In htmlElColHeaders
+            If Not header.InnerText Is Nothing Then
+                If Trim(header.InnerText) <> "" Then
+                    s = s & Trim(header.InnerText) & vbCrLf
                 End If
             End If
         Next

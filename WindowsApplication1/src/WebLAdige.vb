@@ -213,7 +213,7 @@ Public Class WebLAdige
       Next
 
       'Lista sezioni
-      Dim iSezTrovata As Integer = -1
+      Dim iGiornaleScelto As Integer = -1
 
       Dim zip As ZipStorer = Nothing
       ' This loop only ends on Escape from the edition list or on an error; Escape from the
@@ -221,8 +221,8 @@ Public Class WebLAdige
       Do
 
         ' Reselects the previous choice so the user comes back to the same item.
-        If iSezTrovata <> -1 Then
-          SI.iElemToSelect = iSezTrovata
+        If iGiornaleScelto <> -1 Then
+          SI.iElemToSelect = iGiornaleScelto
         End If
 
         Application.DoEvents()
@@ -233,14 +233,14 @@ Public Class WebLAdige
           Exit Sub
         End If
         Dim rStringa = SI.sResult
-        iSezTrovata = SI.iResult
+        iGiornaleScelto = SI.iResult
 
         ' The chosen index is applied to listaGiornali because it is filled in the same order as
         ' listaGiornaliVisibile, one entry per date, so the two stay aligned.
-        sNomeGiornale = listaGiornali(iSezTrovata)
+        sNomeGiornale = listaGiornali(iGiornaleScelto)
 
         'Spazio c'è già, gestiamo la directory da dove prendere i giornali
-        Dim nomefilecompleto = CARTELLA_ADIGE & "\" & listaGiornali(iSezTrovata) & ".zip"
+        Dim nomefilecompleto = CARTELLA_ADIGE & "\" & listaGiornali(iGiornaleScelto) & ".zip"
 
         ' An edition already in CARTELLA_ADIGE is reused without contacting the server.
         If (File.Exists(nomefilecompleto)) Then
@@ -248,7 +248,7 @@ Public Class WebLAdige
           WebText.Text = gsScaricamentoGiornaleAttendere
           UpdateFirstRowOnBS()
           Application.DoEvents()
-          If Ftp.DownloadFileFtpByIpAndCredentials(nomefilecompleto, SITO_FTP_L_ADIGE + "/" & listaGiornali(iSezTrovata) & ".zip", SITO_FTP_L_ADIGE, SITO_FTP_L_ADIGE_USR_ID, SITO_FTP_L_ADIGE_PWD) = False Then
+          If Ftp.DownloadFileFtpByIpAndCredentials(nomefilecompleto, SITO_FTP_L_ADIGE + "/" & listaGiornali(iGiornaleScelto) & ".zip", SITO_FTP_L_ADIGE, SITO_FTP_L_ADIGE_USR_ID, SITO_FTP_L_ADIGE_PWD) = False Then
             mMessaggio.sLabel = gsMsg_ErroreRich
             mMessaggio.ShowDialog()
 

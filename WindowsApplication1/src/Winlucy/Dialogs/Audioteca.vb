@@ -266,8 +266,8 @@ Public Class Audioteca
     ''' </summary>
     Private Sub cloneDirectory(root As String, dest As String)
         ' Sottocartelle.
-        Dim allFiles As String() = IO.Directory.GetDirectories(root)
-        For Each file As String In allFiles
+        Dim subDirs As String() = IO.Directory.GetDirectories(root)
+        For Each file As String In subDirs
             Dim Subdir As String = file
             Dim dirName As String = IO.Path.GetFileName(file)
             If Not IO.Directory.Exists(IO.Path.Combine(dest, dirName)) Then

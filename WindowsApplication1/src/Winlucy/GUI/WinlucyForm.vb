@@ -114,7 +114,7 @@ Public Class WinlucyListbox
 
 #Region "METODI ZOOM"
 
-    Private Sub OutputInfos(x As Boolean)
+    Private Sub OutputInfos(withPosition As Boolean)
         ' Any failure is swallowed. No selection makes SelectedItem Nothing, and a parent that is
         ' not a WinlucyForm fails at the zoom update after speech and braille were already sent.
         Try
@@ -130,7 +130,7 @@ Public Class WinlucyListbox
             Dim sSayPlus As String = String.Format(" {0}di{1}", Me.SelectedIndex + 1, Me.Items.Count)
             ' True also speaks the position and control type. False, used on every selection
             ' change, speaks the item text only.
-            If x Then
+            If withPosition Then
                 Speech.SayString(sVoce + sSay, 1)
             Else
                 Speech.SayString(sVoce, 1)

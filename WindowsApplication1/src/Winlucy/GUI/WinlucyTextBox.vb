@@ -213,14 +213,14 @@ Public Class WinlucyTextbox : Inherits TextBox
         AddTimer()
     End Sub
 
-    Private Function GetTextString(c As Boolean) As String
+    Private Function GetTextString(withControlType As Boolean) As String
         Dim sResult As String = ""
         If Not iLabel Is Nothing Then
             sResult = iLabel.Text & " " & Text
         Else
             sResult = Text
         End If
-        If (c) Then
+        If (withControlType) Then
             sResult += controlType
         End If
         Return sResult

@@ -152,7 +152,7 @@ Ripeti:
 
                                 bFirstTimeScan = False
 
-                                If gsNomeFileCompleto = "" Then
+                                If sNomeFileCorrente = "" Then
 
                                     TextEditor.Text = ""
 
@@ -193,7 +193,7 @@ Ripeti:
 
                                 bFirstTimeScan = False
 
-                                If gsNomeFileCompleto = "" Then
+                                If sNomeFileCorrente = "" Then
 
                                     TextEditor.Text = ""
 
@@ -233,7 +233,7 @@ Ripeti:
 
                                 bFirstTimeScan = False
 
-                                If gsNomeFileCompleto = "" Then
+                                If sNomeFileCorrente = "" Then
 
                                     TextEditor.Text = ""
 
@@ -395,7 +395,7 @@ Ripeti:
                 Select Case sTemp2
 
                     Case gsMenu_NuovoDocumento '' chiede salva
-                        NuovoDoc(Me.TextEditor, gsNomeFileCompleto, bFileModificato)
+                        NuovoDoc(Me.TextEditor, sNomeFileCorrente, bFileModificato)
 
                         Me.Text = gsMsg_EditorNuovoDocumento
 
@@ -409,7 +409,7 @@ Ripeti:
 
                             ' An exception while opening counts as not opened, and the title goes
                             ' back to gsMenu_Editor.
-                            bFileAperto = ApriDoc(Me.TextEditor, gsNomeFileCompleto, bFileModificato, Segnalibri)
+                            bFileAperto = ApriDoc(Me.TextEditor, sNomeFileCorrente, bFileModificato, Segnalibri)
 
                         Catch ex As Exception
 
@@ -433,7 +433,7 @@ Ripeti:
 
                             ''FINE MODIFICA
 
-                            Me.Text = gsMsg_EditorTrattinoSpazio + gsNomeFileCompleto.ToString
+                            Me.Text = gsMsg_EditorTrattinoSpazio + sNomeFileCorrente.ToString
 
                             TextEditor.SelectionStart = 0
 
@@ -465,11 +465,11 @@ Ripeti:
 
                         Dim bFileSavato As Boolean
 
-                        bFileSavato = SalvaDoc(TextEditor, gsNomeFileCompleto, bFileModificato, Segnalibri)
+                        bFileSavato = SalvaDoc(TextEditor, sNomeFileCorrente, bFileModificato, Segnalibri)
 
                         If bFileSavato Then 'OK
 
-                            Me.Text = gsMsg_EditorTrattinoSpazio + gsNomeFileCompleto.ToString
+                            Me.Text = gsMsg_EditorTrattinoSpazio + sNomeFileCorrente.ToString
 
                         Else
 
@@ -512,11 +512,11 @@ Ripeti:
 
                         Dim bFileSavato As Boolean
 
-                        bFileSavato = SalvaDocConNome(TextEditor, gsNomeFileCompleto, bFileModificato, Segnalibri)
+                        bFileSavato = SalvaDocConNome(TextEditor, sNomeFileCorrente, bFileModificato, Segnalibri)
 
                         If bFileSavato Then 'OK
 
-                            Me.Text = gsMsg_EditorTrattinoSpazio + gsNomeFileCompleto.ToString
+                            Me.Text = gsMsg_EditorTrattinoSpazio + sNomeFileCorrente.ToString
 
                         Else
 
@@ -557,7 +557,7 @@ Ripeti:
 
                         ''FINE MODIFICA
 
-                        ChiudiDoc(TextEditor, gsNomeFileCompleto, bFileModificato, Segnalibri)
+                        ChiudiDoc(TextEditor, sNomeFileCorrente, bFileModificato, Segnalibri)
 
                         Me.Text = gsMenu_Editor
 
@@ -582,7 +582,7 @@ Ripeti:
 
                     Case gsMenu_EliminaDocumento
 
-                        File.EliminaDocumento(gsNomeFileCompleto)
+                        File.EliminaDocumento(sNomeFileCorrente)
 
                         Exit Sub
 
@@ -1393,7 +1393,7 @@ Verifica3:
 
                         CompattaEOrdinaSegnalibri()
 
-                        Xml.SalvaSegnalibri(gsNomeFileCompleto, Segnalibri, NOMEFILE_SEGNALIBRI)
+                        Xml.SalvaSegnalibri(sNomeFileCorrente, Segnalibri, NOMEFILE_SEGNALIBRI)
 
                         Exit Sub
 
@@ -1421,7 +1421,7 @@ Verifica3:
 
                         CompattaEOrdinaSegnalibri()
 
-                        Xml.SalvaSegnalibri(gsNomeFileCompleto, Segnalibri, NOMEFILE_SEGNALIBRI)
+                        Xml.SalvaSegnalibri(sNomeFileCorrente, Segnalibri, NOMEFILE_SEGNALIBRI)
 
                         Exit Sub
 

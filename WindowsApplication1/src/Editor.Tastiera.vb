@@ -66,7 +66,7 @@ Partial Public Class Editor
     ' routine per chiudere il Doc chiedendo conferma per il salvataggio
     '===================================================================
     Public Sub ChiudiEdEsci()
-        ChiudiEditor(TextEditor, gsNomeFileCompleto, bFileModificato, Segnalibri)
+        ChiudiEditor(TextEditor, sNomeFileCorrente, bFileModificato, Segnalibri)
         ' Blocks the UI thread for one second between closing the document and closing the form.
         Threading.Thread.Sleep(1000)
         Me.Close()

@@ -118,7 +118,7 @@ Partial Public Class Editor
     Private sSelectedText As String = ""
     Private sSelectedTextOld As String = ""
 
-    Private gsNomeFileCompleto As String = ""
+    Private sNomeFileCorrente As String = ""
     Private bFileModificato As Boolean = False
 
     Private inizioSelezione As Integer = 0
@@ -304,19 +304,19 @@ Partial Public Class Editor
         iCurrentVideoLine = 0
         iCurrentVideoLineOld = 0
 
-        gsNomeFileCompleto = ""
+        sNomeFileCorrente = ""
         bFileModificato = False
 
-        NuovoDoc(TextEditor, gsNomeFileCompleto, bFileModificato)
+        NuovoDoc(TextEditor, sNomeFileCorrente, bFileModificato)
 
         Me.Text = Common.gsMsg_EditorNuovoDocumento
         TextEditor.RightMargin = Common.giAvailableWndWidth
 
         If sFileToOpen <> "" Then
-            gsNomeFileCompleto = sFileToOpen
+            sNomeFileCorrente = sFileToOpen
             ' If the file cannot be opened, the editor keeps the new empty document and shows only
             ' the editor title.
-            If File.ApriDocumentoDaGestioneFile(TextEditor, gsNomeFileCompleto, bFileModificato, Segnalibri) Then
+            If File.ApriDocumentoDaGestioneFile(TextEditor, sNomeFileCorrente, bFileModificato, Segnalibri) Then
                 Me.Text = Common.gsMsg_EditorTrattinoSpazio & sFileToOpen.ToString
                 TextEditor.SelectAll()
                 TextEditor.DeselectAll()
@@ -657,7 +657,7 @@ Partial Public Class Editor
             ' add to the existing text.
             If bFirstTimeScan Then
                 bFirstTimeScan = False
-                If gsNomeFileCompleto = "" Then
+                If sNomeFileCorrente = "" Then
                     TextEditor.Text = ""
                 End If
             End If

@@ -23,7 +23,7 @@ Public Class ProdottiGarrovel
     Dim sSelectedText As String = ""
     Dim sSelectedTextOld As String = ""
 
-    Dim gsNomeFileCompleto As String = ""
+    Dim sNomeFileCorrente As String = ""
 
     Dim bFileModificato As Boolean = False
 

@@ -34,7 +34,7 @@ Public Class WebBrowserFree
     Dim iCurrentVideoLineOld As Integer = 0
     Dim sSelectedText As String = ""
     Dim sSelectedTextOld As String = ""
-    Dim gsNomeFileCompleto As String = ""
+    Dim sNomeFileCorrente As String = ""
     Dim bFileModificato As Boolean = False
     Dim inizioSelezione As Integer = 0
     Dim fineSelezione As Integer = 0
@@ -550,7 +550,7 @@ Public Class WebBrowserFree
                                         Me.WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                         Me.WebText.DeselectAll()
                                         Me.WebText.SelectionStart = 0
-                                        SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing)
+                                        SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing)
                                         ' Restores the colours, size and margin set in
                                         ' WebBrowserFree_Load, so the view after saving matches
                                         ' the view before. Both save branches must stay in step.
@@ -572,7 +572,7 @@ Public Class WebBrowserFree
                                         Me.WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                         Me.WebText.DeselectAll()
                                         Me.WebText.SelectionStart = 0
-                                        SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing)
+                                        SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing)
                                         Me.WebText.SelectAll()
                                         Me.WebText.ForeColor = giColoreTesto
                                         Me.WebText.BackColor = giColoreSfondo

@@ -147,7 +147,7 @@ Public Class WebGiornaliCorriere
     Private iCurrentVideoLineOld As Integer = 0
     Private sSelectedText As String = ""
     Private sSelectedTextOld As String = ""
-    Private gsNomeFileCompleto As String = ""
+    Private sNomeFileCorrente As String = ""
     Private bFileModificato As Boolean = False
     Private inizioSelezione As Integer = 0
     Private fineSelezione As Integer = 0
@@ -542,8 +542,8 @@ Public Class WebGiornaliCorriere
                                     WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                     WebText.DeselectAll()
                                     WebText.SelectionStart = 0
-                                    If Common.SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
-                                        Me.Text = gsMenu_Corriere & " - " & gsNomeFileCompleto.ToString
+                                    If Common.SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) = True Then
+                                        Me.Text = gsMenu_Corriere & " - " & sNomeFileCorrente.ToString
                                     Else
                                         Me.Text = gsMenu_Corriere
                                     End If
@@ -561,8 +561,8 @@ Public Class WebGiornaliCorriere
                                     WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                     WebText.DeselectAll()
                                     WebText.SelectionStart = 0
-                                    If Common.SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
-                                        Me.Text = gsMenu_Corriere & " - " & gsNomeFileCompleto.ToString
+                                    If Common.SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) = True Then
+                                        Me.Text = gsMenu_Corriere & " - " & sNomeFileCorrente.ToString
                                     Else
                                         Me.Text = gsMenu_Corriere
                                     End If

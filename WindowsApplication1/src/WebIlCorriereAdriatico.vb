@@ -27,7 +27,7 @@ Public Class WebIlCorriereAdriatico
     Private iCurrentVideoLineOld As Integer = 0
     Private sSelectedText As String = ""
     Private sSelectedTextOld As String = ""
-    Private gsNomeFileCompleto As String = ""
+    Private sNomeFileCorrente As String = ""
     Private bFileModificato As Boolean = False
     Private inizioSelezione As Integer = 0
     Private fineSelezione As Integer = 0
@@ -268,8 +268,8 @@ Public Class WebIlCorriereAdriatico
                                     WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                     WebText.DeselectAll()
                                     WebText.SelectionStart = 0
-                                    If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                        Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
+                                    If SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                        Me.Text = CStr(NOME_TESTATA) & " - " & sNomeFileCorrente.ToString
                                     Else
                                         Me.Text = CStr(NOME_TESTATA)
                                     End If
@@ -288,8 +288,8 @@ Public Class WebIlCorriereAdriatico
                                     WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                     WebText.DeselectAll()
                                     WebText.SelectionStart = 0
-                                    If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                        Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
+                                    If SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                        Me.Text = CStr(NOME_TESTATA) & " - " & sNomeFileCorrente.ToString
                                     Else
                                         Me.Text = CStr(NOME_TESTATA)
                                     End If

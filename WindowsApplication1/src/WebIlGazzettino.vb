@@ -28,7 +28,7 @@ Public Class WebIlGazzettino
     ''' The last selection spoken, so the same selection is not announced twice.
     ''' </summary>
     Dim sSelectedTextOld As String = ""
-    Dim gsNomeFileCompleto As String = ""			'Nome del file
+    Dim sNomeFileCorrente As String = ""			'Nome del file
     Dim bFileModificato As Boolean = False			'True - Il file è stato modificato
     ''' <summary>
     ''' Marks set through gsMenu_InizioSelezione and gsMenu_FineSelezione in the edit menu.
@@ -311,8 +311,8 @@ MenuIlGiornale:
                                         WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                         WebText.DeselectAll()
                                         WebText.SelectionStart = 0
-                                        If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
-                                            Me.Text = CStr(NOME_TESTATA_GAZZETTINO) + " - " + gsNomeFileCompleto.ToString
+                                        If SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) = True Then
+                                            Me.Text = CStr(NOME_TESTATA_GAZZETTINO) + " - " + sNomeFileCorrente.ToString
                                         Else
                                             Me.Text = CStr(NOME_TESTATA_GAZZETTINO)
                                         End If
@@ -331,8 +331,8 @@ MenuIlGiornale:
                                         WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                         WebText.DeselectAll()
                                         WebText.SelectionStart = 0
-                                        If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
-                                            Me.Text = CStr(NOME_TESTATA_GAZZETTINO) + " - " + gsNomeFileCompleto.ToString
+                                        If SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) = True Then
+                                            Me.Text = CStr(NOME_TESTATA_GAZZETTINO) + " - " + sNomeFileCorrente.ToString
                                         Else
                                             Me.Text = CStr(NOME_TESTATA_GAZZETTINO)
                                         End If

@@ -31,7 +31,7 @@ Public Class WebIlMattino
     Dim sSelectedTextOld As String = ""
 
     'Dati relativi al file su cui lavoro
-    Dim gsNomeFileCompleto As String = ""
+    Dim sNomeFileCorrente As String = ""
     Dim bFileModificato As Boolean = False
 
     'Gestione selezione testo
@@ -333,8 +333,8 @@ Public Class WebIlMattino
                                         WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                         Call WebText.DeselectAll()
                                         WebText.SelectionStart = 0
-                                        If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                            Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
+                                        If SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                            Me.Text = CStr(NOME_TESTATA) & " - " & sNomeFileCorrente.ToString
                                         Else
                                             Me.Text = CStr(NOME_TESTATA)
                                         End If
@@ -353,8 +353,8 @@ Public Class WebIlMattino
                                         WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                         Call WebText.DeselectAll()
                                         WebText.SelectionStart = 0
-                                        If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                            Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
+                                        If SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                            Me.Text = CStr(NOME_TESTATA) & " - " & sNomeFileCorrente.ToString
                                         Else
                                             Me.Text = CStr(NOME_TESTATA)
                                         End If

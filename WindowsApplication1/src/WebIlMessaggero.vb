@@ -39,7 +39,7 @@ Public Class WebIlMessaggero
     Dim sSelectedText As String = ""
     Dim sSelectedTextOld As String = ""
 
-    Dim gsNomeFileCompleto As String = ""
+    Dim sNomeFileCorrente As String = ""
     Dim bFileModificato As Boolean = False
 
     ''' <summary>
@@ -314,8 +314,8 @@ xxx:            Dim scegliMenu As New SelezionaStringaInLista
                                 WebText.Font = New System.Drawing.Font("Lucida console", 12, FontStyle.Regular)
                                 WebText.DeselectAll()
                                 WebText.SelectionStart = 0
-                                If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                    Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
+                                If SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                    Me.Text = CStr(NOME_TESTATA) & " - " & sNomeFileCorrente.ToString
                                 Else
                                     Me.Text = CStr(NOME_TESTATA)
                                 End If
@@ -334,8 +334,8 @@ xxx:            Dim scegliMenu As New SelezionaStringaInLista
                                 WebText.Font = New System.Drawing.Font("Lucida console", 12, FontStyle.Regular)
                                 WebText.DeselectAll()
                                 WebText.SelectionStart = 0
-                                If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                    Me.Text = CStr(NOME_TESTATA) & " - " & gsNomeFileCompleto.ToString
+                                If SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                    Me.Text = CStr(NOME_TESTATA) & " - " & sNomeFileCorrente.ToString
                                 Else
                                     Me.Text = CStr(NOME_TESTATA)
                                 End If

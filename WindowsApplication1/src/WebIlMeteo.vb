@@ -37,7 +37,7 @@ Public Class Meteo
     Dim sSelectedTextOld As String = ""
 
     'Attributi per il salvataggio
-    Dim gsNomeFileCompleto As String = ""
+    Dim sNomeFileCorrente As String = ""
     Dim bFileModificato As Boolean = False
 
     'Attributi per la selezione del testo
@@ -959,9 +959,9 @@ Public Class Meteo
                                             WebText.DeselectAll()
                                             WebText.SelectionStart = 0
 
-                                            If Common.SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
+                                            If Common.SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) = True Then
 
-                                                Me.Text = gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString
+                                                Me.Text = gsMenu_IlMeteo & " - " & sNomeFileCorrente.ToString
 
                                             Else
 
@@ -985,9 +985,9 @@ Public Class Meteo
                                             WebText.DeselectAll()
                                             WebText.SelectionStart = 0
 
-                                            If Common.SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
+                                            If Common.SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) = True Then
 
-                                                Me.Text = gsMenu_IlMeteo & " - " & gsNomeFileCompleto.ToString
+                                                Me.Text = gsMenu_IlMeteo & " - " & sNomeFileCorrente.ToString
 
                                             Else
 

@@ -12,7 +12,7 @@ Public Class WebLAdige
   Private iCurrentVideoLineOld As Integer = 0
   Private sSelectedText As String = ""
   Private sSelectedTextOld As String = ""
-  Private gsNomeFileCompleto As String = ""
+  Private sNomeFileCorrente As String = ""
   Private bFileModificato As Boolean = False
   Private inizioSelezione As Integer = 0
   Private fineSelezione As Integer = 0

@@ -25,7 +25,7 @@ Public Class WebLaStampa
     ''' </summary>
     Private sSelectedText As String = ""
     Private sSelectedTextOld As String = ""
-    Private gsNomeFileCompleto As String = ""
+    Private sNomeFileCorrente As String = ""
     Private bFileModificato As Boolean = False
     Private inizioSelezione, fineSelezione As Integer
     Private stringaRicerca As String = ""
@@ -246,8 +246,8 @@ Public Class WebLaStampa
                                             WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                             WebText.DeselectAll()
                                             WebText.SelectionStart = 0
-                                            If (Common.SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing)) Then
-                                                Me.Text = CStr(NOME_TESTATA_LA_STAMPA) & " - " & gsNomeFileCompleto.ToString()
+                                            If (Common.SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing)) Then
+                                                Me.Text = CStr(NOME_TESTATA_LA_STAMPA) & " - " & sNomeFileCorrente.ToString()
                                             Else
                                                 Me.Text = CStr(NOME_TESTATA_LA_STAMPA)
                                             End If
@@ -266,8 +266,8 @@ Public Class WebLaStampa
                                             WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                             WebText.DeselectAll()
                                             WebText.SelectionStart = 0
-                                            If (Common.SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing)) Then
-                                                Me.Text = CStr(NOME_TESTATA_LA_STAMPA) & " - " & gsNomeFileCompleto.ToString()
+                                            If (Common.SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing)) Then
+                                                Me.Text = CStr(NOME_TESTATA_LA_STAMPA) & " - " & sNomeFileCorrente.ToString()
                                             Else
                                                 Me.Text = CStr(NOME_TESTATA_LA_STAMPA)
                                             End If

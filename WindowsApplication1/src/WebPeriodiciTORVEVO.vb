@@ -44,7 +44,7 @@ Public Class WebPeriodiciTORVEVO
     Private sSelectedText As String = ""
     Private sSelectedTextOld As String = ""
     ' Nome file completo
-    Private gsNomeFileCompleto As String = ""
+    Private sNomeFileCorrente As String = ""
     ' Variabile che tiene traccia delle modifiche apportate con l'editor
     ' Se è a True le modifiche non sono state salvate
     ' Se è a False non ci sono modifiche da salvare
@@ -253,8 +253,8 @@ Public Class WebPeriodiciTORVEVO
                                         WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                         WebText.DeselectAll()
                                         WebText.SelectionStart = 0
-                                        If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                            Me.Text = "Edizioni Biblioteca Aurora" + " - " + gsNomeFileCompleto.ToString
+                                        If SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                            Me.Text = "Edizioni Biblioteca Aurora" + " - " + sNomeFileCorrente.ToString
                                         Else
                                             Me.Text = "Edizioni Biblioteca Aurora"
                                         End If
@@ -273,8 +273,8 @@ Public Class WebPeriodiciTORVEVO
                                         WebText.Font = New Font("Lucida console", 12, FontStyle.Regular)
                                         WebText.DeselectAll()
                                         WebText.SelectionStart = 0
-                                        If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                            Me.Text = "Edizioni Biblioteca Aurora" + " - " + gsNomeFileCompleto.ToString
+                                        If SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                            Me.Text = "Edizioni Biblioteca Aurora" + " - " + sNomeFileCorrente.ToString
                                         Else
                                             Me.Text = "Edizioni Biblioteca Aurora"
                                         End If

@@ -17,9 +17,9 @@ Public Class WebTelevideo
     Dim sSelectedTextOld As String = ""
 
     'Variabili per il salvataggio ***************
-    Dim gsNomeFileCompleto As String = ("")
+    Dim sNomeFileCorrente As String = ("")
     ''' <summary>
-    ''' Passed by reference to the save routines together with gsNomeFileCompleto.
+    ''' Passed by reference to the save routines together with sNomeFileCorrente.
     ''' </summary>
     Dim bFileModificato As Boolean = False
     Dim inizioSelezione As Integer = 0
@@ -454,8 +454,8 @@ GestisciMenuPrincipale:
 
                                 ' SalvaDoc gets the file name and the modified flag by reference.
                                 ' On success, the title shows the saved file name.
-                                If Common.SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
-                                    Me.Text = Common.gsMenu_Televideo + " - " + gsNomeFileCompleto.ToString
+                                If Common.SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) = True Then
+                                    Me.Text = Common.gsMenu_Televideo + " - " + sNomeFileCorrente.ToString
                                 Else
                                     Me.Text = Common.gsMenu_Televideo
                                 End If
@@ -479,8 +479,8 @@ GestisciMenuPrincipale:
                                 WebText.DeselectAll()
                                 WebText.SelectionStart = 0
 
-                                If Common.SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) = True Then
-                                    Me.Text = Common.gsMenu_Televideo + " - " + gsNomeFileCompleto.ToString
+                                If Common.SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) = True Then
+                                    Me.Text = Common.gsMenu_Televideo + " - " + sNomeFileCorrente.ToString
                                 Else
                                     Me.Text = Common.gsMenu_Televideo
                                 End If

@@ -30,7 +30,7 @@ Public Class WebWikipedia
     ''' </summary>
     Private sSelectedTextOld As String = ""
 
-    Private gsNomeFileCompleto As String = ""
+    Private sNomeFileCorrente As String = ""
     Private bFileModificato As Boolean = False
 
     ''' <summary>
@@ -478,7 +478,7 @@ Public Class WebWikipedia
                             ' An empty query is announced and shown on braille instead of being
                             ' searched.
                             If stringaRicercaInWikipedia <> "" Then
-                                gsNomeFileCompleto = ""
+                                sNomeFileCorrente = ""
                                 Text = gsMenu_Wikipedia
                                 RicercaInWikipedia(stringaRicercaInWikipedia)
                             Else
@@ -616,10 +616,10 @@ Public Class WebWikipedia
                                     WebText.DeselectAll()
                                     WebText.SelectionStart = 0
 
-                                    If SalvaDoc(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
+                                    If SalvaDoc(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
                                         ' The title shows the file name only when the save reports
                                         ' success.
-                                        Me.Text = gsMenu_Wikipedia & " - " & gsNomeFileCompleto.ToString
+                                        Me.Text = gsMenu_Wikipedia & " - " & sNomeFileCorrente.ToString
                                     Else
                                         Me.Text = gsMenu_Wikipedia
                                     End If
@@ -645,8 +645,8 @@ Public Class WebWikipedia
                                     WebText.DeselectAll()
                                     WebText.SelectionStart = 0
 
-                                    If SalvaDocConNome(WebText, gsNomeFileCompleto, bFileModificato, Nothing) Then
-                                        Me.Text = gsMenu_Wikipedia & " - " & gsNomeFileCompleto.ToString
+                                    If SalvaDocConNome(WebText, sNomeFileCorrente, bFileModificato, Nothing) Then
+                                        Me.Text = gsMenu_Wikipedia & " - " & sNomeFileCorrente.ToString
                                     Else
                                         Me.Text = gsMenu_Wikipedia
                                     End If

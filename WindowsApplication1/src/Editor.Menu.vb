@@ -288,35 +288,35 @@ Ripeti:
                             ' only file names, while stringhePerPercorsiFileImmagine holds the
                             ' full paths at the same indexes and iResult picks from it. Two files
                             ' with the same name in different folders therefore stay distinct.
-                            Dim cartelle As ReadOnlyCollection(Of String) = FileIO.FileSystem.GetFiles(gsCartellaDocumenti, FileIO.SearchOption.SearchAllSubDirectories, "*.pdf")
+                            Dim fileTrovati As ReadOnlyCollection(Of String) = FileIO.FileSystem.GetFiles(gsCartellaDocumenti, FileIO.SearchOption.SearchAllSubDirectories, "*.pdf")
 
                             num = 0
 
-                            For Each strCartella As String In cartelle
+                            For Each sPercorsoFile As String In fileTrovati
 
                                 ReDim Preserve MenuPDFImmagine.stringhe(num)
 
-                                MenuPDFImmagine.stringhe(num) = FileIO.FileSystem.GetName(strCartella)
+                                MenuPDFImmagine.stringhe(num) = FileIO.FileSystem.GetName(sPercorsoFile)
 
                                 ReDim Preserve stringhePerPercorsiFileImmagine(num)
 
-                                stringhePerPercorsiFileImmagine(num) = strCartella.ToString
+                                stringhePerPercorsiFileImmagine(num) = sPercorsoFile.ToString
 
                                 num = num + 1
 
                             Next
 
-                            cartelle = Microsoft.VisualBasic.FileIO.FileSystem.GetFiles(gsCartellaImmagini, FileIO.SearchOption.SearchAllSubDirectories, "*.*")
+                            fileTrovati = Microsoft.VisualBasic.FileIO.FileSystem.GetFiles(gsCartellaImmagini, FileIO.SearchOption.SearchAllSubDirectories, "*.*")
 
-                            For Each strCartella As String In cartelle
+                            For Each sPercorsoFile As String In fileTrovati
 
                                 ReDim Preserve MenuPDFImmagine.stringhe(num)
 
-                                MenuPDFImmagine.stringhe(num) = FileIO.FileSystem.GetName(strCartella)
+                                MenuPDFImmagine.stringhe(num) = FileIO.FileSystem.GetName(sPercorsoFile)
 
                                 ReDim Preserve stringhePerPercorsiFileImmagine(num)
 
-                                stringhePerPercorsiFileImmagine(num) = strCartella.ToString
+                                stringhePerPercorsiFileImmagine(num) = sPercorsoFile.ToString
 
                                 num = num + 1
 

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Threading
 Module update
-    Private Par As String
+    Private UpdateFile As String
 
     <DllImport("user32.dll", EntryPoint:="FindWindow", SetLastError:=True)>
     Private Function FindWindow(lpClassName As String, lpWindowName As String) As IntPtr
@@ -10,7 +10,7 @@ Module update
 
     Private Sub executeInstaller()
         Dim process As New Process()
-        process.StartInfo.FileName = Par
+        process.StartInfo.FileName = UpdateFile
         process.StartInfo.Arguments = "/verysilent"
         Try
             process.Start()
@@ -64,17 +64,17 @@ Module update
 
     Private Sub UnZip()
         Dim BaseFolder As String = AppDomain.CurrentDomain.BaseDirectory
-        Dim UnzippedFolder As String = BaseFolder & "\WinlucyTemp"
-        Dim SourceFolder As String = New DirectoryInfo(BaseFolder).Parent.FullName
+        Dim ExtractDir As String = BaseFolder & "\WinlucyTemp"
+        Dim WinLucyDir As String = New DirectoryInfo(BaseFolder).Parent.FullName
 
         Try
-            If Directory.Exists(UnzippedFolder) Then
-                Directory.Delete(UnzippedFolder, True)
+            If Directory.Exists(ExtractDir) Then
+                Directory.Delete(ExtractDir, True)
             End If
 
-            System.IO.Compression.ZipFile.ExtractToDirectory(Par, UnzippedFolder)
+            System.IO.Compression.ZipFile.ExtractToDirectory(UpdateFile, ExtractDir)
 
-            cloneDirectory(UnzippedFolder, SourceFolder)
+            cloneDirectory(ExtractDir, WinLucyDir)
 
         Catch ex As Exception
             Console.WriteLine(ex.Message)
@@ -83,7 +83,7 @@ Module update
         Try
             Dim process As New Process() With {
                                 .StartInfo = New ProcessStartInfo() With {
-                                    .FileName = SourceFolder & "\WinLucy.exe"
+                                    .FileName = WinLucyDir & "\WinLucy.exe"
                                 }
                             }
             process.Start()
@@ -95,7 +95,7 @@ Module update
 
 
     Private Sub CheckExtension()
-        Dim FileInfoByNewFile As New FileInfo(Par)
+        Dim FileInfoByNewFile As New FileInfo(UpdateFile)
         Select Case FileInfoByNewFile.Extension.ToLower()
             Case ".exe"
                 executeInstaller()
@@ -106,8 +106,8 @@ Module update
 
     Public Sub Main(ByVal args As String())
 
-        If args.Count = 1 Then Par = args(0) Else Par = ""
-        If Not String.IsNullOrEmpty(Par) Then
+        If args.Count = 1 Then UpdateFile = args(0) Else UpdateFile = ""
+        If Not String.IsNullOrEmpty(UpdateFile) Then
 
             For i = 1 To 20
                 Thread.Sleep(1000)

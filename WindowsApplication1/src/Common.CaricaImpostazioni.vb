@@ -221,13 +221,11 @@ Partial Module Common
             ' Values are read into a temporary and copied to email only after every read succeeds,
             ' so a short or damaged file leaves the caller's account unchanged.
             Dim email_tmp As New EMAIL_ACCOUNT
-            Dim tmp As String
             ' The reads must follow the exact order and types written by SaveAccountSettings.
             ' Strings are length-prefixed by BinaryWriter, so one misplaced field shifts every
             ' field after it.
             email_tmp.UserName = DecryptString(f_binary.ReadString)
-            tmp = f_binary.ReadString()
-            email_tmp.Password = DecryptString(tmp)
+            email_tmp.Password = DecryptString(f_binary.ReadString)
             email_tmp.sServerSmtp = DecryptString(f_binary.ReadString)
 
             email_tmp.iPortaSmtp = f_binary.ReadInt32

@@ -455,8 +455,7 @@ RipetiGiorno:
                     ReDim Preserve oListBoxGiorno.stringhe(iIndexGG + 1)
                     ' With FirstDayOfWeek.Sunday, Weekday returns 1 for Sunday through 7 for
                     ' Saturday. Each entry reads as the day name, a space and the day number.
-                    Dim sWeekDay As String = Weekday(DateSerial(iAA, iMM, i), FirstDayOfWeek.Sunday)
-                    oListBoxGiorno.stringhe(iIndexGG) = GetNomeGiorno(CInt(sWeekDay)) & " " & i
+                    oListBoxGiorno.stringhe(iIndexGG) = GetNomeGiorno(Weekday(DateSerial(iAA, iMM, i), FirstDayOfWeek.Sunday)) & " " & i
                     iIndexGG += 1
                 Next
                 If iIndexGGOld <> 0 Then
@@ -568,8 +567,7 @@ RipetiGiorno:
                 For i = iStartDay To iLastDay
                     'popolo la listbox
                     ReDim Preserve oListBoxGiorno.stringhe(iIndexGG)
-                    Dim sWeekDay As String = Weekday(DateSerial(iAA, iMM, i), FirstDayOfWeek.Sunday)
-                    oListBoxGiorno.stringhe(iIndexGG) = GetNomeGiorno(CInt(sWeekDay)) & " " & i
+                    oListBoxGiorno.stringhe(iIndexGG) = GetNomeGiorno(Weekday(DateSerial(iAA, iMM, i), FirstDayOfWeek.Sunday)) & " " & i
                     If i = iGG Then iIndexGGOld = iIndexGG
                     iIndexGG += 1
                 Next
@@ -682,8 +680,7 @@ RipetiAnno:
                 For i = iStartDay To iLastDay
                     'popolo la listbox
                     ReDim Preserve oListBoxGiorno.stringhe(iIndexGG + 1)
-                    Dim sWeekDay As String = Weekday(DateSerial(iAA, iMM, i), FirstDayOfWeek.Sunday)
-                    oListBoxGiorno.stringhe(iIndexGG) = GetNomeGiorno(CInt(sWeekDay)) & " " & i
+                    oListBoxGiorno.stringhe(iIndexGG) = GetNomeGiorno(Weekday(DateSerial(iAA, iMM, i), FirstDayOfWeek.Sunday)) & " " & i
                     iIndexGG += 1
                 Next
                 If iIndexGGOld <> 0 Then

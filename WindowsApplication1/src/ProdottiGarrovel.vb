@@ -581,9 +581,7 @@ Public Class ProdottiGarrovel
             LoadCategories()
         End If
 
-        Dim idx = s.iResult
-
-        LoadInfo(idx)
+        LoadInfo(s.iResult)
 
     End Sub
 

@@ -199,8 +199,7 @@ Module StampaInBrailleTranscodifica
                     If sGiorno.Length = 1 Then sGiorno = "0" & sGiorno
                     If sMese.Length = 1 Then sMese = "0" & sMese
 
-                    Dim sData As String = _before & "#" & sGiorno & "-#" & sMese & "-#" & sAnno & _c2 & _c1
-                    Return sData
+                    Return _before & "#" & sGiorno & "-#" & sMese & "-#" & sAnno & _c2 & _c1
 
                 End If
             Catch ex As Exception

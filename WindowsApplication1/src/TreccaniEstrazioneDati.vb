@@ -193,8 +193,7 @@ Module TreccaniEstrazioneDati
                         sRiga = myStreamReader.ReadLine()
                         If sRiga IsNot Nothing Then
                             Using myStreamWriter As New IO.StreamWriter(NomeFileSenzaFonetica, True)
-                                Dim sRigaSenzaFonetica As String = RemovePhonetic(sRiga)
-                                myStreamWriter.WriteLine(sRigaSenzaFonetica)
+                                myStreamWriter.WriteLine(RemovePhonetic(sRiga))
                                 myStreamWriter.Close()
                             End Using
                         End If

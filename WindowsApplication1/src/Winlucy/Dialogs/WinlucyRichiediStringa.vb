@@ -207,8 +207,7 @@ Public Class WinlucyRichiediStringa
     End Sub
 
     Private Sub Annuncia()
-        Dim stringa As String = RigaCompleta()
-        Speech.SayString(stringa, 1)
+        Speech.SayString(RigaCompleta(), 1)
         AggiornaBrailleEZoom()
     End Sub
 

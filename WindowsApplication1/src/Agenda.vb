@@ -362,8 +362,7 @@ SelGiorno:
                     ReDim Preserve quantigiorni.stringhe(n)
                     ' Weekday with vbSunday yields 1 for Sunday through 7 for Saturday, and
                     ' the number reaches GetNomeGiorno as a string.
-                    Dim giornoSettimana As String = Weekday(DateSerial(aa, mese, giorno), vbSunday)
-                    quantigiorni.stringhe(n) = GetNomeGiorno(giornoSettimana) & " " & giorno
+                    quantigiorni.stringhe(n) = GetNomeGiorno(Weekday(DateSerial(aa, mese, giorno), vbSunday)) & " " & giorno
                     n += 1
                 Next
                 If precGiorno <> 0 Then

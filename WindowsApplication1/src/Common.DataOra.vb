@@ -690,9 +690,9 @@ RipetiAnno:
                         ' The entry text includes the weekday, computed here from all three
                         ' defaults. ggDefault therefore needs aaDefault and mmDefault too, and it
                         ' finds its entry when the chosen year and month equal those defaults.
-                        Dim sDay As String = Weekday(DateSerial(aaDefault, mmDefault, ggDefault), FirstDayOfWeek.Sunday)
+                        Dim iDay As Integer = Weekday(DateSerial(aaDefault, mmDefault, ggDefault), FirstDayOfWeek.Sunday)
                         For i As Integer = 0 To oListBoxGiorno.stringhe.Length - 1
-                            If oListBoxGiorno.stringhe(i) = GetNomeGiorno(CInt(sDay)) & " " & ggDefault Then
+                            If oListBoxGiorno.stringhe(i) = GetNomeGiorno(iDay) & " " & ggDefault Then
                                 oListBoxGiorno.iElemToSelect = i
                             End If
                         Next

@@ -116,10 +116,10 @@ Public Class Agenda
         Dim i As Integer = 0
         Dim nSel As Integer = -1
         For i = 0 To nAppuntamenti - 1
-            ' Matching uses date and time only, not descrizione. When several entries share
-            ' the same minute, nSel ends on the last of them and only that one is removed.
+            ' Matching uses date, time and descrizione. When several entries are alike in all of
+            ' them, nSel ends on the last of them and only that one is removed.
             If Appuntamenti(i).giorno = app.giorno And Appuntamenti(i).mese = app.mese And Appuntamenti(i).anno = app.anno And _
-                Appuntamenti(i).ora = app.ora And Appuntamenti(i).minuti = app.minuti Then
+                Appuntamenti(i).ora = app.ora And Appuntamenti(i).minuti = app.minuti And Appuntamenti(i).descrizione = app.descrizione Then
                 nSel = i
             End If
         Next
@@ -506,12 +506,11 @@ SelGiorno:
                     Exit Do
                 End If
 
-                ' The old entry is removed by its original date and time before the new one is
-                ' added. An empty input reprompts and runs this removal again.
-                Me.EliminaAppuntamento(app)
-
                 input = d.Value
                 If input <> "" Then
+                    ' The old entry is removed only now, when its replacement is added. An empty
+                    ' input reprompts and leaves it in place.
+                    Me.EliminaAppuntamento(app)
                     Dim a As APPUNTAMENTO = Nothing
                     a.giorno = gg
                     a.mese = mm

@@ -108,8 +108,8 @@ Partial Module Common
         connectionComuni.Close()
 
         sta.ShowDialog()
-        ' Escape is the only case where the chosen name is not returned.
-        If (sta.escape) Then Return False
+        ' Escape is the only case where the chosen name is not returned: an empty name comes back.
+        If (sta.escape) Then Return ""
         RichiediComune = sta.sResult
 
     End Function

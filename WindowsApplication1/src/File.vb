@@ -624,7 +624,8 @@ saltaControlloPDF:
 
     ''' <summary>
     ''' The storage format follows the extension of the given name. .rtf keeps formatting, while
-    ''' .txt and .bra are written as plain text. Any other extension writes nothing.
+    ''' .txt and .bra are written as plain text. Any other extension writes nothing and, like a
+    ''' failed write, returns False.
     ''' </summary>
     Public Function SalvaFileDaRTBox(RtfTesto As RichTextBox, nomefilecompleto As String, segnalibri As String()) As Boolean
 
@@ -640,6 +641,7 @@ saltaControlloPDF:
             Catch ex As Exception
                 messaggio.sLabel = gsMsg_ErroreSpazio & ex.Message & gsMsg_PuntoSpazioPremiInvio
                 messaggio.ShowDialog()
+                Return False
             End Try
         ElseIf Estensione.ToLower = ".txt" Or Estensione.ToLower = ".bra" Then
             Try
@@ -648,7 +650,12 @@ saltaControlloPDF:
             Catch ex As Exception
                 messaggio.sLabel = gsMsg_ErroreSpazio & ex.Message & gsMsg_PuntoSpazioPremiInvio
                 messaggio.ShowDialog()
+                Return False
             End Try
+        Else
+            messaggio.sLabel = gsMsg_FileFormatoNonGest
+            messaggio.ShowDialog()
+            Return False
         End If
         messaggio.sLabel = gsMsg_FileSpazio & GetFileName(nomefilecompleto) & gsMsg_FileSalvato
         messaggio.ShowDialog()

@@ -601,11 +601,14 @@ Public Class FileManager
                                 ' controlliamo qual'è l'ultimo elemento per non prendere in considerazione
                                 ' l'opzione dello scorrimento in alto...
                                 somethingSelected = False
+                                ' A copy ends an earlier cut, so the paste keeps the originals.
+                                taglia = False
                                 ' FileSelezionati keeps full paths, so the items can be pasted
-                                ' into any folder later. Delete, rename and properties rebuild the
-                                ' same array from their own selection, so running one of them
-                                ' replaces what a later paste will use. somethingSelected is
-                                ' cleared so the next copy needs a new selection.
+                                ' into any folder later. Delete rebuilds the same array from its
+                                ' own selection, so it replaces what a later paste will use;
+                                ' rename and properties keep their selection apart.
+                                ' somethingSelected is cleared so the next copy needs a new
+                                ' selection.
                                 Dim j As Integer = (Me.ListBox1.Items.Count - 1)
                                 Dim ii As Integer = 0
                                 For jj As Integer = 0 To j - 1
@@ -921,6 +924,8 @@ Public Class FileManager
                             If somethingSelected And livelloAnnidamento <> 0 Then
                                 ' controllare quali file ha effettivamente selezionato:
                                 ' se ne è selezionato più di uno, non si può rinominare
+                                ' (in an array of its own: the items copied or cut stay for a paste)
+                                Dim FileSelezionati() As String = Nothing
                                 Dim lunghezza As Integer = (Me.ListBox1.Items.Count - 1)
                                 Dim ii As Integer = 0
                                 For jj As Integer = 0 To lunghezza - 1
@@ -992,7 +997,6 @@ Public Class FileManager
 
                                     LoadAllFilesAndFolderIntoTheList(sCurrentFolder)
 
-                                    taglia = False
                                     ms.ShowDialog()
                                 Catch ex As Exception
                                     ms.sLabel = gsMsg_ErroreScritt
@@ -1007,9 +1011,10 @@ Public Class FileManager
                             ' controllare quali file ha effettivamente selezionato
                             If somethingSelected Then
                                 ' Properties is the only file command also offered on the drive
-                                ' list. It rebuilds the selection itself and leaves when nothing
-                                ' but the last item is selected.
+                                ' list. It rebuilds the selection itself, in an array of its own,
+                                ' and leaves when nothing but the last item is selected.
                                 somethingSelected = False
+                                Dim FileSelezionati() As String = Nothing
                                 Dim lunghezza As Integer = (Me.ListBox1.Items.Count - 1)
                                 Dim ii As Integer = 0
                                 For jj As Integer = 0 To lunghezza - 1

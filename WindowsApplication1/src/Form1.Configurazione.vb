@@ -559,8 +559,9 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Before deleting each settings file, waits until it is no longer in use, checking every 100
-    ''' ms. The keyboard, NVDA and auto-read settings files are not in this list. Any exception is
-    ''' swallowed and stops the remaining deletions.
+    ''' ms for about 5 seconds; a file still in use then fails to delete. The keyboard, NVDA and
+    ''' auto-read settings files are not in this list. Any exception is swallowed and stops the
+    ''' remaining deletions.
     ''' </summary>
     Sub DeleteAllSettingsFiles()
         Try
@@ -572,6 +573,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_LANGUAGE_SETTINGS) Then System.IO.File.Delete(NOMEFILE_LANGUAGE_SETTINGS)
 
@@ -581,6 +583,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_SPEECH_SETTINGS) Then System.IO.File.Delete(NOMEFILE_SPEECH_SETTINGS)
 
@@ -590,6 +593,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_BRAILLE_SETTINGS) Then System.IO.File.Delete(NOMEFILE_BRAILLE_SETTINGS)
 
@@ -599,6 +603,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_FOLDER_SETTINGS) Then System.IO.File.Delete(NOMEFILE_FOLDER_SETTINGS)
 
@@ -608,6 +613,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i = i + 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_COLORS_SETTINGS) Then System.IO.File.Delete(NOMEFILE_COLORS_SETTINGS)
 
@@ -617,6 +623,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_CHAR_SETTINGS) Then System.IO.File.Delete(NOMEFILE_CHAR_SETTINGS)
 
@@ -626,6 +633,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_EMAIL_SETTINGS) Then System.IO.File.Delete(NOMEFILE_EMAIL_SETTINGS)
 
@@ -635,6 +643,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_MEDIA_PLAYER_SETTINGS) Then System.IO.File.Delete(NOMEFILE_MEDIA_PLAYER_SETTINGS)
 
@@ -644,6 +653,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_SCANNER_SETTINGS) Then System.IO.File.Delete(NOMEFILE_SCANNER_SETTINGS)
 
@@ -653,6 +663,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_BLACK_PRINT_SETTINGS) Then System.IO.File.Delete(NOMEFILE_BLACK_PRINT_SETTINGS)
 
@@ -663,6 +674,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_ALMANAC_SETTINGS) Then System.IO.File.Delete(NOMEFILE_ALMANAC_SETTINGS)
 
@@ -672,6 +684,7 @@ Partial Public Class Form1
                 Application.DoEvents()
                 Threading.Thread.Sleep(100)
                 i += 100
+                If i > 5000 Then Exit While
             End While
             If System.IO.File.Exists(NOMEFILE_OTHER_SETTINGS) Then System.IO.File.Delete(NOMEFILE_OTHER_SETTINGS)
 

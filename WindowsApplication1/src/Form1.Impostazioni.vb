@@ -469,7 +469,7 @@ again1:
 			menuSeleziona.stringhe(i) = Lingue(i)
 			i += 1
 		Next
-		menuSeleziona.iElemToSelect = giCurrentColorCombination
+		menuSeleziona.iElemToSelect = Array.IndexOf({IT_LANGUAGE_NAME, EN_LANGUAGE_NAME, HR_LANGUAGE_NAME, ES_LANGUAGE_NAME, FR_LANGUAGE_NAME}, gsLanguageName)
 
 		menuSeleziona.ShowDialog()
 		If menuSeleziona.escape = True Then

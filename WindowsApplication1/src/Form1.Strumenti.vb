@@ -86,13 +86,14 @@ Partial Public Class Form1
                 InfoInput = New Winlucy.Dialogs.WinlucyRichiediStringa(Common.gsMsg_PrimoTermine, CStr(dTmp), Winlucy.Dialogs.WinlucyRichiediStringa.InputType.VirgolaMobile)
                 InfoInput.Text = Common.gsMsg_PrimoTermine
             End If
+            ' The prompt takes only a number, and not an empty text, so CDbl below always parses.
+            InfoInput.MinLength = 1
             InfoInput.ShowDialog()
             If InfoInput.DialogResult = Windows.Forms.DialogResult.Cancel Then
                 EsciDaApp()
                 Exit Sub
             End If
-            ' CDbl parses using the current culture's decimal separator. Text it cannot parse
-            ' raises an exception.
+            ' CDbl parses using the current culture's decimal separator, which Value uses.
             dTmp = CDbl(InfoInput.Value)
             'select operatore
             Dim SelOp As New SelezionaStringaInLista
@@ -115,8 +116,9 @@ Partial Public Class Form1
                 sOperando = SelOp.sResult
             End If
             'secondo termine
-            Dim InfoInput2 As New Winlucy.Dialogs.WinlucyRichiediStringa(Common.gsMsg_SecondoTermine, "")
+            Dim InfoInput2 As New Winlucy.Dialogs.WinlucyRichiediStringa(Common.gsMsg_SecondoTermine, "", Winlucy.Dialogs.WinlucyRichiediStringa.InputType.VirgolaMobile)
             InfoInput2.Text = Common.gsMsg_SecondoTermine
+            InfoInput2.MinLength = 1
             InfoInput2.ShowDialog()
             If InfoInput2.DialogResult = Windows.Forms.DialogResult.Cancel Then
                 EsciDaApp()

@@ -368,6 +368,7 @@ Module ObveZa
             Do While (OleDbRdr.Read())
                 ReDim Preserve objSelezione.stringhe(cc)
                 ReDim Preserve idToSearch(cc)
+                idToSearch(cc) = OleDbRdr.Item(0)
                 objSelezione.stringhe(cc) = OleDbRdr.Item(1)
                 cc += 1
             Loop

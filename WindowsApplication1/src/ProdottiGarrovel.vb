@@ -700,6 +700,8 @@ Public Class ProdottiGarrovel
                         If sDescr = "" Then
                             sDescr = "Non specificato."
                         End If
+                    Else
+                        sDescr = "Non specificato."
                     End If
                     If detailsElem IsNot Nothing Then
                         sSpecs = detailsElem.Element(ce + "meta_value").Value().Trim()

@@ -263,7 +263,7 @@ Module Rubrica
             Try
                 ' Only an exception leads to False. The Boolean returned by CreaRubrica is not
                 ' checked.
-                CreaRubrica(NOMEFILE_RUBRICA)
+                CreaRubrica(sNomeRubrica)
             Catch ex As Exception
                 Return False
             End Try

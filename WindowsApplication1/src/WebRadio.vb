@@ -142,7 +142,7 @@ RectGenere2:
                     iElem2Sel = dalgo2.iResult
                     sGenereSelezionato = dalgo2.sResult
 
-                    sDownloadUrl = "http://api.shoutcast.com/legacy/genresearch?k=" & sDevID & "&genre=" & sGenereSelezionato & "&f=xml"
+                    sDownloadUrl = "http://api.shoutcast.com/legacy/genresearch?k=" & sDevID & "&genre=" & Uri.EscapeDataString(sGenereSelezionato) & "&f=xml"
                 Case gsMenu_RicercaPerCanzoneInOnda
 
                     Dim sFiltroCanzone As String = ""
@@ -154,7 +154,7 @@ RectGenere2:
                     ' the keyword search below.
                     If frmRichiediStringa2.DialogResult = DialogResult.Cancel Then GoTo RectRadio
                     sFiltroCanzone = frmRichiediStringa2.Value
-                    sDownloadUrl = "http://api.shoutcast.com/station/nowplaying?k=" & sDevID & "&ct=" & sFiltroCanzone & "&f=xml"
+                    sDownloadUrl = "http://api.shoutcast.com/station/nowplaying?k=" & sDevID & "&ct=" & Uri.EscapeDataString(sFiltroCanzone) & "&f=xml"
 
                 Case gsMenu_RicercaGenerica
 
@@ -176,7 +176,7 @@ NewQuery1:
                         GoTo NewQuery1
                     End If
 
-                    sDownloadUrl = "http://api.shoutcast.com/legacy/stationsearch?k=" & sDevID & "&search=" & sFiltroDescrizione & "&f=xml"
+                    sDownloadUrl = "http://api.shoutcast.com/legacy/stationsearch?k=" & sDevID & "&search=" & Uri.EscapeDataString(sFiltroDescrizione) & "&f=xml"
                 Case gsMenu_RicercaTop500Radio
 
                     sDownloadUrl = "http://api.shoutcast.com/legacy/Top500?k=" & sDevID & "&f=xml"

@@ -2,8 +2,9 @@ Imports WindowsApplication1.Winlucy.Dialogs
 Imports System.Net
 Imports System.IO
 Public Class WinLucyUpdate
-	Dim exeAddress As String = "http://www.program-site.example/download/setup-update.exe"
-	Dim zipAddress As String = "http://www.program-site.example/download/portable.zip"
+	' The update is run once downloaded, so it comes over HTTPS, from the site whose certificate it shows.
+	Dim exeAddress As String = "https://www.program-site.example/download/setup-update.exe"
+	Dim zipAddress As String = "https://www.program-site.example/download/portable.zip"
 	Dim versAddress As String = "http://www.program-site.example/download/versions.txt"
 	Dim newsAddress As String = "http://www.program-site.example/download/news.txt"
 	Dim Txt1 As String = "Download in corso, attendere"

@@ -20,12 +20,14 @@ Public Class EditorTests
         Dim citta = Encoding.UTF8.GetBytes("Perché la città è più bella a maggio." & vbLf & "àèéìòù €" & vbLf)
         File.WriteAllBytes(Path.Combine(doc, "citta.txt"), citta)
         File.WriteAllBytes(Path.Combine(doc, "citta.bra"), citta)
-        u.Usa("{ESC}", "@Editor", "{ALT}", "@Documento", "@Apri documento", "@verbale.docx",
+        ' a Word document is not saved in its own format: it is said, and saved as text by name
+        u.Usa("{ESC}", "@Editor", "{ALT}", "@Documento", "@Apri documento", "@verbale.docx", "{ALT}", "@Documento", "@Salva documento", "{ENTER}",
               "{ALT}", "@Documento", "@Salva documento con nome", "verbale{ENTER}", "@.txt", "{ENTER}",
               "{ALT}", "@Documento", "@Elimina documento", "@spesa.txt", "@Sì", "{ENTER}",
               "{ALT}", "@Documento", "@Apri documento", "@citta.txt", "{ALT}", "@Documento", "@Salva documento", "{ENTER}",
               "{ALT}", "@Documento", "@Apri documento", "@citta.bra", "{ALT}", "@Documento", "@Salva documento", "{ENTER}",
               "{ALT}", "@Esci dall'editor", "@Esci", "@Esci senza spegnere")
+        Assert.Contains("Formato di file non gestito", u.Parlato())
         Assert.Equal({"Verbale della riunione", "Presenti tre soci."}, Righe(Path.Combine(doc, "verbale.txt")))
         Assert.False(File.Exists(Path.Combine(doc, "spesa.txt")))
         Assert.Contains("Perché la città è più bella", u.Parlato())

@@ -112,7 +112,7 @@ Public Class MediaTests
     Public Sub D2_RadioWeb_UnaStazioneDelGenereScelto_ERadio24_VannoAlLettore()
         Dim u As New Utente(registrato:=True)
         Dim audio = Registro(u)
-        u.Usa({"{ESC}", "@Media", "@Radio web", "@Ricerca per genere", "@Jazz", "@Jazz al Porto", "{UP}", "{ESC}", "{ESC}",
+        u.Usa({"{ESC}", "@Media", "@Radio web", "@Ricerca per genere", "@Jazz & Blues", "@Jazz al Porto", "{UP}", "{ESC}", "{ESC}",
                "{ESC}", "@Radio24", "{UP}", "{ESC}", "{ESC}", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
         Assert.Contains("2 trovate Jazz al Porto", u.Parlato())
         Assert.Contains("Paused Jazz al Porto", u.Parlato())

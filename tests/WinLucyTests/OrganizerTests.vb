@@ -55,14 +55,15 @@ Public Class OrganizerTests
         ScriviWav(Path.Combine(musica, "campanello.wav"))
         u.Usa({"{ESC}", "@Gestione file", "@Vai ai documenti di WinLucy", "@spesa.txt", "{ALT}", "@Esci dall'editor",
                "{ALT}", "@Copia", "{ENTER}", "{ALT}", "@Incolla", "{ENTER}", "{ALT}", "@Dove mi trovo", "{ENTER}",
-               "{DOWN}", "{UP}", "{ALT}", "@Copia", "{ENTER}", "{ESC}", "@Musica", "@campanello.wav", "{ESC}",
-               "{ALT}", "@Incolla", "{ENTER}", "{ALT}", "@Dove mi trovo", "{ENTER}"}.
+               "{DOWN}", "{UP}", "{ALT}", "@Taglia", "{ENTER}", "{DOWN}", "{UP}", "{ALT}", "@Copia", "{ENTER}", "{ESC}", "@Musica", "@campanello.wav", "{ESC}",
+               "{ALT}", "@Proprietà", "{ENTER}", "{ALT}", "@Incolla", "{ENTER}", "{ALT}", "@Dove mi trovo", "{ENTER}"}.
               Concat(FinoAlMenu(musica)).Concat({"@Esci", "@Esci senza spegnere"}).ToArray())
         Assert.Contains("Editor: {ALT}", u.Finestre)
         Assert.Contains("Pane e latte", u.Parlato())
         Assert.Contains("MediaPlayer: {ESC}", u.Finestre)
         Assert.Equal("Pane e latte", File.ReadAllText(Path.Combine(musica, "spesa.txt")))
-        ' pasted into the folder it came from, the file is kept as it was
+        ' pasted into the folder it came from, the file is kept as it was; a copy after a cut keeps
+        ' the original, and the properties of another file leave the copied one to paste
         Assert.Contains("Cambia la cartella di destinazione", u.Parlato())
         Assert.Equal("Pane e latte", File.ReadAllText(Path.Combine(documenti, "spesa.txt")))
         Assert.Contains("Sei nella cartella " & documenti, u.Parlato())
@@ -144,13 +145,18 @@ Public Class OrganizerTests
     Public Sub Agenda_ModificaSpostaLAppuntamento_EliminaToglieSoloQuelloScelto()
         Dim u As New Utente(registrato:=True)
         Dim anno = Today.Year + 1
-        ScriviAppuntamenti(u, (New Date(anno, 2, 2, 9, 0, 0), "Dentista"), (New Date(anno, 2, 3, 18, 0, 0), "Cena"))
-        u.Usa("{ESC}", "@Organizer", "@Agenda", "@Modifica appuntamento", "@2 febbraio", "{ENTER}", "{ENTER}", "{ENTER}", "@11", "{ENTER}",
+        ScriviAppuntamenti(u, (New Date(anno, 2, 2, 9, 0, 0), "Dentista"), (New Date(anno, 2, 3, 18, 0, 0), "Cena"), (New Date(anno, 2, 3, 18, 0, 0), "Cinema"))
+        ' an edit whose description is left empty, then cancelled, keeps the appointment; of two at
+        ' the same minute, the one chosen is deleted
+        u.Usa("{ESC}", "@Organizer", "@Agenda", "@Modifica appuntamento", "@3 febbraio", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}", "{ENTER}",
+              "{BS}{ENTER}", "{ENTER}", "{ESC}", "{ENTER}",
+              "@Modifica appuntamento", "@2 febbraio", "{ENTER}", "{ENTER}", "{ENTER}", "@11", "{ENTER}",
               "Dentista dal dottor Neri{ENTER}", "{ENTER}",
-              "@Elimina appuntamento", "@3 febbraio", "{ENTER}", "@Indietro", "{ESC}", "@Esci", "@Esci senza spegnere")
+              "@Elimina appuntamento", "@3 febbraio " & anno & " ore 18:0 Cena", "{ENTER}", "@Indietro", "{ESC}", "@Esci", "@Esci senza spegnere")
         Using r As New BinaryReader(File.OpenRead(Path.Combine(u.Dati, "Documenti", "Appuntamenti.dat")))
-            Assert.Equal({1, 2, 2, anno, 11, 0}, Enumerable.Range(0, 6).Select(Function(i) r.ReadInt32()))
-            Assert.Equal("Dentista dal dottor Neri", r.ReadString())
+            Assert.Equal(2, r.ReadInt32())
+            Assert.Equal({"3 2 " & anno & " 18 0 Cinema", "2 2 " & anno & " 11 0 Dentista dal dottor Neri"},
+                         Enumerable.Range(0, 2).Select(Function(k) String.Join(" ", Enumerable.Range(0, 5).Select(Function(i) r.ReadInt32())) & " " & r.ReadString()).ToArray())
         End Using
     End Sub
 

@@ -203,9 +203,9 @@ Public Class ToolsGamesTests
         Dim u As New Utente(registrato:=True)
         Dim posta = Path.Combine(Path.GetTempPath(), "posta-" & Path.GetRandomFileName())
         Using server = ServerPosta(posta, "ServerSmtpVetrina", "PortaSmtpVetrina")
-            ' a category with one product, back; an empty one, back; then a product ordered,
-            ' shipped to the residence; the note is asked again when left empty
-            u.Usa("{ESC}", "@Prodotti Garrovel", "@Motricità", "{ESC}", "@Articoli ricondizionati", "{ESC}", "@Cecità", "@Barra braille Fila 40",
+            ' a category with one product, without a description, seen, back; an empty one, back; then
+            ' a product ordered, shipped to the residence; the note is asked again when left empty
+            u.Usa("{ESC}", "@Prodotti Garrovel", "@Motricità", "@Mouse a joystick Guida", "VisualizzaTesto>{ESC}", "{ESC}", "@Articoli ricondizionati", "{ESC}", "@Cecità", "@Barra braille Fila 40",
                   "VisualizzaTesto>{ENTER}", "@Sì", "Anna{ENTER}", "Rossi{ENTER}", "Via Roma 1{ENTER}", "00100{ENTER}", "Roma{ENTER}", "RM{ENTER}", "@Sì",
                   "RSSNNA80A41H501X{ENTER}", "0612345678{ENTER}", "@Non vedente", "anna@example.org{ENTER}", "{ENTER}", "Messaggio>{ENTER}",
                   "Consegna al mattino{ENTER}", "Messaggio>{ENTER}", "VisualizzaTesto>{ESC}", "@Sì", "SelezionaStringaInLista>{ENTER}", "@Sì",
@@ -329,9 +329,9 @@ Public Class ToolsGamesTests
     <Fact>
     Public Sub T5_CalcolatriceChainsTheFourOperationsAndRefusesADivisionByZero()
         Dim u As New Utente(registrato:=True)
-        u.Usa(Menu("Strumenti", "Calcolatrice", "12{ENTER}", "@più", "5{ENTER}", "{ENTER}", "@diviso", "0{ENTER}", "Messaggio>{ENTER}",
+        u.Usa(Menu("Strumenti", "Calcolatrice", "12{ENTER}", "@più", "{ENTER}", "5{ENTER}", "{ENTER}", "@diviso", "0{ENTER}", "Messaggio>{ENTER}",
                    "{ENTER}", "@per", "3{ENTER}", "{ENTER}", "@meno", "1{ENTER}", "{ENTER}", "@diviso", "2{ENTER}", "{ESC}"))
-        Assert.Matches("Risultato 17[\s\S]*Divisione per zero non consentita[\s\S]*Risultato 17[\s\S]*Risultato 51[\s\S]*Risultato 50[\s\S]*Risultato 25", u.Parlato())
+        Assert.Matches("Dato obbligatorio[\s\S]*Risultato 17[\s\S]*Divisione per zero non consentita[\s\S]*Risultato 17[\s\S]*Risultato 51[\s\S]*Risultato 50[\s\S]*Risultato 25", u.Parlato())
     End Sub
 
     <Fact>

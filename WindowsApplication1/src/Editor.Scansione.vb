@@ -184,7 +184,11 @@ Partial Public Class Editor
 
             MessaggioRapido.Visible = False
             bScanningAndRecognitionInProgress = False
-            Return nRes
+            ' No page was added: the error is said and returned as ProcessImage's error code.
+            Dim msgErrore As New Messaggio
+            msgErrore.sLabel = gsMsg_ErroreSpazio & ex.Message & gsMsg_PuntoSpazioPremiInvio
+            msgErrore.ShowDialog()
+            Return 1
         End Try
 
         bScanningAndRecognitionInProgress = False
@@ -596,7 +600,8 @@ Partial Public Class Editor
     ''' <summary>
     ''' Recognizes an existing file and appends it as a page, in the same way as
     ''' ScansioneERiconoscimento. Returns 0 on success or on a blank page, or the positive
-    ''' ProcessImage code on failure. It does not touch bScanningAndRecognitionInProgress.
+    ''' ProcessImage code on failure, also when loading the recognized text fails. It does not
+    ''' touch bScanningAndRecognitionInProgress.
     ''' </summary>
     Public Function RiconoscimentoTestoDaFilePDFoImmagine(ByVal sNomeFileCompleto As String) As Integer
         Dim nRes As Integer = 0
@@ -671,7 +676,11 @@ Partial Public Class Editor
         Catch ex As Exception
 
             MessaggioRapido.Visible = False
-            Return nRes
+            ' As in ScansioneERiconoscimento, the error is said and 1 is returned.
+            Dim msgErrore As New Messaggio
+            msgErrore.sLabel = gsMsg_ErroreSpazio & ex.Message & gsMsg_PuntoSpazioPremiInvio
+            msgErrore.ShowDialog()
+            Return 1
         End Try
 
         Return nRes

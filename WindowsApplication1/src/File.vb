@@ -19,10 +19,18 @@ Module File
             sn.ShowDialog()
             If sn.sResult = gsMsg_Si Then
                 Dim sNomeFileSalvato As String = ""
+                Dim bSalvato As Boolean
                 If nomeFileCompletoPrecedente = "" Then
-                    SalvaFileConNomeDaRTBox(testo1, sNomeFileSalvato, segnalibri)
+                    bSalvato = SalvaFileConNomeDaRTBox(testo1, sNomeFileSalvato, segnalibri)
                 Else
-                    SalvaFileDaRTBox(testo1, nomeFileCompletoPrecedente, segnalibri)
+                    bSalvato = SalvaFileDaRTBox(testo1, nomeFileCompletoPrecedente, segnalibri)
+                End If
+                ' Once saved, the box is cleared for the new document. A save that fails or is
+                ' cancelled keeps the text, which then asks again as unnamed text.
+                If bSalvato Then
+                    testo1.Clear()
+                    testo1.Visible = True
+                    testo1.Focus()
                 End If
             Else
                 testo1.Clear()
@@ -598,14 +606,20 @@ saltaControlloPDF:
             If sn.sResult = gsMsg_Si Then
 
                 Dim sNomeFileTempComodo As String = ""
+                Dim bSalvato As Boolean
 
                 If nomeFileCompleto = "" Then
-                    SalvaFileConNomeDaRTBox(testo1, sNomeFileTempComodo, segnalibri)
+                    bSalvato = SalvaFileConNomeDaRTBox(testo1, sNomeFileTempComodo, segnalibri)
                 Else
 
 
-                    SalvaFileDaRTBox(testo1, nomeFileCompleto, segnalibri)
+                    bSalvato = SalvaFileDaRTBox(testo1, nomeFileCompleto, segnalibri)
 
+                End If
+                ' As in NuovoDocumento, only a document that was saved is cleared.
+                If bSalvato Then
+                    testo1.Clear()
+                    testo1.Visible = True
                 End If
             Else
                 testo1.Clear()

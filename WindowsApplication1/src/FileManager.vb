@@ -365,8 +365,9 @@ Public Class FileManager
                         loaded = True
                     Catch ex As Exception
                     End Try
-                    ' Any failure while going up falls back to the drive list.
+                    ' Any failure while going up falls back to the drive list, at level 0.
                     If Not loaded Then
+                        livelloAnnidamento = 0
                         LoadAllDrivesIntoTheList()
                         Me.Text = "0 - "
                         Exit Sub
@@ -387,7 +388,15 @@ Public Class FileManager
                             Me.Text = livelloAnnidamento & " - " & sCurrentFolder
                             loaded = True
                         Catch ex As Exception
-
+                            ' A folder that cannot be listed says why and, as a failed move up
+                            ' does, falls back to the drive list at level 0.
+                            Dim msg = New Messaggio
+                            msg.sLabel = Common.gsMsg_ErroreSpazio & ex.Message & Common.gsMsg_PuntoSpazioPremiInvio
+                            msg.ShowDialog()
+                            livelloAnnidamento = 0
+                            LoadAllDrivesIntoTheList()
+                            Me.Text = "0 - "
+                            Exit Sub
                         End Try
                     ElseIf System.IO.File.Exists(sResult) Then
 
@@ -457,7 +466,7 @@ Public Class FileManager
                 ' se siamo già nella superiore ritorniamo al livello 
                 ' di avviamente
                 Dim loaded As Boolean = False
-                ' Esc above level 0 goes up the same way as the up entry. Here a failure also
+                ' Esc above level 0 goes up the same way as the up entry, and a failure also
                 ' resets the level to 0.
                 Try
                     ' bugfix in caso che il path inserito sia una root quindi tipo E:/

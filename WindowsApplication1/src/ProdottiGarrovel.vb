@@ -797,7 +797,7 @@ Public Class ProdottiGarrovel
         If s = "" Then
             msg.sLabel = Common.gsMsg_DatoObbligat
             msg.ShowDialog()
-            RequireString(label, s)
+            Return RequireString(label, s)
         End If
 
         Return True
@@ -825,7 +825,7 @@ Public Class ProdottiGarrovel
         If s = "" Then
             msg.sLabel = Common.gsMsg_DatoObbligat
             msg.ShowDialog()
-            RequireInput(label, s, type)
+            Return RequireInput(label, s, type)
         End If
 
         Return True
@@ -989,7 +989,7 @@ Public Class ProdottiGarrovel
             confermaRisposta.ShowDialog()
             confermaRisposta.escape = False
             If confermaRisposta.sResult <> Common.gsMsg_Si Then
-                RequireConferma()
+                Return RequireConferma()
             Else : Return False
             End If
         End If

@@ -215,9 +215,9 @@ Module Rubrica
         End Try
 
     End Function
-    Public Sub SaveContacts2XMLFile(ByVal sNomeFile As String)
-        ' Any error, including gContacts being Nothing, is caught here and dropped. The caller
-        ' gets no signal, and no file is written in that case.
+    Public Function SaveContacts2XMLFile(ByVal sNomeFile As String) As Boolean
+        ' Returns False when the file is not written, on any error (gContacts being Nothing
+        ' included) or when the XML file cannot be saved.
         Try
             ' Sort all contacts
             SortContacts()
@@ -231,10 +231,11 @@ Module Rubrica
                 AggiungiPersonaAlDataSet(p, dsRubrica)
             Next
             ' Save the xml file
-            Xml.SaveDataSet2XmlFile(dsRubrica, sNomeFile)
+            Return Xml.SaveDataSet2XmlFile(dsRubrica, sNomeFile)
         Catch ex As Exception
+            Return False
         End Try
-    End Sub
+    End Function
 
     Private Sub AggiungiPersonaAlDataSet(ByVal p As PERSONA_RUBRICA, ByVal ds As DataSet)
         ' An upper bound of NUMERO_CAMPI_NOME_RUBRICA - 1 gives exactly 11 elements, one per
@@ -261,9 +262,8 @@ Module Rubrica
         ' An existing file is left untouched and reported as success. It is not loaded here.
         If Not File.Exists(sNomeRubrica) Then
             Try
-                ' Only an exception leads to False. The Boolean returned by CreaRubrica is not
-                ' checked.
-                CreaRubrica(sNomeRubrica)
+                ' False when CreaRubrica fails or throws.
+                If Not CreaRubrica(sNomeRubrica) Then Return False
             Catch ex As Exception
                 Return False
             End Try
@@ -275,8 +275,7 @@ Module Rubrica
 
     ''' <summary>
     ''' Appends the author contact to whatever gContacts already holds, then writes the whole list.
-    ''' Save errors are swallowed inside SaveContacts2XMLFile, so True does not prove the file was
-    ''' written.
+    ''' Returns False when the file is not written.
     ''' </summary>
     Public Function CreaRubrica(ByVal sNomeFile As String) As Boolean
         ' An empty file name returns False before the in-memory list is touched.
@@ -300,7 +299,7 @@ Module Rubrica
             })
 
             ' Save list to xml file
-            SaveContacts2XMLFile(sNomeFile)
+            If Not SaveContacts2XMLFile(sNomeFile) Then Return False
 
         Catch ex As Exception
             Return False

@@ -25,6 +25,8 @@ Public Class VisualizzaTesto
     Public sNomeFileDaVisualizzare As String = ""
     Public sRisorsaDaVisualizzare As String = ""
     Public sTestoDaVisualizzare As String = ""
+    ' Where the caret starts, e.g. the position where reading of a library book stopped.
+    Public iPosizioneCursore As Integer = 0
 
     ''' <summary>
     ''' The Old copy lets a screen line be spoken only when the caret moves onto a different one.
@@ -758,7 +760,8 @@ Public Class VisualizzaTesto
         End If
 
         ' Colours and font are applied with the whole text selected. The text is then deselected
-        ' and the caret put at the start, where reading and the braille line begin.
+        ' and the caret put at iPosizioneCursore (the start unless the caller gave a position),
+        ' where reading and the braille line begin.
         Testo.SelectAll()
         Testo.ForeColor = giColoreTesto
         Testo.BackColor = giColoreSfondo
@@ -770,7 +773,7 @@ Public Class VisualizzaTesto
         Testo.RightMargin = giAvailableWndWidth
 
         Testo.DeselectAll()
-        Testo.SelectionStart = 0
+        Testo.SelectionStart = iPosizioneCursore
 
         ' Focusing Testo runs its Enter and GotFocus handlers, which publish this form and control
         ' in the shared globals.
@@ -1395,7 +1398,8 @@ RigaCorrente:
             StopAutoRead()
             Application.DoEvents()
             Application.DoEvents()
-            ' Load left the caret at 0, so automatic reading at opening starts from the top.
+            ' Load left the caret at iPosizioneCursore, so automatic reading at opening starts
+            ' there: from the top unless the caller gave a position.
             LeggiDalCursoreAllaFine(Me, Testo, 1, autoReadMode, autoReadStartPosition, autoReadEndPosition)
             Application.DoEvents()
         Else

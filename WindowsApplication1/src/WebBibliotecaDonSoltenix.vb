@@ -38,6 +38,8 @@ Public Class WebBibliotecaDonSoltenix
     Dim inizioSelezione As Integer = 0
     Dim fineSelezione As Integer = 0
     Dim openedBook As TalteVan.Book
+    ' The viewer's caret when it closed, where reading of openedBook stopped; -1 until the book is shown.
+    Dim iPosizioneLetta As Integer = -1
     Dim stringaRicerca As String = ""
     Public escape As Boolean = False
 
@@ -738,10 +740,13 @@ Public Class WebBibliotecaDonSoltenix
 
             Dim v = New VisualizzaTesto
             v.sTestoDaVisualizzare = book
+            v.iPosizioneCursore = openedBook.position
             v.bLetturaAutomatica = Common.gbAutoReadMode
             Application.DoEvents()
-            ' The viewer is modal; this form closes only after the viewer returns.
+            ' The viewer is modal; this form closes only after the viewer returns, and the history
+            ' then records the viewer's caret.
             v.ShowDialog()
+            iPosizioneLetta = v.Testo.SelectionStart
             Me.Close()
         ElseIf openedBook.format.ToLower() = "rtf" Then
             Dim book As String = ""
@@ -761,9 +766,11 @@ Public Class WebBibliotecaDonSoltenix
 
             Dim v = New VisualizzaTesto
             v.sTestoDaVisualizzare = book
+            v.iPosizioneCursore = openedBook.position
             v.bLetturaAutomatica = Common.gbAutoReadMode
             Application.DoEvents()
             v.ShowDialog()
+            iPosizioneLetta = v.Testo.SelectionStart
             Me.Close()
         End If
 
@@ -896,8 +903,8 @@ Public Class WebBibliotecaDonSoltenix
         If IsNothing(openedBook) Then
             Return
         End If
-        ' Nothing is recorded when the control holds two characters or fewer.
-        If Testo.Text.Length <= 2 Then
+        ' Nothing is recorded when the book was not shown in the viewer, e.g. after a failed download.
+        If iPosizioneLetta < 0 Then
             Return
         End If
         Dim library = New List(Of Book)
@@ -909,9 +916,9 @@ Public Class WebBibliotecaDonSoltenix
         If library.Contains(openedBook) Then
             library.Remove(openedBook)
         End If
-        ' The saved position is the caret offset in this form's text. On the next opening it is
-        ' restored through SelectionStart in the Shown handler.
-        openedBook.position = Testo.SelectionStart
+        ' The saved position is the caret offset in the viewer's text. On the next opening the
+        ' viewer starts there.
+        openedBook.position = iPosizioneLetta
 
         library.Add(openedBook)
         If library.Count > 20 Then

@@ -247,6 +247,9 @@ AvviaRadio:
             Dim sPathPlayListWPL As String = IO.Path.Combine(gsCartellaMusica, "Playlist.wpl")
             'questa funzione scarica il file pls unico o principale della radio e lo converte nel formato wpl che può essere riprodotto con Windows Media Player
             Dim rconvpls2wpl As Integer = GetRadioPlaylistPLSAndConvert2WPL(sUrl, sPathPlayListWPL)
+            ' Without the station's playlist the player is not opened (a failed download has said
+            ' so), and the station's list comes back as after the player closes.
+            If rconvpls2wpl <> 0 Then GoTo FineRadio
             If dlgRp IsNot Nothing Then dlgRp.Dispose()
             dlgRp = New RadioPlayer
             dlgRp.sFileToOpen = sPathPlayListWPL
@@ -264,6 +267,7 @@ AvviaRadio:
                 dlgRp.sBitRate = sInfoRadioSel.sBitRate
             End If
             dlgRp.ShowDialog()
+FineRadio:
             ' The fixed station has no result list to go back to, so it clears the flag and
             ' returns to the main menu. A directory station reopens its result list with the same
             ' station preselected.

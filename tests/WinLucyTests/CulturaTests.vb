@@ -23,13 +23,19 @@ Public Class CulturaTests
     <Fact>
     Public Sub C2_SoltenixFindsDownloadsAndShowsABookThenOffersItAgainFromTheHistory()
         Dim u As New Utente(registrato:=True)
+        ' read down to the last line; taken up again from there, the history keeps the place (the end
+        ' of the text, 81); then a plain-text book
         Usa(u, "@La Biblioteca di Don Soltenix", "{ENTER}", "pirandello{ENTER}", "@Cerca in tutte le categorie", "@Novelle per un anno",
-            "VisualizzaTesto>{ESC}",
-            "@La Biblioteca di Don Soltenix", "@Leggi: Novelle per un anno", "@Sì", "VisualizzaTesto>{ESC}")
+            "VisualizzaTesto>{DOWN}", "{ESC}",
+            "@La Biblioteca di Don Soltenix", "@Leggi: Novelle per un anno", "@Sì", "VisualizzaTesto>{ESC}",
+            "@La Biblioteca di Don Soltenix", "@Effettua una nuova ricerca", "{ENTER}", "pirandello{ENTER}", "@Cerca in tutte le categorie", "@Il fu Mattia Pascal",
+            "VisualizzaTesto>{ESC}")
         Assert.Contains("Risultati trovati: 2", u.Parlato())
         Assert.Contains("La giara. Testo segnaposto della novella.", u.Parlato())
         Assert.Contains("Bentornato in Biblioteca", u.Parlato())
-        Assert.Contains("""title"":""Novelle per un anno""", File.ReadAllText(Path.Combine(u.Dati, "Impostazioni", "biblio.wlc")))
+        Dim storia = File.ReadAllText(Path.Combine(u.Dati, "Impostazioni", "biblio.wlc"))
+        Assert.Equal("81", Text.RegularExpressions.Regex.Match(storia, """title"":""Novelle per un anno""[^}]*""position"":(\d+)").Groups(1).Value)
+        Assert.Contains("""title"":""Il fu Mattia Pascal""", storia)
     End Sub
 
     <Fact>

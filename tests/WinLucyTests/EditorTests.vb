@@ -185,16 +185,23 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub E1_SalvaConNomeSenzaNomeNonScriveNullaPoiSalvaNelFormatoScelto()
+    Public Sub E1_SalvaConNomeSenzaNomeNonScriveNullaPoiSalvaNelFormatoScelto_NuovoEChiudiSalvanoESvuotano()
         Dim u As New Utente(registrato:=True)
+        ' a new document and closing one each save the unsaved text when asked, then start empty
         u.Usa("{ESC}", "@Editor", "Caro Luca ti scrivo",
               "{ALT}", "@Documento", "@Salva documento con nome", "{ENTER}", "{ENTER}",
               "{ALT}", "@Documento", "@Salva documento con nome", "lettera{ENTER}", "@.bra", "{ENTER}",
+              "{ALT}", "@Documento", "@Nuovo documento", "Saluti", "{ALT}", "@Documento", "@Nuovo documento", "@Sì", "saluti{ENTER}", "@.txt", "{ENTER}",
+              "Fine", "{ALT}", "@Documento", "@Chiudi documento", "@Sì", "fine{ENTER}", "@.txt", "{ENTER}",
+              "Ultima", "{ALT}", "@Documento", "@Salva documento con nome", "ultima{ENTER}", "@.txt", "{ENTER}",
               "{ALT}", "@Esci dall'editor", "@Esci", "@Esci senza spegnere")
         Assert.Contains("Nome del file non valido", u.Parlato())
         Dim doc = Path.Combine(u.Dati, "Documenti")
-        Assert.Equal({"Segnalibri.xml", "lettera.bra"}, Directory.GetFiles(doc).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal).ToArray())
+        Assert.Equal({"Segnalibri.xml", "fine.txt", "lettera.bra", "saluti.txt", "ultima.txt"}, Directory.GetFiles(doc).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f, StringComparer.Ordinal).ToArray())
         Assert.Equal({"Caro Luca ti scrivo"}, Righe(Path.Combine(doc, "lettera.bra")))
+        Assert.Equal({"Saluti"}, Righe(Path.Combine(doc, "saluti.txt")))
+        Assert.Equal({"Fine"}, Righe(Path.Combine(doc, "fine.txt")))
+        Assert.Equal({"Ultima"}, Righe(Path.Combine(doc, "ultima.txt")))
     End Sub
 
     <Fact>

@@ -124,9 +124,12 @@ Public Class MediaTests
     Public Sub D2_UnaStazioneSpentaChiudeIlLettore_ESiTornaAiRisultati()
         Dim u As New Utente(registrato:=True)
         Dim audio = Registro(u)
-        ' the player says so and closes: the next Esc goes to the results list
-        u.Usa({"{ESC}", "@Media", "@Radio web", "@Ricerca generica", "silenzio{ENTER}", "@Radio Silenzio", "Messaggio>{ENTER}",
+        ' a station gone from the directory has no playlist: it is said, and no player opens; one off
+        ' the air: the player says so and closes: the next Esc goes to the results list
+        u.Usa({"{ESC}", "@Media", "@Radio web", "@Ricerca generica", "silenzio{ENTER}", "@Silenzio Notturno", "Messaggio>{ENTER}", "Messaggio>{ENTER}",
+               "SelezionaStringaInLista>@Radio Silenzio", "Messaggio>{ENTER}",
                "SelezionaStringaInLista>{ESC}", "{ESC}", "{ESC}"}.Concat(Fine).ToArray())
+        Assert.Contains("Errore durante lo scaricamento", u.Parlato())
         Assert.Equal({"http://radiosilenzio.example:8000/live"}, Aperti(audio))
         Assert.Contains("Errore nel Media Player", u.Parlato())
     End Sub

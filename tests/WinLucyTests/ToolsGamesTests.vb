@@ -204,15 +204,22 @@ Public Class ToolsGamesTests
         Dim posta = Path.Combine(Path.GetTempPath(), "posta-" & Path.GetRandomFileName())
         Using server = ServerPosta(posta, "ServerSmtpVetrina", "PortaSmtpVetrina")
             ' a category with one product, without a description, seen, back; an empty one, back; then
-            ' a product ordered, shipped to the residence; the note is asked again when left empty
+            ' a product ordered, cancelled when the name and then the phone are asked again after being
+            ' left empty; ordered again, shipped to the residence; the note is asked again when left
+            ' empty, and Esc at the confirmation, not cancelled, asks it again
             u.Usa("{ESC}", "@Prodotti Garrovel", "@Motricità", "@Mouse a joystick Guida", "VisualizzaTesto>{ESC}", "{ESC}", "@Articoli ricondizionati", "{ESC}", "@Cecità", "@Barra braille Fila 40",
+                  "VisualizzaTesto>{ENTER}", "@Sì", "{ENTER}", "Messaggio>{ENTER}", "{ESC}", "@Sì", "Messaggio>{ENTER}",
+                  "@Prodotti Garrovel", "@Cecità", "@Barra braille Fila 40", "VisualizzaTesto>{ENTER}", "@Sì", "Anna{ENTER}", "Rossi{ENTER}", "Via Roma 1{ENTER}",
+                  "00100{ENTER}", "Roma{ENTER}", "RM{ENTER}", "@Sì", "RSSNNA80A41H501X{ENTER}", "{ENTER}", "Messaggio>{ENTER}", "{ESC}", "@Sì", "Messaggio>{ENTER}",
+                  "@Prodotti Garrovel", "@Cecità", "@Barra braille Fila 40",
                   "VisualizzaTesto>{ENTER}", "@Sì", "Anna{ENTER}", "Rossi{ENTER}", "Via Roma 1{ENTER}", "00100{ENTER}", "Roma{ENTER}", "RM{ENTER}", "@Sì",
                   "RSSNNA80A41H501X{ENTER}", "0612345678{ENTER}", "@Non vedente", "anna@example.org{ENTER}", "{ENTER}", "Messaggio>{ENTER}",
-                  "Consegna al mattino{ENTER}", "Messaggio>{ENTER}", "VisualizzaTesto>{ESC}", "@Sì", "SelezionaStringaInLista>{ENTER}", "@Sì",
+                  "Consegna al mattino{ENTER}", "Messaggio>{ENTER}", "VisualizzaTesto>{ESC}", "@Sì", "SelezionaStringaInLista>{ENTER}", "{ESC}", "@No", "@Sì",
                   "Messaggio>{ENTER}", "Messaggio>{ENTER}", "@Esci", "@Esci senza spegnere")
         End Using
         Assert.Contains("Mouse a joystick Guida", u.Parlato())
         Assert.Contains("Nessun prodotto.", u.Parlato())
+        Assert.Contains("Ordine annnullato", u.Parlato())
         Assert.Contains("Ordine inviato", u.Parlato())
         Dim ordine = Corpo(Utente.Ricevuti(posta, "ordini@rivenditore.example").Single())
         Assert.Contains("Nome: Anna", ordine)

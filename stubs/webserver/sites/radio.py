@@ -11,7 +11,8 @@
 # yp.shoutcast.com/sbin/tunein-station.pls?id= gives the station's playlist (.pls); a stream
 # server answers /listen.pls with its stations' playlist and each stream path with sound (the
 # station's name and song spoken, then music: a tone), as audio/mpeg; a station whose data says
-# "online": false is off the air (503).
+# "online": false is off the air (503), and one that says "tunein": false has left the directory
+# since it was listed: its tune-in answers 404.
 
 import random
 from xml.sax.saxutils import quoteattr
@@ -107,7 +108,7 @@ def _radio_pls(stations):
 
 @route("yp.shoutcast.com", "/sbin/tunein-station.pls")
 def shoutcast_tunein(req):
-    found = [s for s in radio_stations() if str(s["id"]) == req.arg("id").strip()]
+    found = [s for s in radio_stations() if str(s["id"]) == req.arg("id").strip() and s.get("tunein", True)]
     return _radio_pls(found) if found else text("Station not found", 404)
 
 

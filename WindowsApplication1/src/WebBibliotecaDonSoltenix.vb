@@ -603,8 +603,9 @@ Public Class WebBibliotecaDonSoltenix
         Testo.RightMargin = giAvailableWndWidth
         Testo.DeselectAll()
         If Not IsNothing(openedBook) Then
-            ' Restores where reading stopped, as saved on closing or reset to 0 when the user
-            ' chose not to resume.
+            ' The book's saved position, or 0 when the user chose not to resume. The book itself was
+            ' read in the viewer, which started there; this box holds only the loading message, so
+            ' the caret stays within it.
             Testo.SelectionStart = openedBook.position
         End If
         Testo.Focus()
